@@ -1,0 +1,53 @@
+using System;
+using Xamarin.Forms;
+using Xamarin.Forms.PlatformConfiguration.iOSSpecific;
+using Xamarin.Forms.Xaml;
+using Xamarin.Forms.Internals;
+
+namespace solvaRa.Views
+{
+    [XamlCompilation(XamlCompilationOptions.Compile)]
+    public partial class PageFullImage : ContentPage
+    {
+        public PageFullImage()
+        {
+            globalVariable.setPageSetting(this);
+            
+            InitializeComponent();
+            this.On<iOS>().SetUseSafeArea(true);
+
+            btnCancel.Clicked += BtnCancel_Clicked;
+
+        }
+        void BtnCancel_Clicked(object sender, EventArgs e)
+        {
+            
+            (sender as Button).IsEnabled = false;
+            
+            Navigation.PopModalAsync();
+        }
+
+        protected override void OnAppearing()
+        {
+            base.OnAppearing();
+
+            
+            try
+            {
+                if (this.Content.BindingContext is ImageSource)
+                {
+                    img.Source = this.Content.BindingContext as ImageSource;
+                }
+                else
+                {
+                    img.Source = (string)this.Content.BindingContext;
+                }
+            }
+            catch (Exception)
+            {
+
+            }
+
+        }
+    }
+}

@@ -1,0 +1,130 @@
+using System;
+namespace solvaRa {
+
+    public class itemDisplay {
+        public itemDisplay(object initItem, double initImageWidth, double initImageHeight, string initIconText,
+                           double iconFontSize, double iconHeight, bool isVisibleCheckButton,
+                           object initParameter, string initVImage) {
+            this.vObjItem = initItem;
+            this.vText = "";
+            this.vInt16 = 0;
+            this.vImage = "";
+            this.vObjParameter = null;
+            this.vLabelTextSize = 28;
+            this.vText1 = "";
+            this.vText2 = "";
+            this.vIconText = initIconText;
+            this.vVisibilityIcon = false;
+            this.vImageWidth = initImageWidth;
+            this.vImageHeight = initImageHeight;
+            this.vIconFontSize = iconFontSize;
+            this.vIconOpacity = 0.5;
+            this.vIconHeight = iconHeight;
+            this.vLightColor = 3;
+            this.vIconSource = "";
+            this.vIsLightColorVisibility = true;
+            this.vIsVisibleCheckButton = isVisibleCheckButton;
+            this.vObjParameter = initParameter;
+            this.vVisPress = false;
+            this.vVisPressSpeed = 0;
+            this.vIsOpen = false;
+            this.vPictureWid = 80;
+            this.vPictureHei = 80;
+            this.vProgressBarSize = 1;
+            this.vTaskID = 0;
+            this.vLayoutWid = 0;
+            this.vLayoutHei = 0;
+            this.vVImage = initVImage;
+            this.vBackgroundColor = "";
+            this.vIsChange = false;
+            this.vCenterText = "";
+            this.vIsDimension = false;
+            this.vFontSizeText = 18;
+            this.vFontSizeCenterText = 20;
+            this.vImageHeightRequest = 72;
+            this.vImageWidthRequest = 72;
+            this.vWidthRequest = 80;
+            this.vHeightRequest = 110;
+            this.vVisibleDias = false;
+            this.vTempCopyDesc = "";
+            this.vItemInt = 0;
+            this.vTextLeft = "";
+
+        }
+
+        public object vObjItem { get; set; }
+        public object vObjParameter { get; set; }
+        public string vText { get; set; }
+        public Int16 vInt16 { get; set; }
+        public string vImage { get; set; }
+        public string vImageB { get; set; }
+        public string vVImage { get; set; }
+        public int vLabelTextSize { get; set; }
+        public string vText1 { get; set; }
+        public string vText2 { get; set; }
+        public string vText2T { get; set; }
+        public string vIconText { get; set; }
+        public bool vVisibilityIcon { get; set; }
+        public double vImageWidth { get; set; }
+        public double vImageHeight { get; set; }
+        public double vIconFontSize { get; set; }
+        public double vIconOpacity { get; set; }
+        public double vIconHeight { get; set; }
+        public Int16 vLightColor { get; set; }
+        public string vIconSource { get; set; }
+        public bool vIsLightColorVisibility { get; set; }
+        public bool vIsVisibleCheckButton { get; set; }
+        public bool vVisPress { get; set; }
+        public Int32 vVisPressSpeed { get; set; }
+        public bool vIsOpen { get; set; }
+        public string vBackgroundColor { get; set; }
+        public int vPictureWid { get; set; }
+        public int vPictureHei { get; set; }
+        public int vProgressBarSize { get; set; }
+        public int vTaskID { get; set; }
+        public int vLayoutWid { get; set; }
+        public int vLayoutHei { get; set; }
+        public bool vIsChange { get; set; }
+        public string vCenterText { get; set; }
+        public string vCenterText1 { get; set; }
+        public bool vIsDimension { get; set; }
+        public int vFontSizeText { get; set; }
+        public int vFontSizeCenterText { get; set; }
+        public int vImageHeightRequest { get; set; }
+        public int vImageWidthRequest { get; set; }
+        public int vWidthRequest { get; set; }
+        public int vHeightRequest { get; set; }
+        public bool vVisibleDias { get; set; }
+        public string vTempCopyDesc { get; set; }
+        public Int16 vItemInt { get; set; }
+        public string vTextLeft { get; set; }
+
+        public int vRightFontSize { get; set; }
+
+        public string vImageStrPath { get; set; }
+
+    }
+
+    public class DataGridColumnDisplay
+    {
+        public DataGridColumnDisplay(string initColumnName, double initColumnWith = 80, bool initIsVisible = true
+                                     , bool initIsEditable = false, string initColumnHeaderTitle = "")
+        {
+            this.vColumnName = initColumnName;
+            this.vColumnWidth = initColumnWith;
+            this.vColumnIsVisible = initIsVisible;
+            this.vColumnIsEditable = initIsEditable;
+            this.vColumnHeaderTitle = initColumnHeaderTitle;
+        }
+
+
+        public string vColumnName { get; set; }
+        public string vColumnHeaderTitle { get; set; }
+        public double vColumnWidth { get; set; }
+        public bool vColumnIsVisible { get; set; }
+        public bool vColumnIsEditable { get; set; }
+
+
+    }
+
+}

@@ -1,0 +1,41 @@
+using System;
+
+using Android.App;
+using Android.OS;
+using Android.Runtime;
+using Plugin.FirebasePushNotification;
+
+namespace solvaRa.Droid
+{
+#if DEBUG
+    [Application]
+#else
+    [Application]
+#endif
+    public class MainApplication : Application
+    {
+        public MainApplication(IntPtr handle, JniHandleOwnership transer)
+          : base(handle, transer)
+        {
+        }
+
+        public override void OnCreate()
+        {
+            base.OnCreate();
+            if ((int)Build.VERSION.SdkInt >= 26)
+            {
+                FirebasePushNotificationManager.DefaultNotificationChannelId = "FirebasePushNotificationChannel";
+                FirebasePushNotificationManager.DefaultNotificationChannelName = "General";
+            }
+            FirebasePushNotificationManager.Initialize(this, false, true, true);
+
+            CrossFirebasePushNotification.Current.OnNotificationReceived += (s, p) =>
+            {
+            };
+        }
+
+     
+    }
+
+
+}
