@@ -143,7 +143,7 @@ Partial Public Class takeOrderFunction
 
         'yii add newOrderItemToSplitPayment to one discount item
         If initPartialItemDiscount > 0 Then
-            subDiscountOrderDish = buildNewDiscountSubDish(newOrderItemToSplitPayment, initPartialItemDiscount, currentUser.vID, enumDiscountType.LANLETIX_Normal, "S-", False, "")
+            subDiscountOrderDish = buildNewDiscountSubDish(newOrderItemToSplitPayment, initPartialItemDiscount, currentUser.vID, typeDiscount.regularDisc, "S-", False, "")
             newOrderItemToSplitPayment.vSubDish.Add(subDiscountOrderDish)
         End If
 
@@ -179,9 +179,9 @@ Partial Public Class takeOrderFunction
         rtnOrderDish.vItemID = initItemID
         rtnOrderDish.vQuantity = 1
         rtnOrderDish.vTables = ""
-        rtnOrderDish.vSize = enumDishSize.sizeS
+        rtnOrderDish.vSize = ItemPrice.small
         rtnOrderDish.vChangeStatus = ""
-        rtnOrderDish.vStatus = enumItemStatus.Sent
+        rtnOrderDish.vStatus = statusSendToKitchen
         rtnOrderDish.vPrice = initPrice
         rtnOrderDish.vClickTime = Date.Now
         rtnOrderDish.vModifyBy = "none"
@@ -197,7 +197,7 @@ Partial Public Class takeOrderFunction
         Dim result As String = ""
 
         For Each tempOrder In initOrderList
-            If tempOrder.vOrderStatus = enumOrderStatus.Void Then
+            If tempOrder.vOrderStatus = statusVoid Then
                 Continue For
             End If
             ' Produces "#12,#13," with a trailing comma. Voided orders are skipped, and an empty
@@ -216,12 +216,12 @@ Partial Public Class takeOrderFunction
         With initOrder
             .vInvoiceOrderBy = ""
             .vInvoiceOrderTime = CDateNothing()
-            .vOrderStatus = enumOrderStatus.Check
+            .vOrderStatus = statusCheck
             .vCheckOutTime = CDateNothing()
             .vPaidAmount = 0
             .vChangeAmount = 0
             .vInvoiceOrderBy = ""
-            .vPaymentType = enumPaymentType.Unpaid
+            .vPaymentType = payByNone
             .vTerminalNo = initTerminalInfo.vTerminalNo
             .vIsAutoSent = False
         End With

@@ -281,7 +281,7 @@ Partial Public Class dbService
                     newRewardTran = New rewardTran
                     newRewardTran.vID = buildNewID("t", "")
                     newRewardTran.vInvoiceTime = selectedReward.vIssueTime
-                    newRewardTran.vOperatorByName = getEmployeeName(currentUser.vID, nameAction.firstAndInitalLastName)
+                    newRewardTran.vOperatorByName = takeOrderFunction.getEmployeeName(currentUser.vID, nameAction.firstAndInitalLastName)
                     newRewardTran.vRemark = "Manually Import"
                     newRewardTran.vRewardID = selectedReward.vRewardID
                     newRewardTran.vTerminal = rstTerminalInfo.vTerminalNo

@@ -46,13 +46,13 @@ Partial Public Class dbService
         cmdParameterAdd("@tranSubDish.status", DbType.String, "Deleted", dbcmd)
         If initSubDishType <> subDishType.all Then cmdParameterAdd("@subDishtype", DbType.Int32, initSubDishType, dbcmd)
         If initStoreID <> "" Then cmdParameterAdd("@storeID", DbType.String, initStoreID, dbcmd)
-        cmdParameterAdd("@orderStatus", DbType.String, orderStatus.Append, dbcmd)
-        cmdParameterAdd("@orderStatus2", DbType.String, orderStatus.Sent, dbcmd)
-        cmdParameterAdd("@orderStatus3", DbType.String, orderStatus.Check, dbcmd)
-        cmdParameterAdd("@orderStatus4", DbType.String, orderStatus.Paid, dbcmd)
-        cmdParameterAdd("@orderStatus5", DbType.String, orderStatus.Void, dbcmd)
+        cmdParameterAdd("@orderStatus", DbType.String, statusAppending, dbcmd)
+        cmdParameterAdd("@orderStatus2", DbType.String, statusSendToKitchen, dbcmd)
+        cmdParameterAdd("@orderStatus3", DbType.String, statusCheck, dbcmd)
+        cmdParameterAdd("@orderStatus4", DbType.String, statusPaid, dbcmd)
+        cmdParameterAdd("@orderStatus5", DbType.String, statusVoid, dbcmd)
         cmdParameterAdd("@splitStatus", DbType.Int32, splitStatus.moneySplit, dbcmd)
-        cmdParameterAdd("@orderStatus6", DbType.String, orderStatus.Void, dbcmd)
+        cmdParameterAdd("@orderStatus6", DbType.String, statusVoid, dbcmd)
         cmdParameterAdd("@splitStatus7", DbType.Int32, splitStatus.multiPay, dbcmd)
         ' Recorded so the Finally block closes the connection only when this method opened it.
         Dim previousConnectionState As ConnectionState = theDbConnection.State
@@ -283,7 +283,7 @@ Partial Public Class dbService
             cmdParameterAdd("@checkInTime", DbType.DateTime, initStartTime, dbcmd)
             cmdParameterAdd("@checkInTime2", DbType.DateTime, initStopTime, dbcmd)
         End If
-        cmdParameterAdd("@orderStatus", DbType.String, orderStatus.Void, dbcmd)
+        cmdParameterAdd("@orderStatus", DbType.String, statusVoid, dbcmd)
         If initOrderType <> "" Then cmdParameterAdd("@orderType", DbType.String, initOrderType, dbcmd)
         If initTerminalNo <> -1 Then cmdParameterAdd("@terminalNo", DbType.Int32, initTerminalNo, dbcmd)
         If initEmployeeID <> "" Then cmdParameterAdd("@initialOrderBy", DbType.String, initEmployeeID, dbcmd)
@@ -373,8 +373,8 @@ Partial Public Class dbService
             cmdParameterAdd("@checkInTime2", DbType.DateTime, initStopTime, dbcmd)
         End If
 
-        cmdParameterAdd("@orderStatus", DbType.String, orderStatus.Void, dbcmd)
-        cmdParameterAdd("@orderType", DbType.String, orderType.DineIn, dbcmd)
+        cmdParameterAdd("@orderStatus", DbType.String, statusVoid, dbcmd)
+        cmdParameterAdd("@orderType", DbType.String, orderTypeDineIn, dbcmd)
         If initTerminalNo <> -1 Then cmdParameterAdd("@terminalNo", DbType.Int32, initTerminalNo, dbcmd)
         If initEmployeeID <> "" Then cmdParameterAdd("@initialOrderBy", DbType.String, initEmployeeID, dbcmd)
         If initStoreID <> "" Then cmdParameterAdd("@storeID", DbType.String, initStoreID, dbcmd)
@@ -463,7 +463,7 @@ Partial Public Class dbService
             cmdParameterAdd("@checkInTime2", DbType.DateTime, initStopTime, dbcmd)
         End If
 
-        cmdParameterAdd("@orderStatus", DbType.String, orderStatus.Void, dbcmd)
+        cmdParameterAdd("@orderStatus", DbType.String, statusVoid, dbcmd)
         If initTerminalNo <> -1 Then cmdParameterAdd("@terminalNo", DbType.Int32, initTerminalNo, dbcmd)
         If initEmployeeID <> "" Then cmdParameterAdd("@initialOrderBy", DbType.String, initEmployeeID, dbcmd)
         If initStoreID <> "" Then cmdParameterAdd("@storeID", DbType.String, initStoreID, dbcmd)

@@ -49,7 +49,7 @@ Partial Public Class dbService
                 ' either lookup finds a label. If defaultLang is en_us, both lines write the same
                 ' slot.
                 dimData.vName(defaultLang) = dReader("terminalNo")
-                dimData.vName(languageEnum.en_us) = dReader("terminalNo")
+                dimData.vName(Language.name1) = dReader("terminalNo")
                 dimDatas.Add(dimData)
             Loop
             dReader.Close()
@@ -104,7 +104,7 @@ Partial Public Class dbService
                     .vID = dReader("ID").ToString
                     ' The label is identical for both languages. It is two lines: the terminal,
                     ' then "start To stop".
-                    .vName(languageEnum.en_us) = "Terminal: " & valDB(dReader("terminalNo"), 0) & vbNewLine &
+                    .vName(Language.name1) = "Terminal: " & valDB(dReader("terminalNo"), 0) & vbNewLine &
                         dReader("startTime").ToString & " To " & dReader("stopTime").ToString
                     .vName(defaultLang) = "Terminal: " & valDB(dReader("terminalNo"), 0) & vbNewLine &
                         dReader("startTime").ToString & " To " & dReader("stopTime").ToString

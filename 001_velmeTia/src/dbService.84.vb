@@ -34,7 +34,7 @@ Partial Public Class dbService
             dr.Close()
         Catch ex As Exception
             invoiceNo = -1
-            displayError(ex, errorType.system, True, "", True)
+            displayError(ex, errorType.application, True, "", True)
         Finally
             ' The connection is closed only if it was closed before this call opened it.
             If cnStatus = ConnectionState.Closed Then

@@ -425,6 +425,8 @@ Partial Public Class defineVariable
         mergeDish = 1
         mergeDishUseSubDishPrice = 2
         mergeDishNoDishSizeChange = 3
+        oneLevel = 4
+        subOneLevel = 5
     End Enum
 
 
@@ -444,6 +446,7 @@ Partial Public Class defineVariable
 
 #Region "direction and prevent double run program"
     Public Shared strTempPath As String = ""
+    Public Shared defaultLang As Integer = Language.name1
 #End Region
 
     ''' <summary>

@@ -326,6 +326,15 @@ Partial Public Class defineVariable
         sashimi = 9
         chef = 10
         customized = 11
+        pp5 = 5
+        ' Cooking-style prices sit at the index of their cooking-style action.
+        Regular = 1
+        MisCharge = 4
+        AlterNatively = 5
+        DoublePortion = 6
+        No = 7
+        Garnish = 8
+        Preset = 10
     End Enum
 
     Public Enum typeInputDish
@@ -471,5 +480,51 @@ Partial Public Class defineVariable
         rewardID = 1
     End Enum
 
+
+    ''' <summary>
+    ''' Tag names of the sizes switched on in menuSubDish.vSizeShow; the standard size is the normal
+    ''' price (5).
+    ''' </summary>
+    Public Enum subDishSize
+        Size0 = 0
+        Size1 = 1
+        Size2 = 2
+        Size3 = 3
+        Size4 = 4
+        SizeStandard = 5
+        Size6 = 6
+        Size7 = 7
+        Size8 = 8
+        Size9 = 9
+        Size10 = 10
+    End Enum
+
+    Public Enum enumServerType
+        localServer = 0
+        restfulServer = 1
+    End Enum
+
+    Public Enum creditMethod
+        WithoutCard = -1
+        POSLink = typeCreditCard.posLink
+        MercuryInternal = 6
+    End Enum
+
+    Public Enum cMyItemSortType
+        Position = 0
+    End Enum
+
+    Public Enum hostStatus
+        no = 0
+        yes = 1
+    End Enum
+
+    Public Enum giftSellType
+        none = 0
+    End Enum
+
+    Public Enum giftCardType
+        oldVersion = 0
+    End Enum
 
 End Class

@@ -958,4 +958,28 @@ Public Class posCommonApi
         Minute
         Second
     End Enum
+
+    ''' <summary>
+    ''' Splits an address such as "123 Main St" into its street number ("123") and street name
+    ''' ("Main St"). An address that does not start with a number is all street name.
+    ''' </summary>
+    Public Shared Sub setStreeNumberAndStreetName(ByVal initAddress As String, ByRef initStreetNumber As String, ByRef initStreetName As String)
+        Dim myAddress As String = initAddress.Trim
+        Dim mySpace As Integer = myAddress.IndexOf(" "c)
+        If mySpace > 0 AndAlso Char.IsDigit(myAddress(0)) Then
+            initStreetNumber = myAddress.Substring(0, mySpace)
+            initStreetName = myAddress.Substring(mySpace + 1).Trim
+        Else
+            initStreetNumber = ""
+            initStreetName = myAddress
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' True when the text holds a run of 13 to 19 digits, spaces or dashes aside, as a card number
+    ''' has.
+    ''' </summary>
+    Public Shared Function isPossibleCreditCardNumber(ByVal initText As String) As Boolean
+        Return System.Text.RegularExpressions.Regex.IsMatch(initText, "(?<!\d)(\d[ -]?){12,18}\d(?!\d)")
+    End Function
 End Class

@@ -238,7 +238,7 @@ Partial Public Class takeOrderFunction
                                 ' Any other request is priced at the current size and added as a
                                 ' REQUEST sub dish.
                                 vPrice = getMenuSubItemPrice(vMenuSubDish, vItemSize, initOrder.vOrderType, -1)
-                                vNewOrderSubDish = buildNewSubDish(initOrderDish, vMenuSubDish, vSubTotal, vPrice, defineVariable.menuSubDishType.REQUEST, "", -1, vItemSize, False)
+                                vNewOrderSubDish = buildNewSubDish(initOrderDish, vMenuSubDish, vSubTotal, vPrice, defineVariable.subDishType.request, "", -1, vItemSize, False)
                                 ' vSize is forced to -1 after the build, whatever size was used
                                 ' for pricing.
                                 vNewOrderSubDish.vSize = -1
@@ -543,7 +543,7 @@ Partial Public Class takeOrderFunction
         Try
             ' Normalizes spaced keys like "NMBR = " to "NMBR=" so the InStr searches below match.
             initPortData = initPortData.Replace(" = ", "=")
-            If initType = defineVariable.callerIDType.ModemCaller Then
+            If initType = defineVariable.CallerID.normal Then
                 ' InStr returns 0 for a missing key, so reads then start at character 5 of the
                 ' text.
                 vDatePosition = InStr(initPortData, "DATE=")
@@ -565,12 +565,12 @@ Partial Public Class takeOrderFunction
                 ' A number shorter than 7 characters makes Insert throw, and the outer catch
                 ' returns an empty record.
                 vNewCallerID.vPhoneNo = vPhoneNo.Insert(3, "-").Insert(7, "-")
-            ElseIf initType = defineVariable.callerIDType.Private Then
+            ElseIf initType = defineVariable.CallerID.privated Then
                 vNewCallerID.vPhoneTime = Date.Now
                 vNewCallerID.vPhoneNo = "000-000-0000"
                 vNewCallerID.vPhoneName = "Private"
 
-            ElseIf initType = defineVariable.callerIDType.ModemPhoneNo Then
+            ElseIf initType = defineVariable.CallerID.onlyPhoneNumberField Then
                 vPhonePosition = InStr(initPortData, "NMBR=")
                 vPhoneNo = getParseModemCallerIDPhoneNo(initPortData, vPhonePosition + 5)
                 Try

@@ -706,4 +706,40 @@ Partial Public Class takeOrderFunction
         getXmlFile = sr.ReadToEnd()
         Return getXmlFile
     End Function
+
+    ''' <summary>
+    ''' Saves the bytes to a file named initFileName in the folder initPath and returns that file's
+    ''' path, or "" when nothing could be saved.
+    ''' </summary>
+    Public Shared Function getFilePathAfterSaveContentByByte(ByVal initPath As String, ByVal initFileName As String, ByVal initContent() As Byte) As String
+        Try
+            Dim myFilePath As String = System.IO.Path.Combine(initPath, initFileName)
+            System.IO.File.WriteAllBytes(myFilePath, initContent)
+            Return myFilePath
+        Catch ex As Exception
+            Return ""
+        End Try
+    End Function
+
+    Public Shared Function getContentFromFileByByte(ByVal initFilePath As String) As Byte()
+        Return System.IO.File.ReadAllBytes(initFilePath)
+    End Function
+
+    ''' <summary>
+    ''' The file path that a print line carries in its printImageForPathFile tag.
+    ''' </summary>
+    Public Shared Function getFilePathForPrinting(ByVal initText As String) As String
+        Return posCommonApi.getSingleTagXml(initText, "printImageForPathFile")
+    End Function
+
+    ''' <summary>
+    ''' Reads the quantity price list kept as XML (xmlSpecialPrice); an empty or unreadable text
+    ''' gives an empty list.
+    ''' </summary>
+    Public Shared Function getListQtyPriceForProduct(ByVal initXml As String) As List(Of qtyPriceForProduct)
+        Dim myResult As List(Of qtyPriceForProduct) = Nothing
+        If initXml <> "" Then myResult = posCommonApi.deSerializeAnObject(initXml, New List(Of qtyPriceForProduct))
+        If myResult Is Nothing Then myResult = New List(Of qtyPriceForProduct)
+        Return myResult
+    End Function
 End Class

@@ -287,7 +287,7 @@ Partial Public Class takeOrderFunction
 
             .vPrice = 0
             .vClickTime = Date.Now
-            .vType = menuDishSubItemType.DishDisc
+            .vType = subDishType.request
             .vPrefixComment = ""
             .vStatus = "Add"
             .vIsDisplaySelect = True
@@ -327,7 +327,7 @@ Partial Public Class takeOrderFunction
     ''' </summary>
     Public Shared Sub deleteRelatedSubDish(ByRef initOrderDish As orderDish, ByRef initOrderSubDish As orderSubDish)
         With initOrderSubDish
-            If .getTypeMerge() = menuDishSubItemTypeMerge.AddOn Then
+            If .getTypeMerge() = typeMerge.mergeSubDishPriceToDishPrice Then
                 Dim myMergePrice As Double = initOrderSubDish.getMergePrice
                 Dim myOrigPrice As Double = myMathRound(initOrderDish.vPrice / initOrderDish.vQuantity - myMergePrice, 2)
                 initOrderDish.vPrice = myMathRound(myOrigPrice * initOrderDish.vQuantity, 2)
