@@ -1,0 +1,51 @@
+Public Class takeOrderFunctionTests
+
+    Private Shared Function newDish(initItemID As String, initPrices As Double()) As menuDish
+        Dim myDish As New menuDish
+        myDish.vItemID = initItemID
+        myDish.vDishPrice = New List(Of Double)(initPrices)
+        myDish.vDishName = New List(Of String) From {initItemID, ""}
+        Return myDish
+    End Function
+
+    Private Shared Function newPickUpOrder() As order
+        defineVariable.rstTerminalInfo = New terminalInfo
+        defineVariable.restaurant = New storeInfo
+        defineVariable.restaurant.vTaxForPickUp = 0.08
+        Return takeOrderFunction.buildNewOrder("1", defineVariable.orderTypePickUp)
+    End Function
+
+    <Fact>
+    Public Sub anOrderWithSizesOptionsAndADiscountIsPriced()
+        Dim myOrder As order = newPickUpOrder()
+        ' Two large dishes (large = 12.00) with a 1.50 option each, one small dish at 5.00.
+        Dim myDish As orderDish = takeOrderFunction.buildNewOrderDish(newDish("A", {8, 10, 12}), 2, defineVariable.ItemPrice.large, defineVariable.ItemPrice.large, "", "", myOrder, "")
+        Dim myOption As New menuSubDish
+        myOption.vItemID = "extra cheese"
+        myOption.vDishName = New List(Of String) From {"extra cheese", ""}
+        myDish.vSubDish.Add(takeOrderFunction.buildNewSubDish(myDish, myOption, 2, 1.5, defineVariable.subDishType.accessory, ""))
+        myOrder.vDish.Add(myDish)
+        myOrder.vDish.Add(takeOrderFunction.buildNewOrderDish(newDish("B", {5}), 1, defineVariable.ItemPrice.small, defineVariable.ItemPrice.small, "", "", myOrder, ""))
+        myOrder.vDiscountRate = 0.1
+
+        myOrder.calculateOrder()
+
+        Assert.Equal(32.0, myOrder.vSubTotal, 2)
+        Assert.Equal(3.2, myOrder.vDiscount, 2)
+        Assert.Equal(2.3, myOrder.vTax, 2)
+        Assert.Equal(31.1, myOrder.vTotal, 2)
+    End Sub
+
+    <Fact>
+    Public Sub anItemDiscountLowersTheDishAndTheOrder()
+        Dim myOrder As order = newPickUpOrder()
+        Dim myDish As orderDish = takeOrderFunction.buildNewOrderDish(newDish("A", {10}), 1, defineVariable.ItemPrice.small, defineVariable.ItemPrice.small, "", "", myOrder, "")
+        myDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(myDish, "20%"))
+        myOrder.vDish.Add(myDish)
+
+        myOrder.calculateOrder()
+
+        Assert.Equal(8.0, myOrder.vSubTotal, 2)
+        Assert.Equal(0.64, myOrder.vTax, 2)
+    End Sub
+End Class
