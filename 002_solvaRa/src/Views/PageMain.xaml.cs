@@ -51,7 +51,7 @@ namespace solvaRa.Views
 
             btnRetry.Clicked += BtnRetry_Clicked;
 
-            globalVariable.primaryWebUriEndPoint = "https://order-server.example/storeApp";
+            globalVariable.primaryWebUriEndPoint = Preferences.Get("primaryWebUriEndPoint", "https://order-server.example/storeApp");
             globalVariable.globleWebUriEndPoint = globalVariable.primaryWebUriEndPoint;
             
             globalVariable.posWcf = new Services.webServicesApi(globalVariable.globleWebUriEndPoint);
