@@ -183,6 +183,12 @@ namespace storeApi
             return DateTime.Parse(decodeArg(initArg));
         }
 
+        // Dates at or before posCommonApi.CDateNothing() (DateTime.MinValue too) stand for no date.
+        private static bool isDateSet(DateTime initDate)
+        {
+            return initDate > posCommonApi.CDateNothing();
+        }
+
         private static T readBody<T>(string initBody)
         {
             return JsonConvert.DeserializeObject<T>(initBody);

@@ -12,7 +12,7 @@ namespace storeApi
         private void addGiftCardRoutes()
         {
             addRoute("GET", "getListGiftCardSellInClientSideWs", 2, (a, b) => data.listGiftCardSell.Where(x => x.vActive && isOfStore(x.vStoreID, decodeArg(a[0]))
-                && (x.vExpireDate == DateTime.MinValue || x.vExpireDate >= getStoreNow(decodeArg(a[1])))).OrderBy(x => x.vPosition).ToList());
+                && (!isDateSet(x.vExpireDate) || x.vExpireDate >= getStoreNow(decodeArg(a[1])))).OrderBy(x => x.vPosition).ToList());
             addRoute("GET", "getListEGiftCardWs", 3, (a, b) => data.listGiftCard.Where(x => isOfCustomer(getGiftCardOwner(x), decodeArg(a[0])) && isOfStore(x.vStoreID, decodeArg(a[1]))).ToList());
             addRoute("POST", "setIsAllowGiftCardTransferWs", 3, (a, b) =>
             {

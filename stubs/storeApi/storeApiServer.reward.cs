@@ -132,7 +132,7 @@ namespace storeApi
             {
                 return "The QR code was used already.";
             }
-            if (tempScan.vExpireDate != DateTime.MinValue && tempScan.vExpireDate < DateTime.Now)
+            if (isDateSet(tempScan.vExpireDate) && tempScan.vExpireDate < DateTime.Now)
             {
                 return "The QR code expired on " + tempScan.vExpireDate.ToShortDateString() + ".";
             }

@@ -113,7 +113,7 @@ namespace storeApi
 
         private bool isExpired(itemDeduct initItemDeduct, string initTimeZone)
         {
-            return initItemDeduct.vExpireTime != DateTime.MinValue && initItemDeduct.vExpireTime < getStoreNow(initTimeZone);
+            return isDateSet(initItemDeduct.vExpireTime) && initItemDeduct.vExpireTime < getStoreNow(initTimeZone);
         }
 
         // A coupon by its ID, or by its code (any case, as the database compares it) and type; an
