@@ -4,8 +4,8 @@ Imports System.Text
 Partial Public Class dbService
 
     ''' <summary>
-    ''' setConnectionString leaves this string untouched; the terminal table methods connect with
-    ''' it.
+    ''' The terminal table methods connect with it; setConnectionString points it at the terminalPos
+    ''' database.
     ''' </summary>
     Dim terminalConString As String = ""
     Dim keyConString As String = ""
@@ -14,7 +14,8 @@ Partial Public Class dbService
     Dim sqlPassword As String = ""
     Dim sqlServerName As String = ""
     ''' <summary>
-    ''' Fills [homePath] in the SQLite template; it starts empty.
+    ''' Fills [homePath] in the SQLite template: the folder given as the server address, ending in
+    ''' a path separator. It starts empty.
     ''' </summary>
     Dim heroHomeDir As String = ""
 
@@ -101,8 +102,8 @@ Partial Public Class dbService
         masterConString = getConnectionStringFormat(DBProvideName)
 
         ' Server, password and user are substituted before the database name. A value that itself
-        ' contains a later token, such as "[dataBaseName]", would be replaced as well. heroHomeDir
-        ' starts empty, so a SQLite path comes out as "restaurantPos.db" with no directory.
+        ' contains a later token, such as "[dataBaseName]", would be replaced as well. With an empty
+        ' heroHomeDir a SQLite path comes out as "restaurantPos.db" with no directory.
         rstConString = rstConString.Replace("[sqlServerName]", sqlServerName).Replace("[sqlServerPassword]", sqlPassword).Replace("[sqlServerUserName]", sqlUserName).Replace("[homePath]", heroHomeDir).Replace("[dataBaseName]", localRestaurantPosDBName)
         trnConString = trnConString.Replace("[sqlServerName]", sqlServerName).Replace("[sqlServerPassword]", sqlPassword).Replace("[sqlServerUserName]", sqlUserName).Replace("[homePath]", heroHomeDir).Replace("[dataBaseName]", localTransactionPosDBName)
         cusConString = cusConString.Replace("[sqlServerName]", sqlServerName).Replace("[sqlServerPassword]", sqlPassword).Replace("[sqlServerUserName]", sqlUserName).Replace("[homePath]", heroHomeDir).Replace("[dataBaseName]", localCustomerPosDBName)
@@ -113,12 +114,14 @@ Partial Public Class dbService
         invConString = invConString.Replace("[sqlServerName]", sqlServerName).Replace("[sqlServerPassword]", sqlPassword).Replace("[sqlServerUserName]", sqlUserName).Replace("[homePath]", heroHomeDir).Replace("[dataBaseName]", localInventoryPosDBName)
         webOrderConString = webOrderConString.Replace("[sqlServerName]", sqlServerName).Replace("[sqlServerPassword]", sqlPassword).Replace("[sqlServerUserName]", sqlUserName).Replace("[homePath]", heroHomeDir).Replace("[dataBaseName]", localWebOrderPosDBName)
         masterConString = masterConString.Replace("[sqlServerName]", sqlServerName).Replace("[sqlServerPassword]", sqlPassword).Replace("[sqlServerUserName]", sqlUserName).Replace("[homePath]", heroHomeDir).Replace("[dataBaseName]", localMasterDBName)
+        terminalConString = getConnectionStringFormat(DBProvideName).Replace("[sqlServerName]", sqlServerName).Replace("[sqlServerPassword]", sqlPassword).Replace("[sqlServerUserName]", sqlUserName).Replace("[homePath]", heroHomeDir).Replace("[dataBaseName]", "terminalPos")
 
 
     End Sub
 
     ''' <summary>
-    ''' Only System.Data.SqlClient yields a factory; every other provider name returns Nothing.
+    ''' System.Data.SqlClient and System.Data.SQLite (Mono.Data.Sqlite) yield a factory; every other
+    ''' provider name returns Nothing.
     ''' Errors are swallowed and also return Nothing.
     ''' </summary>
     Function DbProviderFactoriesGetFactory(ByVal initProviderName As String) As System.Data.Common.DbProviderFactory
@@ -128,6 +131,9 @@ Partial Public Class dbService
                 DbProviderFactoriesGetFactory = System.Data.SqlClient.SqlClientFactory.Instance
             ElseIf initProviderName.Contains("MySql.Data.MySqlClient") Then
             ElseIf initProviderName.Contains("System.Data.SQLite") Then
+                DbProviderFactoriesGetFactory = Mono.Data.Sqlite.SqliteFactory.Instance
+                ' A SQLite store keeps its database files in the folder given as the server address.
+                heroHomeDir = sqlServerName
             ElseIf initProviderName.Contains("System.Data.Odbc") Then
             ElseIf initProviderName.Contains("System.Data.OleDb") Then
             Else
@@ -239,6 +245,11 @@ Partial Public Class dbService
                 If initCmd.CommandText.Contains("isnull") Then
                     initCmd.CommandText = initCmd.CommandText.Replace("isnull", "ifnull")
                 End If
+            End If
+            If DBProvideName = "System.Data.SQLite" Then
+                ' SQLite names a table alone: the "[restaurantPos].[dbo]." prefix is dropped, so a
+                ' table of another database is not found there.
+                initCmd.CommandText = RegularExpressions.Regex.Replace(initCmd.CommandText, "\[?\w+\]?\.\[?dbo\]?\.", "")
             End If
         Catch ex As Exception
         End Try

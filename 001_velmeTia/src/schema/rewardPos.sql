@@ -1,0 +1,70 @@
+-- rewardPos: the tables and columns that dbService reads and writes.
+
+CREATE TABLE [reward] (
+    [ID] nvarchar,
+    [rewardID] nvarchar,
+    [password] nvarchar,
+    [currentPoint] float,
+    [previewPoint] float,
+    [issueTime] datetime,
+    [email] nvarchar,
+    [issueBy] nvarchar,
+    [remark] nvarchar,
+    [firstName] nvarchar,
+    [lastName] nvarchar,
+    [businessName] nvarchar,
+    [streetNumber] nvarchar,
+    [streetName] nvarchar,
+    [apartmentNo] nvarchar,
+    [address] nvarchar,
+    [city] nvarchar,
+    [state] nvarchar,
+    [zip] nvarchar,
+    [phoneNo] nvarchar,
+    [phoneNoExtension] nvarchar,
+    [storeID] nvarchar,
+    [xmlSetting] nvarchar,
+    [strDiscount] nvarchar,
+    [lastUpdateTime] datetime,
+    [expireTime] datetime,
+    [unActive] bit,
+    [level] int,
+    [birthday] datetime,
+    [enableVipDisc] bit,
+    [enableLiqourDisc] bit,
+    [enableAppeDisc] bit,
+    [sychroTime] datetime
+);
+
+CREATE TABLE [rewardTran] (
+    [ID] nvarchar,
+    [rewardID] nvarchar,
+    [orderID] nvarchar,
+    [remark] nvarchar,
+    [tranAction] nvarchar,
+    [operatorByName] nvarchar,
+    [storeID] nvarchar,
+    [point] float,
+    [terminal] int,
+    [invoiceTime] datetime,
+    [operatorByID] nvarchar,
+    [lastUpdateTime] datetime
+);
+
+CREATE TABLE [rewardTranScanByCustomer] (
+    [ID] nvarchar,
+    [rewardID] nvarchar,
+    [orderID] nvarchar,
+    [remark] nvarchar,
+    [tranAction] nvarchar,
+    [operatorByName] nvarchar,
+    [storeID] nvarchar,
+    [point] float,
+    [terminal] int,
+    [invoiceTime] datetime,
+    [operatorByID] nvarchar,
+    [lastUpdateTime] datetime,
+    [sychroTime] datetime,
+    [intStatus] int,
+    [expireDate] datetime
+);
