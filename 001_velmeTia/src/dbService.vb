@@ -247,9 +247,10 @@ Partial Public Class dbService
                 End If
             End If
             If DBProvideName = "System.Data.SQLite" Then
-                ' SQLite names a table alone: the "[restaurantPos].[dbo]." prefix is dropped, so a
-                ' table of another database is not found there.
-                initCmd.CommandText = RegularExpressions.Regex.Replace(initCmd.CommandText, "\[?\w+\]?\.\[?dbo\]?\.", "")
+                ' SQLite names a table alone and takes no table hints: the "[restaurantPos].[dbo]."
+                ' prefix and "WITH (NOLOCK)" are dropped, so a table of another database is not
+                ' found there.
+                initCmd.CommandText = RegularExpressions.Regex.Replace(initCmd.CommandText, "\[?\w+\]?\.\[?dbo\]?\.|with\s*\(\s*nolock\s*\)", "", RegularExpressions.RegexOptions.IgnoreCase)
             End If
         Catch ex As Exception
         End Try
