@@ -67,7 +67,7 @@ CREATE TABLE [ItemStatus] (
     [ItemID] nvarchar,
     [ItemName1] nvarchar,
     [ItemName2] nvarchar,
-    [instock] int,
+    [instock] float,
     [type] int,
     [operatorID] nvarchar,
     [operatorName] nvarchar,

@@ -2,8 +2,8 @@
 
 CREATE TABLE [terminal] (
     [ID] int,
-    [callerID1Port] nvarchar,
-    [callerID2Port] nvarchar,
+    [callerID1Port] int,
+    [callerID2Port] int,
     [callerID1CMD] nvarchar,
     [callerID2CMD] nvarchar,
     [enableMapPoint] bit,
@@ -19,7 +19,7 @@ CREATE TABLE [terminal] (
     [packingPrinterLang] int,
     [receiptShrinkX] int,
     [packingSrhinkX] int,
-    [whoCallerIDPort] nvarchar,
+    [whoCallerIDPort] int,
     [defaultMaskLang] int,
     [letter1] nvarchar,
     [letter2] nvarchar,

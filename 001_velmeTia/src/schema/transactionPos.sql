@@ -63,7 +63,7 @@ CREATE TABLE [order] (
     [remark] nvarchar,
     [deliveryFee] float,
     [splitAmount] float,
-    [splitStatus] int,
+    [splitStatus] float,
     [gratuity] float,
     [splitOrderID] nvarchar,
     [isAutoSent] bit,
@@ -149,7 +149,7 @@ CREATE TABLE [orderDish] (
     [quantity] float,
     [itemID] nvarchar,
     [tables] nvarchar,
-    [size] nvarchar,
+    [size] int,
     [changeStatus] nvarchar,
     [status] nvarchar,
     [price] float,
@@ -193,7 +193,7 @@ CREATE TABLE [orderSubDish] (
     [deletedStatus] int,
     [taxID] nvarchar,
     [itemType] int,
-    [size] nvarchar
+    [size] int
 );
 
 CREATE TABLE [callerIDLog] (
@@ -371,7 +371,7 @@ CREATE TABLE [creditCardTran] (
     [resultResponse] nvarchar,
     [remark] nvarchar,
     [giftCardTranID] nvarchar,
-    [discount] nvarchar,
+    [discount] float,
     [lastUpdateTime] datetime,
     [storeID] nvarchar,
     [authorizationMode] nvarchar,
@@ -410,8 +410,8 @@ CREATE TABLE [appointment] (
     [employeeID] nvarchar,
     [notes] nvarchar,
     [subject] nvarchar,
-    [type] int,
-    [status] int,
+    [type] nvarchar,
+    [status] nvarchar,
     [customerID] nvarchar,
     [xmlNote] nvarchar,
     [phoneNo] nvarchar,
