@@ -168,8 +168,9 @@ Partial Public Class dbService
 
     ''' <summary>
     ''' Adapts a command written with "?" placeholders and SQL Server syntax to the selected
-    ''' provider. SqlClient gets named parameters. MySQL gets booleans as 0/1. Year-1 dates are
-    ''' adjusted. MySQL and SQLite also get TOP turned into LIMIT and isnull turned into ifnull.
+    ''' provider. SqlClient gets named parameters. MySQL and SQLite get booleans as 0/1. Year-1
+    ''' dates are adjusted. MySQL and SQLite also get TOP turned into LIMIT and isnull turned into
+    ''' ifnull; SQLite also loses the [database].[dbo]. prefix and WITH (NOLOCK).
     ''' </summary>
     Sub qualifyParameterDBCommand(ByRef initCmd As DbCommand)
         Dim nothingDateTime As Object
@@ -192,14 +193,14 @@ Partial Public Class dbService
                         ' =@a ,[b] = @b". Once no "?" is left, any further parameters are skipped.
                         initCmd.CommandText = initCmd.CommandText.Remove(listIndex, 1).Insert(listIndex, initCmd.Parameters(i).ParameterName)
                     End If
-                ElseIf DBProvideName = "MySql.Data.MySqlClient" Then
+                ElseIf DBProvideName = "MySql.Data.MySqlClient" Or DBProvideName = "System.Data.SQLite" Then
                     ''to force convert datatype
                     If initCmd.Parameters(i).DbType = DbType.Boolean Then
-                        ' MySQL receives booleans as Int16 1 or 0.
+                        ' MySQL and SQLite receive booleans as Int16 1 or 0.
                         initCmd.Parameters(i).DbType = DbType.Int16
-                        ' For this provider, Boolean parameter values must be set. A Nothing value
-                        ' throws here, and the catch then ends all further rewriting.
-                        If initCmd.Parameters(i).Value.Equals(True) Then
+                        ' CBool reads a Boolean or its text ("True"); a DBNull value throws here,
+                        ' and the catch then ends all further rewriting.
+                        If CBool(initCmd.Parameters(i).Value) Then
                             initCmd.Parameters(i).Value = 1
                         Else
                             initCmd.Parameters(i).Value = 0
@@ -248,9 +249,9 @@ Partial Public Class dbService
             End If
             If DBProvideName = "System.Data.SQLite" Then
                 ' SQLite names a table alone and takes no table hints: the "[restaurantPos].[dbo]."
-                ' prefix and "WITH (NOLOCK)" are dropped, so a table of another database is not
-                ' found there.
-                initCmd.CommandText = RegularExpressions.Regex.Replace(initCmd.CommandText, "\[?\w+\]?\.\[?dbo\]?\.|with\s*\(\s*nolock\s*\)", "", RegularExpressions.RegexOptions.IgnoreCase)
+                ' or "[dbo]." prefix and "WITH (NOLOCK)" are dropped, so a table of another
+                ' database is not found there.
+                initCmd.CommandText = RegularExpressions.Regex.Replace(initCmd.CommandText, "(\[?\w+\]?\.)?\[?\bdbo\]?\.|with\s*\(\s*nolock\s*\)", "", RegularExpressions.RegexOptions.IgnoreCase)
             End If
         Catch ex As Exception
         End Try

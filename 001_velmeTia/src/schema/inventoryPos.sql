@@ -214,9 +214,14 @@ CREATE TABLE [vendor] (
     [autoPrintReoderbyDay6] nvarchar
 );
 
+CREATE TABLE [orderSubDish] (
+    [orderDishID] nvarchar,
+    [orderSubDishID] nvarchar
+);
+
 CREATE TABLE [orderDish] (
-    [orderID] nvarchar,
-    [orderDishID] nvarchar
+    [orderDishID] nvarchar,
+    [orderID] nvarchar
 );
 
 CREATE TABLE [orderCustomerInfo] (
@@ -225,11 +230,6 @@ CREATE TABLE [orderCustomerInfo] (
 
 CREATE TABLE [order] (
     [orderID] nvarchar
-);
-
-CREATE TABLE [orderSubDish] (
-    [orderSubDishID] nvarchar,
-    [orderDishID] nvarchar
 );
 
 CREATE TABLE [ingredCategory] (

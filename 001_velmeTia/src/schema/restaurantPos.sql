@@ -136,7 +136,8 @@ CREATE TABLE [menuFoodType] (
     [setRequestForFoodType] nvarchar,
     [mainGroup] nvarchar,
     [popUpAlphaSelect] bit,
-    [isAppetizer] bit
+    [isAppetizer] bit,
+    [code] nvarchar
 );
 
 CREATE TABLE [menuDish] (

@@ -24,13 +24,9 @@ CREATE TABLE [clientMessage] (
     [storeID] nvarchar
 );
 
-CREATE TABLE [order] (
-    [checkInTime] datetime
-);
-
 CREATE TABLE [orderSubDish] (
-    [orderSubDishID] nvarchar,
-    [orderDishID] nvarchar
+    [orderDishID] nvarchar,
+    [orderSubDishID] nvarchar
 );
 
 CREATE TABLE [orderDish] (
@@ -38,7 +34,13 @@ CREATE TABLE [orderDish] (
     [orderID] nvarchar
 );
 
+CREATE TABLE [order] (
+    [orderID] nvarchar,
+    [checkInTime] datetime
+);
+
 CREATE TABLE [orderCustomerInfo] (
+    [orderID] nvarchar,
     [comment] nvarchar
 );
 
