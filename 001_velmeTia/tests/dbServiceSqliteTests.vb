@@ -51,4 +51,67 @@ Public Class dbServiceSqliteTests
         Assert.True(db.deleteMenuDish("D1"))
         Assert.Empty(db.getMenuDishByFoodType("FT1"))
     End Sub
+
+    <Fact>
+    Public Sub ordersSaveChangePayVoidAndRead()
+        Dim checkIn As Date = Date.Today.AddHours(12)
+        Dim dish As New orderDish With {.vOrderDishID = "OD1", .vOrderID = "O1", .vItemID = "D1", .vQuantity = 1, .vPrice = 9.5}
+        dish.vSubDish.Add(New orderSubDish With {.vOrderSubDishID = "OS1", .vOrderDishID = "OD1", .vItemID = "S1", .vQuantity = 1, .vPrice = 1})
+        Dim anOrder As New order With {.vOrderID = "O1", .vInvoiceNo = 7, .vCheckInTime = checkIn, .vOrderStatus = defineVariable.statusSendToKitchen, .vTotal = 10.5}
+        anOrder.vDish.Add(dish)
+        Assert.True(db.saveOrderDB(anOrder))
+
+        dish.vQuantity = 2
+        anOrder.vTip = 2
+        anOrder.vPaidAmount = 23
+        anOrder.vPaymentType = "Cash"
+        anOrder.vOrderStatus = defineVariable.statusPaid
+        Assert.True(db.saveOrderDB(anOrder))
+
+        Dim fromTables As order = db.getOrderDB("O1", initDoNotUseSerialObject:=True)
+        Assert.Equal(defineVariable.statusPaid, fromTables.vOrderStatus)
+        Assert.Equal(2.0, fromTables.vTip)
+        Assert.Equal(2.0, Assert.Single(fromTables.vDish).vQuantity)
+        Assert.Equal("OS1", Assert.Single(fromTables.vDish(0).vSubDish).vOrderSubDishID)
+        Assert.Equal("O1", db.getOrderID(7, checkIn.AddHours(-1), checkIn.AddHours(1)))
+
+        anOrder.vOrderStatus = defineVariable.statusVoid
+        Assert.True(db.saveOrderDB(anOrder))
+        Assert.Equal(defineVariable.statusVoid, db.getOrderDB("O1").vOrderStatus)
+        Assert.Equal("O1", Assert.Single(db.getAllOrderAndCustomerInfo("", checkIn.AddHours(-1), checkIn.AddHours(1))).vOrderID)
+    End Sub
+
+    <Fact>
+    Public Sub customersNotesRemarksDeliveryTripsAndCallerIDLog()
+        Assert.True(db.saveCustomer(New customerInfo With {.vCustomerID = "5551234", .vFirstName = "Ann", .vPhoneNo = "5551234"}))
+        Assert.Equal("Ann", db.getCustomerInfofromDB("5551234").vFirstName)
+        Assert.True(db.addNewCustomerNote(New customerNote With {.vID = "N1", .vCustomerID = "5551234", .vNote = "No onions", .vCreatedDate = Date.Now}))
+        Assert.Equal("No onions", Assert.Single(db.getListCustomerNote("5551234", initStartTime:=Date.Today, initStopTime:=Date.Today.AddDays(1))).vNote)
+        Assert.True(db.addCustomerRemarkDb(New customerRemark With {.vID = "R1", .vCustomerID = "5551234", .vRA = "Gate code 12"}))
+        Assert.Equal("Gate code 12", db.getCustomerRemarkDB("R1").vRA)
+        Dim departTime As Date = Date.Today.AddHours(18)
+        Assert.True(db.addNewDeliveryTrip(New deliveryTrip With {.vID = "T1", .vAssignDriverID = "E1", .vDeliveryDepartTime = departTime, .vOrderCount = 2}))
+        Assert.Equal(2, Assert.Single(db.getListDeliveryTrip(departTime.AddHours(-1), departTime.AddHours(1))).vOrderCount)
+        Assert.True(db.addCallerIDLogDB(New callerIDLog With {.vPhoneLineNo = "1", .vPhoneNo = "5551234", .vPhoneStatus = "Ring", .vPhoneTime = Date.Now}))
+        Assert.True(db.isExistCallerIDLogDB("Ring"))
+    End Sub
+
+    <Fact>
+    Public Sub employeesRightsTimeCardsAndLog()
+        Assert.True(db.saveUserInfo(New userInfo With {.vID = "E1", .vLoginID = "ann", .vPassword = "1234", .vFirstName = "Ann", .vDoCashier = True}))
+        Dim user As userInfo = db.getSingleUser("E1")
+        Assert.True(user.vDoCashier)
+        Assert.False(user.vDoVoidOrder)
+        Dim signIn As Date = Date.Today.AddHours(9)
+        Assert.True(db.saveTimeCard(New timeCard With {.vID = "TC1", .vEmployeeID = "E1", .vSignInTime = signIn, .vLastActionStatus = defineVariable.statusSignIn}))
+        Assert.True(db.isNeedSignOut("E1", signIn.AddHours(-1), signIn.AddHours(1)))
+        Dim card As timeCard = db.getSingleTimeSession("TC1")
+        card.vSignOutTime = signIn.AddHours(8)
+        card.vLastActionStatus = "SignOut"
+        Assert.True(db.saveTimeCard(card))
+        Assert.False(db.isNeedSignOut("E1", signIn.AddHours(-1), signIn.AddHours(1)))
+        Assert.Equal(signIn.AddHours(8), Assert.Single(db.getAllEmployeeTimeSession(signIn.AddHours(-1), signIn.AddHours(1), "E1")).vSignOutTime)
+        Assert.True(db.addEmployeeLogDB(New posLog With {.vID = "L1", .vEmployeeID = "E1", .vAction = "SignIn", .vActionTime = signIn}))
+        Assert.Equal("SignIn", db.getEmployeeLog("L1").vAction)
+    End Sub
 End Class
