@@ -114,4 +114,22 @@ Public Class dbServiceSqliteTests
         Assert.True(db.addEmployeeLogDB(New posLog With {.vID = "L1", .vEmployeeID = "E1", .vAction = "SignIn", .vActionTime = signIn}))
         Assert.Equal("SignIn", db.getEmployeeLog("L1").vAction)
     End Sub
+
+    <Fact>
+    Public Sub giftCardsAndRewardsOnTheLocalDatabase()
+        Dim now As Date = Date.Now
+        Assert.True(db.addNewGiftCardAndTransaction(New giftCard With {.vID = "G1", .vPurchaseAmount = 50, .vBalance = 50, .vIssueTime = now},
+                                                    New giftCardTran With {.vID = "GT1", .vGiftCardID = "G1", .vPurchaseAmount = 50, .vTranAction = "Add", .vInvoiceTime = now}))
+        Assert.True(db.updateGiftCardAndAddTransaction(New giftCardTran With {.vID = "GT2", .vGiftCardID = "G1", .vPurchaseAmount = 20, .vTranAction = "Redim", .vInvoiceTime = now}))
+        Assert.True(db.updateGiftCardAndAddTransaction(New giftCardTran With {.vID = "GT3", .vGiftCardID = "G1", .vPurchaseAmount = 30, .vTranAction = "Sale", .vInvoiceTime = now}))
+        Assert.Equal(40.0, db.getGiftcard("G1").vBalance)
+        Assert.Equal(3, db.getGiftcardTranHistory("G1").Count)
+        Assert.Equal(3, db.getGiftcardTranSummary(now.AddMinutes(-1), now.AddMinutes(1)).Count)
+        Assert.Equal(30.0, db.getSumGiftCardTransactionRedeemOrMinusValueSummary(now.AddMinutes(-1), now.AddMinutes(1)).vPurchaseAmount)
+
+        Assert.True(db.addNewRewardAndTransaction(New reward With {.vID = "RW1", .vRewardID = "5551234", .vCurrentPoint = 10},
+                                                  New rewardTran With {.vID = "RT1", .vRewardID = "5551234", .vPoint = 10, .vTranAction = "Redim"}))
+        Assert.True(db.updateRewardAndRewardTran(New rewardTran With {.vID = "RT2", .vRewardID = "5551234", .vPoint = 4, .vTranAction = "Sale"}))
+        Assert.Equal(6.0, db.getReward("5551234").vCurrentPoint)
+    End Sub
 End Class
