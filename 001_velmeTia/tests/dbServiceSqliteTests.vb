@@ -132,4 +132,22 @@ Public Class dbServiceSqliteTests
         Assert.True(db.updateRewardAndRewardTran(New rewardTran With {.vID = "RT2", .vRewardID = "5551234", .vPoint = 4, .vTranAction = "Sale"}))
         Assert.Equal(6.0, db.getReward("5551234").vCurrentPoint)
     End Sub
+
+    <Fact>
+    Public Sub inventoryIngredientsItemsDeductionsVendorsAndPurchaseOrders()
+        Assert.True(db.saveInvIngredient(New invIngredient With {.vID = "ING1", .vName = {"Rice", "Mi"}}))
+        Assert.True(db.restockingIngredientItemQtyDB("ING1", 10, 10, 0, Date.Now))
+        Assert.True(db.updateIngredientInventoryDB("ING1", 3))
+        Assert.Equal(7.0, db.getInvIngredient("ING1").vInStock)
+        Assert.True(db.addNewInventoryItem(New inventoryItem With {.vItemID = "D1", .vInStock = 5}))
+        Assert.Equal(5.0, db.getInventoryItem("D1").vInStock)
+        Assert.True(db.addNewItemDeduct(New itemDeduct With {.vID = "DED1", .vItemID = "C1", .vType = 1, .vAmount = 2}))
+        Assert.Equal(2.0, db.getItemDeduct("C1", 1).vAmount)
+        Assert.True(db.addNewVendor(New vendor With {.vID = "V1", .vCompanyName = "Fresh Co"}))
+        Assert.Equal("Fresh Co", db.getVendor("V1").vCompanyName)
+        Assert.True(db.savePO(New PO With {.vID = "PO1", .vVendorCompanyName = "Fresh Co"}))
+        Assert.True(db.savePOItem(New poItem With {.vID = "POI1", .vPOID = "PO1", .vQty = 4}))
+        Assert.Equal("PO1", db.getPO("PO1").vID)
+        Assert.Equal(4.0, Assert.Single(db.getALLPOItemByPOID("PO1")).vQty)
+    End Sub
 End Class
