@@ -21,10 +21,12 @@ End Class
 Public Class dbServiceSqliteTests
     Implements IClassFixture(Of dbServiceSqliteStore)
 
+    Private ReadOnly store As dbServiceSqliteStore
     Private ReadOnly db As dbService
 
-    Public Sub New(store As dbServiceSqliteStore)
-        db = store.db
+    Public Sub New(initStore As dbServiceSqliteStore)
+        store = initStore
+        db = initStore.db
     End Sub
 
     <Fact>
@@ -149,5 +151,39 @@ Public Class dbServiceSqliteTests
         Assert.True(db.savePOItem(New poItem With {.vID = "POI1", .vPOID = "PO1", .vQty = 4}))
         Assert.Equal("PO1", db.getPO("PO1").vID)
         Assert.Equal(4.0, Assert.Single(db.getALLPOItemByPOID("PO1")).vQty)
+    End Sub
+
+    <Fact>
+    Public Sub reservationsAppointmentsAndTables()
+        Dim arrive As Date = Date.Today.AddHours(19)
+        Assert.True(db.saveReservation(New reservation With {.vID = "RS1", .vFirstName = "Bo", .vArriveTime = arrive, .vStatus = "Booked"}))
+        Assert.Equal("Bo", db.getSingleReservation("RS1").vFirstName)
+        Assert.Equal("RS1", Assert.Single(db.getAllReservation(arrive.AddHours(-1), arrive.AddHours(1))).vID)
+
+        ' dbService reads appointments but has no call that writes them; the row is put in as the web side would.
+        Using connection = db.DbProviderFactoriesGetFactory("System.Data.SQLite").CreateConnection()
+            connection.ConnectionString = "Data Source=" & store.folder & "transactionPos.db;Version=3;UseUTF16Encoding=True;"
+            connection.Open()
+            Dim command = connection.CreateCommand()
+            command.CommandText = "INSERT INTO appointment (ID, startTime, endTime, firstName) VALUES (?, ?, ?, ?)"
+            For Each value In New Object() {"AP1", arrive, arrive.AddHours(1), "Cy"}
+                Dim parameter = command.CreateParameter()
+                parameter.Value = value
+                command.Parameters.Add(parameter)
+            Next
+            command.ExecuteNonQuery()
+        End Using
+        Assert.Equal("Cy", db.getAppointment("AP1").vFirstName)
+        Assert.Equal("AP1", Assert.Single(db.getListAppointment(arrive.AddHours(-1), arrive.AddHours(1))).vID)
+
+        Assert.True(db.saveTableSection(New tableSection With {.vSectionID = "SEC1", .vName1 = "Patio", .vOrderType = "DineIn"}))
+        Assert.Equal("Patio", Assert.Single(db.getAllTableSection("DineIn")).vName1)
+        Assert.True(db.addNewTableDB(New table With {.vID = "TB1", .vName = "12", .vSection = "SEC1"}))
+        Assert.Equal("12", db.getSingleTable("TB1").vName)
+        Assert.Equal("TB1", Assert.Single(db.getTableSetting("SEC1")).vID)
+        Assert.True(db.saveTableGroup(New tableGroup With {.vID = "7", .vName1 = "Bar"}))
+        Assert.Equal("Bar", db.getSingleTableGroup("7").vName1)
+        Assert.True(db.addTableStatus("TB1", "SEC1", "O9"))
+        Assert.Equal("O9", Assert.Single(db.getListTableStatus(Date.Now.AddMinutes(-1), Date.Now.AddMinutes(1), "")).vOrderID)
     End Sub
 End Class
