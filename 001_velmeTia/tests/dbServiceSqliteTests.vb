@@ -186,4 +186,27 @@ Public Class dbServiceSqliteTests
         Assert.True(db.addTableStatus("TB1", "SEC1", "O9"))
         Assert.Equal("O9", Assert.Single(db.getListTableStatus(Date.Now.AddMinutes(-1), Date.Now.AddMinutes(1), "")).vOrderID)
     End Sub
+
+    <Fact>
+    Public Sub reportsBatchesCloseOutCashDrawerAndPayOuts()
+        Dim day As Date = Date.Today.AddDays(-2)
+        Assert.True(db.saveOrderDB(New order With {.vOrderID = "O2", .vCheckInTime = day.AddHours(12), .vOrderStatus = defineVariable.statusPaid, .vTotal = 20, .vTip = 3}))
+        Dim sales As returnData = db.getTotalOrderSaleReport(day, day.AddDays(1))
+        Assert.Equal(1, sales.vCount)
+        Assert.Equal(20D, sales.vTotal)
+
+        Assert.True(db.saveCreditCardTran(New creditCardTran With {.vID = "CC1", .vAmountTotal = 20, .vAmountTip = 3, .vTransactionType = defineVariable.tranTypeCreditSale, .vTransactionTime = day.AddHours(12)}))
+        Assert.Equal(3.0, db.getAllOpenBatchCreditCardSummarySale().vTip)
+        Assert.True(db.closeBatchAllOpenBatchCreditCardTran())
+        Assert.Equal(0.0, db.getAllOpenBatchCreditCardSummarySale().vTip)
+        Assert.True(db.addNewCreditBatch(New creditBatch With {.vID = "B1", .vBatchTime = day.AddHours(23), .vTotalBatchAmount = 23}))
+        Assert.Equal(23.0, Assert.Single(db.getListCreditBatch(day, day.AddDays(1))).vTotalBatchAmount)
+
+        Assert.True(db.saveClosedOut(New closedOut With {.vID = "CO1", .vIsCashIn = True, .vTerminalNo = 1, .vCashInAmount = 100, .vStartTime = day}))
+        Assert.Equal(1, db.isCashInDB(1))
+        Assert.Equal(100.0, db.getLastCashIn(1).vCashInAmount)
+
+        Assert.True(db.savePayOut(New payOut With {.vID = "P1", .vPayAmount = 12, .vPayOutTime = day.AddHours(13), .vPaymentType = "Cash"}))
+        Assert.Equal(12.0, Assert.Single(db.payOutSummary(day, day.AddDays(1))).vPayAmount)
+    End Sub
 End Class

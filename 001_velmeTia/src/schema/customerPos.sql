@@ -31,7 +31,7 @@ CREATE TABLE [customerInfo] (
     [points] float,
     [numOfComing] float,
     [AptNo] nvarchar,
-    [isBlockList] bit
+    [isBlockList] bit DEFAULT 0
 );
 
 CREATE TABLE [streetName] (
@@ -46,7 +46,7 @@ CREATE TABLE [itemDeduct] (
     [amountRate] float,
     [expireTime] datetime,
     [invoiceTime] datetime,
-    [isPercentage] bit,
+    [isPercentage] bit DEFAULT 0,
     [issueTime] datetime,
     [itemDescription] nvarchar,
     [numOfUse] int,

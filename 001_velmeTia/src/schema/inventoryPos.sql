@@ -40,7 +40,7 @@ CREATE TABLE [invIngredient] (
     [roundToCaseInt] int,
     [parentIngredientItemID] nvarchar,
     [predictedSalesQty] float,
-    [isUsePredicted] bit,
+    [isUsePredicted] bit DEFAULT 0,
     [sychroTime] datetime,
     [inStock] float,
     [currentQtyUse] float,
@@ -168,7 +168,7 @@ CREATE TABLE [POItem] (
     [vendorInvoiceNo] nvarchar,
     [purchaseDate] nvarchar,
     [expireDate] datetime,
-    [noExpireDate] bit,
+    [noExpireDate] bit DEFAULT 0,
     [lastOnHandQty] float,
     [orderDate] datetime
 );
@@ -196,7 +196,7 @@ CREATE TABLE [vendor] (
     [creditPhone] nvarchar,
     [webSite] nvarchar,
     [BktPo] nvarchar,
-    [active] bit,
+    [active] bit DEFAULT 0,
     [timeCreated] datetime,
     [creditLimit] float,
     [onOrder] float,

@@ -27,12 +27,12 @@ CREATE TABLE [reward] (
     [strDiscount] nvarchar,
     [lastUpdateTime] datetime,
     [expireTime] datetime,
-    [unActive] bit,
+    [unActive] bit DEFAULT 0,
     [level] int,
     [birthday] datetime,
-    [enableVipDisc] bit,
-    [enableLiqourDisc] bit,
-    [enableAppeDisc] bit,
+    [enableVipDisc] bit DEFAULT 0,
+    [enableLiqourDisc] bit DEFAULT 0,
+    [enableAppeDisc] bit DEFAULT 0,
     [sychroTime] datetime
 );
 
