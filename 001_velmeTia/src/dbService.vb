@@ -195,8 +195,9 @@ Partial Public Class dbService
                     End If
                 ElseIf DBProvideName = "MySql.Data.MySqlClient" Or DBProvideName = "System.Data.SQLite" Then
                     ''to force convert datatype
-                    If initCmd.Parameters(i).DbType = DbType.Boolean Then
-                        ' MySQL and SQLite receive booleans as Int16 1 or 0.
+                    If initCmd.Parameters(i).DbType = DbType.Boolean OrElse TypeOf initCmd.Parameters(i).Value Is Boolean Then
+                        ' MySQL and SQLite receive booleans as Int16 1 or 0, also a Boolean value
+                        ' given as String, which SQL Server compares with a bit column as 1 or 0.
                         initCmd.Parameters(i).DbType = DbType.Int16
                         ' CBool reads a Boolean or its text ("True"); a DBNull value throws here,
                         ' and the catch then ends all further rewriting.

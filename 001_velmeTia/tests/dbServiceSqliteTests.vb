@@ -29,6 +29,24 @@ Public Class dbServiceSqliteTests
         db = initStore.db
     End Sub
 
+    ''' <summary>
+    ''' Puts in a row that dbService reads but has no call to write (another program writes it).
+    ''' </summary>
+    Private Sub insertRow(database As String, sql As String, ParamArray values() As Object)
+        Using connection = db.DbProviderFactoriesGetFactory("System.Data.SQLite").CreateConnection()
+            connection.ConnectionString = "Data Source=" & store.folder & database & ".db;Version=3;UseUTF16Encoding=True;"
+            connection.Open()
+            Dim command = connection.CreateCommand()
+            command.CommandText = sql
+            For Each value In values
+                Dim parameter = command.CreateParameter()
+                parameter.Value = value
+                command.Parameters.Add(parameter)
+            Next
+            command.ExecuteNonQuery()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub menuFoodTypesDishesSubDishesCombosAndImages()
         Dim foodType As New menuFoodType With {.vFoodTypeID = "FT1", .vType = defineVariable.foodType.dish, .vFoodTypeName = New List(Of String) From {"Soup", "Tang"}}
@@ -160,19 +178,7 @@ Public Class dbServiceSqliteTests
         Assert.Equal("Bo", db.getSingleReservation("RS1").vFirstName)
         Assert.Equal("RS1", Assert.Single(db.getAllReservation(arrive.AddHours(-1), arrive.AddHours(1))).vID)
 
-        ' dbService reads appointments but has no call that writes them; the row is put in as the web side would.
-        Using connection = db.DbProviderFactoriesGetFactory("System.Data.SQLite").CreateConnection()
-            connection.ConnectionString = "Data Source=" & store.folder & "transactionPos.db;Version=3;UseUTF16Encoding=True;"
-            connection.Open()
-            Dim command = connection.CreateCommand()
-            command.CommandText = "INSERT INTO appointment (ID, startTime, endTime, firstName) VALUES (?, ?, ?, ?)"
-            For Each value In New Object() {"AP1", arrive, arrive.AddHours(1), "Cy"}
-                Dim parameter = command.CreateParameter()
-                parameter.Value = value
-                command.Parameters.Add(parameter)
-            Next
-            command.ExecuteNonQuery()
-        End Using
+        insertRow("transactionPos", "INSERT INTO appointment (ID, startTime, endTime, firstName) VALUES (?, ?, ?, ?)", "AP1", arrive, arrive.AddHours(1), "Cy")
         Assert.Equal("Cy", db.getAppointment("AP1").vFirstName)
         Assert.Equal("AP1", Assert.Single(db.getListAppointment(arrive.AddHours(-1), arrive.AddHours(1))).vID)
 
@@ -208,5 +214,32 @@ Public Class dbServiceSqliteTests
 
         Assert.True(db.savePayOut(New payOut With {.vID = "P1", .vPayAmount = 12, .vPayOutTime = day.AddHours(13), .vPaymentType = "Cash"}))
         Assert.Equal(12.0, Assert.Single(db.payOutSummary(day, day.AddDays(1))).vPayAmount)
+    End Sub
+
+    <Fact>
+    Public Sub storeAndTerminalSettingsPrintersLicencesSystemCallsKitchenDisplayAndLogs()
+        Dim storeSettings As New storeInfo
+        storeSettings.vPhone1 = "555-0100"
+        Assert.True(db.saveStoreDB(storeSettings))
+        Assert.Equal("555-0100", db.getStoreInfo().vPhone1)
+        Assert.True(db.saveStoreTerminalSetting(New terminalInfo With {.vID = 0, .vTerminalNo = 3, .vReceiptPrinterName = "Front"}))
+        Assert.Equal(3, db.getStoreTerminalSetting().vTerminalNo)
+        Assert.True(db.savePrinter(New printerInfo With {.vID = "PR1", .vDeviceName = "Kitchen"}))
+        Assert.Equal("Kitchen", Assert.Single(db.getPrinterSetting()).vDeviceName)
+        Assert.True(db.saveDeviceLicense(New deviceLicense With {.vID = "DL1", .vDeviceID = "PAD1", .vIsRegistered = True}))
+        Assert.Equal("DL1", db.getDeviceLicense("PAD1").vID)
+        insertRow("restaurantPos", "INSERT INTO multiStoreInfo (storeID, storeName, isUseStoreForInventory) VALUES (?, ?, ?)", "ST2", "Uptown", True)
+        Assert.Equal("Uptown", Assert.Single(db.getAllMultiStoreInfo()).vStoreName)
+
+        Dim now As Date = Date.Now
+        Assert.True(db.addNewSystemCall(New systemCall With {.vID = "SC1", .vTypeCall = 1, .vTransactionTime = now}))
+        Assert.True(db.updateSystemCallStatus("SC1", 2, now, "E1", "Ann"))
+        Assert.Equal(2, db.getSystemCall("SC1").vStatus)
+        Assert.True(db.addNewKitchenDisplayTran(New kitchenDisplayTran With {.vID = "K1", .vOrderID = "O1", .vPrinterName = "Kitchen", .vCheckInTime = now}))
+        Assert.Equal("O1", Assert.Single(db.getListKitchenDisplayTran(now.AddMinutes(-1), now.AddMinutes(1))).vOrderID)
+        Assert.True(db.addSystemLogDB(New posLog With {.vID = "SL1", .vAction = "Start", .vActionTime = now}))
+        Assert.Equal("Start", db.getSystemLog("SL1").vAction)
+        Assert.True(db.addOrderLogDB(New posLog With {.vID = "OL1", .vOrderID = "O1", .vAction = "Print", .vActionTime = now}))
+        Assert.Equal("Print", db.getLogForAOrder("OL1").vAction)
     End Sub
 End Class
