@@ -242,4 +242,20 @@ Public Class dbServiceSqliteTests
         Assert.True(db.addOrderLogDB(New posLog With {.vID = "OL1", .vOrderID = "O1", .vAction = "Print", .vActionTime = now}))
         Assert.Equal("Print", db.getLogForAOrder("OL1").vAction)
     End Sub
+
+    <Fact>
+    Public Sub webOrderInvoicesAndTheirCleanUp()
+        Dim invoiceNo As Double = db.getMaxWebOrderInvoiceNo()
+        Assert.Equal(70001.0, invoiceNo)
+        Assert.True(db.addWebOrderInvoice(New webOrderInvoice With {.vID = "W1", .vOrderID = "WO1", .vWebOrderInvoice = invoiceNo, .vCheckInTime = Date.Now}))
+        Assert.True(db.isExistWebOrderInvoice("W1"))
+        Assert.True(db.updateWebOrderInvoice(New webOrderInvoice With {.vID = "W1", .vOrderID = "WO1", .vWebOrderInvoice = invoiceNo, .vTotal = 18}))
+        Assert.Equal(70002.0, db.getMaxWebOrderInvoiceNo())
+        Assert.False(db.isDuplicateWebOrderInvoiceNo(invoiceNo))
+
+        insertRow("webOrderPos", "INSERT INTO [order] (orderID, checkInTime) VALUES (?, ?)", "WO1", Date.Now.AddDays(-10))
+        Assert.True(db.clearWebOrderTransactionDB(Date.Now.AddDays(-1)))
+        Assert.True(db.addNewClientMessage(New clientMessage With {.vID = "M1", .vOrderID = "WO1", .vCreatedTime = Date.Now}))
+        Assert.Equal("WO1", db.getClientMessage("M1").vOrderID)
+    End Sub
 End Class
