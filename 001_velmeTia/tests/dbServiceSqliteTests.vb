@@ -244,6 +244,30 @@ Public Class dbServiceSqliteTests
     End Sub
 
     <Fact>
+    Public Sub rulesAndErrorPathsTheJobsRestOn()
+        ' A Boolean setting given as text is stored as 1/0, so it reads back as set.
+        Assert.True(db.saveFoodType(New menuFoodType With {.vFoodTypeID = "FT9", .vType = defineVariable.foodType.request, .vFoodTypeName = New List(Of String) From {"Tea", "Cha"}, .vPopUpAlphaSelect = "True"}))
+        Assert.Equal("True", db.getSingleFoodType("FT9").vPopUpAlphaSelect)
+
+        ' A redeem above the balance is refused and its transaction rolled back.
+        Dim day As Date = Date.Today.AddDays(-5)
+        Assert.True(db.addNewGiftCardAndTransaction(New giftCard With {.vID = "G2", .vPurchaseAmount = 5, .vBalance = 5, .vIssueTime = day},
+                                                    New giftCardTran With {.vID = "GT5", .vGiftCardID = "G2", .vPurchaseAmount = 5, .vTranAction = "Add", .vInvoiceTime = day}))
+        Assert.False(db.updateGiftCardAndAddTransaction(New giftCardTran With {.vID = "GT6", .vGiftCardID = "G2", .vPurchaseAmount = 9, .vTranAction = "Sale", .vInvoiceTime = day}))
+        Assert.Equal(5.0, db.getGiftcard("G2").vBalance)
+        Assert.Single(db.getGiftcardTranHistory("G2"))
+
+        ' Void orders stay out of the sales total.
+        Assert.True(db.saveOrderDB(New order With {.vOrderID = "O5", .vCheckInTime = day.AddHours(12), .vOrderStatus = defineVariable.statusVoid, .vTotal = 8}))
+        Assert.Equal(0, db.getTotalOrderSaleReport(day, day.AddDays(1)).vCount)
+
+        ' A call that also names another database's table fails on SQLite as a whole: deleteOrderDB
+        ' rolls back and the order stays.
+        Assert.False(db.deleteOrderDB("O5"))
+        Assert.Equal("O5", db.getOrderDB("O5").vOrderID)
+    End Sub
+
+    <Fact>
     Public Sub webOrderInvoicesAndTheirCleanUp()
         Dim invoiceNo As Double = db.getMaxWebOrderInvoiceNo()
         Assert.Equal(70001.0, invoiceNo)
