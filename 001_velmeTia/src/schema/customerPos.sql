@@ -30,7 +30,6 @@ CREATE TABLE [customerInfo] (
     [lastShowingUpDate] datetime,
     [points] float,
     [numOfComing] float,
-    [AptNo] nvarchar,
     [isBlockList] bit DEFAULT 0
 );
 

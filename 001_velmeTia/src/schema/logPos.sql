@@ -99,7 +99,6 @@ CREATE TABLE [order] (
     [printNumkitchen] int,
     [kitchenDisplayStatus] int,
     [printerName] nvarchar,
-    [rownum] int,
     [lastUpdateTime] datetime,
     [storeID] nvarchar,
     [terminalNo] int,

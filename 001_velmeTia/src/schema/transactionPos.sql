@@ -429,10 +429,6 @@ CREATE TABLE [appointment] (
     [sychroTime] datetime
 );
 
-CREATE TABLE [timeCard] (
-    [employeeID] nvarchar
-);
-
 CREATE TABLE [deliveryTrip] (
     [ID] nvarchar,
     [terminalNo] int,
