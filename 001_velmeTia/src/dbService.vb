@@ -180,6 +180,12 @@ Partial Public Class dbService
         ' Any exception in this block is swallowed. The remaining rewrites are skipped and the
         ' command runs with whatever changes were already made.
         Try
+            If DBProvideName = "System.Data.SQLite" Then
+                ' SQLite names a table alone and takes no table hints: the "[restaurantPos].[dbo]."
+                ' or "[dbo]." prefix and "WITH (NOLOCK)" are dropped, so a table of another
+                ' database is not found there.
+                initCmd.CommandText = RegularExpressions.Regex.Replace(initCmd.CommandText, "(\[?\w+\]?\.)?\[?\bdbo\]?\.|with\s*\(\s*nolock\s*\)", "", RegularExpressions.RegexOptions.IgnoreCase)
+            End If
             For i = 0 To initCmd.Parameters.Count - 1
                 ' This is an exact comparison, while the factory and template lookups use
                 ' Contains. A provider name that only contains "System.Data.SqlClient" gets a
@@ -247,12 +253,6 @@ Partial Public Class dbService
                 If initCmd.CommandText.Contains("isnull") Then
                     initCmd.CommandText = initCmd.CommandText.Replace("isnull", "ifnull")
                 End If
-            End If
-            If DBProvideName = "System.Data.SQLite" Then
-                ' SQLite names a table alone and takes no table hints: the "[restaurantPos].[dbo]."
-                ' or "[dbo]." prefix and "WITH (NOLOCK)" are dropped, so a table of another
-                ' database is not found there.
-                initCmd.CommandText = RegularExpressions.Regex.Replace(initCmd.CommandText, "(\[?\w+\]?\.)?\[?\bdbo\]?\.|with\s*\(\s*nolock\s*\)", "", RegularExpressions.RegexOptions.IgnoreCase)
             End If
         Catch ex As Exception
         End Try
