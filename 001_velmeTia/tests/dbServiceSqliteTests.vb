@@ -12,10 +12,14 @@ Public Class dbServiceSqliteStore
         Directory.CreateDirectory(folder)
         db = New dbService("System.Data.SQLite", folder, "", "")
         For Each schemaFile In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "schema"), "*.sql")
-            db.runSqlScript(File.ReadAllText(schemaFile), "Data Source=" & folder & Path.GetFileNameWithoutExtension(schemaFile) & ".db;Version=3;UseUTF16Encoding=True;")
+            db.runSqlScript(File.ReadAllText(schemaFile), connectionString(Path.GetFileNameWithoutExtension(schemaFile)))
         Next
         defineVariable.rstTerminalInfo = New terminalInfo
     End Sub
+
+    Public Function connectionString(database As String) As String
+        Return "Data Source=" & folder & database & ".db;Version=3;UseUTF16Encoding=True;"
+    End Function
 End Class
 
 Public Class dbServiceSqliteTests
@@ -34,7 +38,7 @@ Public Class dbServiceSqliteTests
     ''' </summary>
     Private Sub insertRow(database As String, sql As String, ParamArray values() As Object)
         Using connection = db.DbProviderFactoriesGetFactory("System.Data.SQLite").CreateConnection()
-            connection.ConnectionString = "Data Source=" & store.folder & database & ".db;Version=3;UseUTF16Encoding=True;"
+            connection.ConnectionString = store.connectionString(database)
             connection.Open()
             Dim command = connection.CreateCommand()
             command.CommandText = sql
