@@ -234,7 +234,61 @@ Public Class orderPrint
         End Try
 
     End Sub
+    ''' <summary>
+    ''' Draws the layout on the Windows printer named by the device name. A failure, such as a
+    ''' printer that is not installed, sets localErrorMsg, so printReceipt returns False, and is
+    ''' reported through the log and alert delegates.
+    ''' </summary>
     Private Sub startPrinting()
+        Dim strError As String = "Invoice #:" & localOrderInvoiceNo & " did not print to " & deviceName
+        Try
+            Dim localPrintDocument As New PrintDocument()
+            localPrintDocument.PrinterSettings.PrinterName = deviceName
+            lastTotalLineCount = 0.0F
+            AddHandler localPrintDocument.PrintPage, AddressOf printPageLines
+            localPrintDocument.Print()
+        Catch ex As Exception
+            localErrorMsg = strError & vbCrLf & ex.Message
+            If localOrderID <> "" And localAddOrderLogDel IsNot Nothing Then localAddOrderLogDel.Invoke("", "Order Print", localOrderID, localErrorMsg, True, localTerminalInfo.vTerminalNo)
+            If localDisplayAlert IsNot Nothing Then localDisplayAlert.Invoke("Order Print", localErrorMsg, "Ok")
+        End Try
+    End Sub
+    ''' <summary>
+    ''' Draws the Line elements from number lastTotalLineCount on. Each line is as high as its
+    ''' tallest field; the left field is drawn left-aligned, the centre one centred and the right
+    ''' one right-aligned across the width, which shrinkX narrows. When a line no longer fits on the
+    ''' page, the next page starts with it. Image lines are not drawn.
+    ''' </summary>
+    Private Sub printPageLines(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        Dim localDocument As New XmlDocument()
+        localDocument.LoadXml(printText)
+        Dim localLines As XmlNodeList = localDocument.SelectNodes("/Lines/Line")
+        Dim localBounds As New RectangleF(e.MarginBounds.Left, e.MarginBounds.Top, e.MarginBounds.Width - shrinkX, 0)
+        e.HasMorePages = False
+        For i As Integer = CInt(lastTotalLineCount) To localLines.Count - 1
+            Dim localFields As String() = {localLines(i)("LeftFieldText").InnerText, localLines(i)("CenterFieldText").InnerText, localLines(i)("RightFieldText").InnerText}
+            If localFields(0).Contains("<printImageForProductSQL>") Or localFields(0).Contains("printImageForPathFile") Then
+                Continue For
+            End If
+            Using localFont As New System.Drawing.Font(localLines(i)("FontName").InnerText, CSng(localLines(i)("FontSize").InnerText), CType(CInt(localLines(i)("FontStyle").InnerText), System.Drawing.FontStyle))
+                localBounds.Height = localFont.GetHeight(e.Graphics)
+                For j As Integer = 0 To 2
+                    If localFields(j) = "null" Then
+                        localFields(j) = ""
+                    End If
+                    localBounds.Height = Math.Max(localBounds.Height, e.Graphics.MeasureString(localFields(j), localFont, CInt(localBounds.Width)).Height)
+                Next
+                If localBounds.Bottom > e.MarginBounds.Bottom And localBounds.Top > e.MarginBounds.Top Then
+                    lastTotalLineCount = i
+                    e.HasMorePages = True
+                    Exit Sub
+                End If
+                For j As Integer = 0 To 2
+                    e.Graphics.DrawString(localFields(j), localFont, Brushes.Black, localBounds, New StringFormat() With {.Alignment = CType(j, StringAlignment)})
+                Next
+                localBounds.Y += localBounds.Height
+            End Using
+        Next
     End Sub
     Private Sub startPrintHibachiImageBox()
     End Sub
@@ -311,7 +365,38 @@ Public Class orderPrint
             printReceipt = False
         End If
     End Function
+    ''' <summary>
+    ''' Lays out one Line for an OPOS printer as getESCPOSMultiLines does, with the OPOS size
+    ''' sequence in front of each row and the OPOS measures for lengths and padding. A centre text
+    ''' sits between two equal sides; otherwise the left text, wrapped at spaces with continuation
+    ''' rows indented by four, is padded to where the right text starts on the first row.
+    ''' </summary>
     Public Function getOposMultiLines(ByVal initLeftText As String, ByVal initCenterText As String, ByVal initRight As String, ByVal initFont As Font) As ArrayList
+        Dim localReturnMultiLines As New ArrayList
+        Dim localLeftCount As Integer = 0
+        Dim localVocher As String = ""
+        If initCenterText <> "" Then
+            localLeftCount = (ESCPOSMaxLenCharactorPerLine - measureOPosFontLength(initCenterText, initFont.Size)) / 2
+            If initLeftText <> "" And initRight <> "" Then
+                localLeftCount -= 1
+            End If
+            localReturnMultiLines.Add(getOPosFontSize(initFont.Size) & initLeftText.PadRight(measureOPosLength(localLeftCount, initFont.Size)) & initCenterText & initRight.PadLeft(measureOPosLength(localLeftCount, initFont.Size)))
+            Return localReturnMultiLines
+        End If
+        localLeftCount = ESCPOSMaxLenCharactorPerLine - measureOPosFontLength(initRight, initFont.Size)
+        For Each localWord As String In initLeftText.Split(" "c)
+            If localVocher <> "" And measureOPosFontLength(localVocher & " " & localWord, initFont.Size) >= localLeftCount Then
+                localReturnMultiLines.Add(getOPosFontSize(initFont.Size) & localVocher.PadRight(measureOPosLength(localLeftCount, initFont.Size)) & initRight)
+                initRight = ""
+                localVocher = Space(4) & localWord
+            ElseIf localVocher = "" Then
+                localVocher = localWord
+            Else
+                localVocher += " " & localWord
+            End If
+        Next
+        localReturnMultiLines.Add(getOPosFontSize(initFont.Size) & localVocher.PadRight(measureOPosLength(localLeftCount, initFont.Size)) & initRight)
+        Return localReturnMultiLines
     End Function
 
     ''' <summary>
