@@ -256,14 +256,18 @@ Public Class orderPrint
     ''' <summary>
     ''' Draws the Line elements from number lastTotalLineCount on. Each line is as high as its
     ''' tallest field; the left field is drawn left-aligned, the centre one centred and the right
-    ''' one right-aligned across the width, which shrinkX narrows. When a line no longer fits on the
-    ''' page, the next page starts with it. Image lines are not drawn.
+    ''' one right-aligned across the width, which shrinkX narrows. The drawing box has no height,
+    ''' so no line is clipped. When a line no longer fits on the page, the next page starts with
+    ''' it. Image lines are not drawn. Drawing is in points: Mono's printing graphics puts one unit
+    ''' at one point whatever the page unit, and Windows converts as asked. The page's bounds are
+    ''' in hundredths of an inch, 0.72 of a point.
     ''' </summary>
     Private Sub printPageLines(ByVal sender As Object, ByVal e As PrintPageEventArgs)
         Dim localDocument As New XmlDocument()
         localDocument.LoadXml(printText)
         Dim localLines As XmlNodeList = localDocument.SelectNodes("/Lines/Line")
-        Dim localBounds As New RectangleF(e.MarginBounds.Left, e.MarginBounds.Top, e.MarginBounds.Width - shrinkX, 0)
+        Dim localBounds As New RectangleF(e.MarginBounds.Left * 0.72F, e.MarginBounds.Top * 0.72F, (e.MarginBounds.Width - shrinkX) * 0.72F, 0)
+        e.Graphics.PageUnit = GraphicsUnit.Point
         e.HasMorePages = False
         For i As Integer = CInt(lastTotalLineCount) To localLines.Count - 1
             Dim localFields As String() = {localLines(i)("LeftFieldText").InnerText, localLines(i)("CenterFieldText").InnerText, localLines(i)("RightFieldText").InnerText}
@@ -271,14 +275,14 @@ Public Class orderPrint
                 Continue For
             End If
             Using localFont As New System.Drawing.Font(localLines(i)("FontName").InnerText, CSng(localLines(i)("FontSize").InnerText), CType(CInt(localLines(i)("FontStyle").InnerText), System.Drawing.FontStyle))
-                localBounds.Height = localFont.GetHeight(e.Graphics)
+                Dim localHeight As Single = localFont.GetHeight(e.Graphics)
                 For j As Integer = 0 To 2
                     If localFields(j) = "null" Then
                         localFields(j) = ""
                     End If
-                    localBounds.Height = Math.Max(localBounds.Height, e.Graphics.MeasureString(localFields(j), localFont, CInt(localBounds.Width)).Height)
+                    localHeight = Math.Max(localHeight, e.Graphics.MeasureString(localFields(j), localFont, CInt(localBounds.Width)).Height)
                 Next
-                If localBounds.Bottom > e.MarginBounds.Bottom And localBounds.Top > e.MarginBounds.Top Then
+                If localBounds.Y + localHeight > e.MarginBounds.Bottom * 0.72F And localBounds.Y > e.MarginBounds.Top * 0.72F Then
                     lastTotalLineCount = i
                     e.HasMorePages = True
                     Exit Sub
@@ -286,7 +290,7 @@ Public Class orderPrint
                 For j As Integer = 0 To 2
                     e.Graphics.DrawString(localFields(j), localFont, Brushes.Black, localBounds, New StringFormat() With {.Alignment = CType(j, StringAlignment)})
                 Next
-                localBounds.Y += localBounds.Height
+                localBounds.Y += localHeight
             End Using
         Next
     End Sub
