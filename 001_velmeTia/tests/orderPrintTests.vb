@@ -5,8 +5,10 @@ Imports System.Xml
 ''' <summary>
 ''' Receipt printing through orderPrint: the Windows printer path (a CUPS PDF printer set up by
 ''' setup-cups-pdf.sh, named by RECEIPT_PRINTER or ReceiptPDF), ESC/POS bytes, the card terminal's
-''' printer and a printer that does not exist.
+''' printer and a printer that does not exist. They set the shared store settings, so they run
+''' with the card terminal's tests, not beside them.
 ''' </summary>
+<Collection("PosLinkTerminal")>
 Public Class orderPrintTests
     Private ReadOnly alerts As New List(Of String)
     Private ReadOnly logs As New List(Of String)
@@ -103,6 +105,26 @@ Public Class orderPrintTests
         Assert.Contains(Chr(27) & "a" & Chr(1) & Chr(29) & "!" & Chr(17) & Chr(29) & "B" & Chr(0) & "Receipt" & Chr(10), localText)
         Assert.Contains(Chr(29) & "!" & Chr(0) & Chr(29) & "B" & Chr(0) & "Fried Rice".PadRight(37) & "12.50" & Chr(10), localText)
         Assert.EndsWith(Chr(29) & "V" & Chr(1) & "1", localText)
+    End Sub
+
+    <Fact>
+    Public Sub printReceiptToCardTerminalPrinterPrintsTheTerminalsLayout()
+        Dim localTerminal As New terminalInfo
+        localTerminal.vPosLinkCommType = "TCP"
+        localTerminal.vPosLinkDestIP = "127.0.0.1"
+        localTerminal.vPosLinkDestPort = "10121"
+        localTerminal.vPosLinkTimeOut = 30000
+        Dim localPrint As New orderPrint(buildLayout({"16", "", "Receipt", ""}, {"12", "Fried Rice", "", "12.50"}), "POSLink", 0, False, initTerminalInfo:=localTerminal, initDisplayAlert:=AddressOf displayAlert)
+        Dim localConsole As TextWriter = Console.Out
+        Dim localPrinted As New StringWriter()
+
+        Console.SetOut(localPrinted)
+        Try
+            Assert.True(localPrint.printReceipt(), String.Join(vbCrLf, alerts))
+        Finally
+            Console.SetOut(localConsole)
+        End Try
+        Assert.Contains("\CReceipt" & Environment.NewLine & "\LFried Rice".PadRight(39) & "\R12.50" & Environment.NewLine, localPrinted.ToString())
     End Sub
 
     <Fact>
