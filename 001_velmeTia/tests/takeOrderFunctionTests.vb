@@ -1,3 +1,6 @@
+' The library keeps the store, the user and the terminal in shared fields, so tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class takeOrderFunctionTests
 
     Private Shared Function newDish(initItemID As String, initPrices As Double()) As menuDish
