@@ -4,8 +4,8 @@ Imports System.Text
 Partial Public Class dbService
 
     ''' <summary>
-    ''' setConnectionString leaves this string untouched; the terminal table methods connect with
-    ''' it.
+    ''' The terminal table methods connect with it; setConnectionString points it at the terminalPos
+    ''' database.
     ''' </summary>
     Dim terminalConString As String = ""
     Dim keyConString As String = ""
@@ -14,7 +14,8 @@ Partial Public Class dbService
     Dim sqlPassword As String = ""
     Dim sqlServerName As String = ""
     ''' <summary>
-    ''' Fills [homePath] in the SQLite template; it starts empty.
+    ''' Fills [homePath] in the SQLite template: the folder given as the server address, ending in
+    ''' a path separator. It starts empty.
     ''' </summary>
     Dim heroHomeDir As String = ""
 
@@ -101,8 +102,8 @@ Partial Public Class dbService
         masterConString = getConnectionStringFormat(DBProvideName)
 
         ' Server, password and user are substituted before the database name. A value that itself
-        ' contains a later token, such as "[dataBaseName]", would be replaced as well. heroHomeDir
-        ' starts empty, so a SQLite path comes out as "restaurantPos.db" with no directory.
+        ' contains a later token, such as "[dataBaseName]", would be replaced as well. With an empty
+        ' heroHomeDir a SQLite path comes out as "restaurantPos.db" with no directory.
         rstConString = rstConString.Replace("[sqlServerName]", sqlServerName).Replace("[sqlServerPassword]", sqlPassword).Replace("[sqlServerUserName]", sqlUserName).Replace("[homePath]", heroHomeDir).Replace("[dataBaseName]", localRestaurantPosDBName)
         trnConString = trnConString.Replace("[sqlServerName]", sqlServerName).Replace("[sqlServerPassword]", sqlPassword).Replace("[sqlServerUserName]", sqlUserName).Replace("[homePath]", heroHomeDir).Replace("[dataBaseName]", localTransactionPosDBName)
         cusConString = cusConString.Replace("[sqlServerName]", sqlServerName).Replace("[sqlServerPassword]", sqlPassword).Replace("[sqlServerUserName]", sqlUserName).Replace("[homePath]", heroHomeDir).Replace("[dataBaseName]", localCustomerPosDBName)
@@ -113,12 +114,14 @@ Partial Public Class dbService
         invConString = invConString.Replace("[sqlServerName]", sqlServerName).Replace("[sqlServerPassword]", sqlPassword).Replace("[sqlServerUserName]", sqlUserName).Replace("[homePath]", heroHomeDir).Replace("[dataBaseName]", localInventoryPosDBName)
         webOrderConString = webOrderConString.Replace("[sqlServerName]", sqlServerName).Replace("[sqlServerPassword]", sqlPassword).Replace("[sqlServerUserName]", sqlUserName).Replace("[homePath]", heroHomeDir).Replace("[dataBaseName]", localWebOrderPosDBName)
         masterConString = masterConString.Replace("[sqlServerName]", sqlServerName).Replace("[sqlServerPassword]", sqlPassword).Replace("[sqlServerUserName]", sqlUserName).Replace("[homePath]", heroHomeDir).Replace("[dataBaseName]", localMasterDBName)
+        terminalConString = getConnectionStringFormat(DBProvideName).Replace("[sqlServerName]", sqlServerName).Replace("[sqlServerPassword]", sqlPassword).Replace("[sqlServerUserName]", sqlUserName).Replace("[homePath]", heroHomeDir).Replace("[dataBaseName]", "terminalPos")
 
 
     End Sub
 
     ''' <summary>
-    ''' Only System.Data.SqlClient yields a factory; every other provider name returns Nothing.
+    ''' System.Data.SqlClient and System.Data.SQLite (Mono.Data.Sqlite) yield a factory; every other
+    ''' provider name returns Nothing.
     ''' Errors are swallowed and also return Nothing.
     ''' </summary>
     Function DbProviderFactoriesGetFactory(ByVal initProviderName As String) As System.Data.Common.DbProviderFactory
@@ -128,6 +131,9 @@ Partial Public Class dbService
                 DbProviderFactoriesGetFactory = System.Data.SqlClient.SqlClientFactory.Instance
             ElseIf initProviderName.Contains("MySql.Data.MySqlClient") Then
             ElseIf initProviderName.Contains("System.Data.SQLite") Then
+                DbProviderFactoriesGetFactory = Mono.Data.Sqlite.SqliteFactory.Instance
+                ' A SQLite store keeps its database files in the folder given as the server address.
+                heroHomeDir = sqlServerName
             ElseIf initProviderName.Contains("System.Data.Odbc") Then
             ElseIf initProviderName.Contains("System.Data.OleDb") Then
             Else
@@ -162,8 +168,9 @@ Partial Public Class dbService
 
     ''' <summary>
     ''' Adapts a command written with "?" placeholders and SQL Server syntax to the selected
-    ''' provider. SqlClient gets named parameters. MySQL gets booleans as 0/1. Year-1 dates are
-    ''' adjusted. MySQL and SQLite also get TOP turned into LIMIT and isnull turned into ifnull.
+    ''' provider. SqlClient gets named parameters. MySQL and SQLite get booleans as 0/1. Year-1
+    ''' dates are adjusted. MySQL and SQLite also get TOP turned into LIMIT and isnull turned into
+    ''' ifnull; SQLite also loses the [database].[dbo]. prefix and WITH (NOLOCK).
     ''' </summary>
     Sub qualifyParameterDBCommand(ByRef initCmd As DbCommand)
         Dim nothingDateTime As Object
@@ -173,6 +180,12 @@ Partial Public Class dbService
         ' Any exception in this block is swallowed. The remaining rewrites are skipped and the
         ' command runs with whatever changes were already made.
         Try
+            If DBProvideName = "System.Data.SQLite" Then
+                ' SQLite names a table alone and takes no table hints: the "[restaurantPos].[dbo]."
+                ' or "[dbo]." prefix and "WITH (NOLOCK)" are dropped, so a table of another
+                ' database is not found there.
+                initCmd.CommandText = RegularExpressions.Regex.Replace(initCmd.CommandText, "(\[?\w+\]?\.)?\[?\bdbo\]?\.|with\s*\(\s*nolock\s*\)", "", RegularExpressions.RegexOptions.IgnoreCase)
+            End If
             For i = 0 To initCmd.Parameters.Count - 1
                 ' This is an exact comparison, while the factory and template lookups use
                 ' Contains. A provider name that only contains "System.Data.SqlClient" gets a
@@ -186,14 +199,15 @@ Partial Public Class dbService
                         ' =@a ,[b] = @b". Once no "?" is left, any further parameters are skipped.
                         initCmd.CommandText = initCmd.CommandText.Remove(listIndex, 1).Insert(listIndex, initCmd.Parameters(i).ParameterName)
                     End If
-                ElseIf DBProvideName = "MySql.Data.MySqlClient" Then
+                ElseIf DBProvideName = "MySql.Data.MySqlClient" Or DBProvideName = "System.Data.SQLite" Then
                     ''to force convert datatype
-                    If initCmd.Parameters(i).DbType = DbType.Boolean Then
-                        ' MySQL receives booleans as Int16 1 or 0.
+                    If initCmd.Parameters(i).DbType = DbType.Boolean OrElse TypeOf initCmd.Parameters(i).Value Is Boolean Then
+                        ' MySQL and SQLite receive booleans as Int16 1 or 0, also a Boolean value
+                        ' given as String, which SQL Server compares with a bit column as 1 or 0.
                         initCmd.Parameters(i).DbType = DbType.Int16
-                        ' For this provider, Boolean parameter values must be set. A Nothing value
-                        ' throws here, and the catch then ends all further rewriting.
-                        If initCmd.Parameters(i).Value.Equals(True) Then
+                        ' CBool reads a Boolean or its text ("True"); a DBNull value throws here,
+                        ' and the catch then ends all further rewriting.
+                        If CBool(initCmd.Parameters(i).Value) Then
                             initCmd.Parameters(i).Value = 1
                         Else
                             initCmd.Parameters(i).Value = 0
