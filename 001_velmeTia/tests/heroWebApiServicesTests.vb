@@ -1,10 +1,6 @@
 Imports System.Net
 Imports System.Net.Sockets
 
-' velmeTia keeps the store's settings in shared fields (defineVariable.restaurant), which these
-' tests and others set; they run one at a time.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' The store server stand-in (stubs/storeApi) on 127.0.0.1, and the POS pointed at it as its
 ''' settings say: the cloud host's address, client ID and secret, gift cards and rewards served
