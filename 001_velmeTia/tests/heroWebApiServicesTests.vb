@@ -33,13 +33,19 @@ Public Class storeApiServerFixture
         End With
     End Sub
 
+    Public Sub useLocalDatabase()
+        defineVariable.restaurant.vTypeGiftCardHostService = defineVariable.enumServerType.localServer
+        defineVariable.restaurant.vTypeRewardPointHostService = defineVariable.enumServerType.localServer
+        defineVariable.globleRewardHostServices = Nothing
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         server.stop()
     End Sub
 End Class
 
 Public Class heroWebApiServicesTests
-    Implements IClassFixture(Of storeApiServerFixture)
+    Implements IClassFixture(Of storeApiServerFixture), IDisposable
 
     Private fixture As storeApiServerFixture
     Private db As New dbService("System.Data.SqlClient", "", "", "")
@@ -47,6 +53,10 @@ Public Class heroWebApiServicesTests
     Public Sub New(initFixture As storeApiServerFixture)
         fixture = initFixture
         fixture.useCloudHost()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        fixture.useLocalDatabase()
     End Sub
 
     Private Function newRewardTran(initRewardID As String, initTranAction As String, initPoint As Double) As rewardTran
