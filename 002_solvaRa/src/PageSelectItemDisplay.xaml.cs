@@ -4,6 +4,7 @@ using System.Net.Http;
 using System.Transactions;
 
 using Xamarin.Forms;
+using Xamarin.Forms.Xaml;
 using Xamarin.Forms.PlatformConfiguration;
 using Xamarin.Forms.PlatformConfiguration.iOSSpecific;
 using velmeTia;

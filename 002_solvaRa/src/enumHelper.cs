@@ -1,4 +1,7 @@
 using System;
+using System.Collections.Generic;
+using velmeTia;
+using Xamarin.Forms;
 namespace solvaRa {
 
     public class itemDisplay {
@@ -50,6 +53,34 @@ namespace solvaRa {
             this.vItemInt = 0;
             this.vTextLeft = "";
 
+            // a menu item brings its names, picture and ID
+            this.vName = new List<string> { "", "" };
+            if (initItem is menuFoodType)
+            {
+                this.vName = ((menuFoodType)initItem).vFoodTypeName;
+                this.vImage = ((menuFoodType)initItem).vImage;
+            }
+            else if (initItem is menuDish)
+            {
+                this.vName = ((menuDish)initItem).vDishName;
+                this.vImage = ((menuDish)initItem).vImage;
+                this.vItemID = ((menuDish)initItem).vItemID;
+            }
+            else if (initItem is menuSubDish)
+            {
+                this.vName = ((menuSubDish)initItem).vDishName;
+                this.vImage = ((menuSubDish)initItem).vImage;
+                this.vItemID = ((menuSubDish)initItem).vItemID;
+            }
+        }
+
+        public itemDisplay(object initItem = null, double initImageWidth = 0, double initImageHeight = 0, string initIconText = "",
+                           double iconFontSize = 0, double iconHeight = 0)
+            : this(initItem, initImageWidth, initImageHeight, initIconText, iconFontSize, iconHeight, false, null, "") {
+        }
+
+        public itemDisplay(object initItem, string initText) : this(initItem) {
+            this.vText = initText;
         }
 
         public object vObjItem { get; set; }
@@ -102,6 +133,37 @@ namespace solvaRa {
         public int vRightFontSize { get; set; }
 
         public string vImageStrPath { get; set; }
+
+        public string vID { get; set; } = "";
+        public string vItemID { get; set; } = "";
+        public string vOrderDishID { get; set; } = "";
+        public string vOrderSubDishID { get; set; } = "";
+        public string vCategoryLineID { get; set; } = "";
+        public List<string> vName { get; set; }
+        public int vIndex { get; set; }
+        public string vUrlImage { get; set; } = "";
+        public string vUrlLargeImage { get; set; } = "";
+        public bool vIsShowText { get; set; }
+        public string vStrQty { get; set; } = "";
+        public string vStrPrice { get; set; } = "";
+        public string vLeftText { get; set; } = "";
+        public string vRightText { get; set; } = "";
+        public double vQty { get; set; }
+        public double vPrice { get; set; }
+        public double vTotal { get; set; }
+        public bool vIsCheck { get; set; }
+        public bool vIsVisibleButton { get; set; }
+        public bool vIsVisibleButton1 { get; set; }
+        public double vItemHeight { get; set; }
+        public double vItemWidth { get; set; }
+        public double vFontSize { get; set; } = 14;
+        public string vFontAttributes { get; set; } = "None";
+        public Color vBackgroundColorObject { get; set; } = Color.Transparent;
+        public Color vForegroundColorObject { get; set; } = Color.Default;
+        public Color vSelectionColor { get; set; }
+        public Color vUnSelectionColor { get; set; }
+        public menuFoodType vDishMenuFoodType { get; set; }
+        public order vLocalOrder { get; set; }
 
     }
 

@@ -10,7 +10,6 @@ using System.Net;
 using System.Net.Http;
 using static velmeTia.defineVariable;
 using System.Threading.Tasks;
-using Xamarin.Essentials.Interfaces;
 using System.Xml.Serialization;
 
 namespace solvaRa

@@ -5,7 +5,7 @@ using System.Net.Http;
 using System.Net.Http.Headers;
 using System.Threading.Tasks;
 using static velmeTia.defineVariable;
-using static globalVariable;
+using static solvaRa.globalVariable;
 using velmeTia;
 using Newtonsoft.Json;
 using System.Runtime.Serialization.Json;

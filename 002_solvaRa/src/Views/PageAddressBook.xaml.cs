@@ -6,7 +6,6 @@ using Xamarin.Forms;
 using Xamarin.Forms.PlatformConfiguration;
 using Xamarin.Forms.Xaml;
 using System.Collections.ObjectModel;
-using velmeTia.Enum;
 using System;
 
 namespace solvaRa.Views

@@ -1,4 +1,3 @@
-using solvaRa.Class;
 using velmeTia;
 using System;
 using System.Threading.Tasks;

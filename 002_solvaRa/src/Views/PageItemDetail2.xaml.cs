@@ -1,4 +1,3 @@
-using cyriVikUIStandardPage.ViewModels;
 
 using System;
 using System.Collections.ObjectModel;

@@ -1,4 +1,3 @@
-using solvaRa.ViewModels;
 using velmeTia;
 using System;
 using System.Collections.Generic;
@@ -9,35 +8,8 @@ using Xamarin.Forms.Xaml;
 
 namespace solvaRa.Views
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class PageOrderDetail : ContentPage
     {
-        public itemDisplay selectCurrentRowForDisplayOrderDetail;
-
-        public ObservableCollection<itemDisplay> listOrderDisplay;
-
-        public ObservableCollection<itemDisplay> listOrderTotalDisplay;
-
-        public itemDisplay localGoBackImgButton;
-
-        public itemDisplay localConfirmImgButton;
-        deliveryAddress localDeliveryAddress;
-
-        string msgTotal;
-        string msgSubtotal;
-        string msgDiscount;
-        string msgVipDiscount;
-        string msgDeliveryFee;
-        string msgTax;
-        string msgTaxExemption;
-        string msgTaxIncluded;
-        string msgTip;
-        string msgSplitAmount;
-        string msgRoundOffAmount;
-
-        bool isStartCategory = false;
-        bool isShowDishSendTime = false;
-
         public void displayItemTodgOrderItem(bool initIsSelectLastRow = false)
         {
             try

@@ -5,8 +5,41 @@ using Xamarin.Forms.Xaml;
 
 namespace solvaRa.Views {
     [global::Xamarin.Forms.Xaml.XamlFilePathAttribute("Views\\PageOrderDetail.xaml")]
-    [global::Xamarin.Forms.Xaml.XamlCompilationAttribute(global::Xamarin.Forms.Xaml.XamlCompilationOptions.Compile)]
     public partial class PageOrderDetail : global::Xamarin.Forms.ContentPage {
+        private myUserControlImageButton imgBtnGoBack;
+        private myUserControlImageButton imgBtnConfirm;
+        private StackLayout sLDeliveryAddress;
+        private Button btnDeliveryAddress;
+        private StackLayout sLTableInfo;
+        private Label lblTableInfoAndGuestNo;
+        private ListView lvOrderDetailDisplay;
+        private ListView lvOrderTotalDisplay;
+        private Label lblNote;
+        private Button btnNote;
+        private Button btnTip;
+        private Button btnCoupon;
+        private Button btnUseRewardForRedeem;
+        private Button btnPayWCreditCard;
+
+        // Loads the page from the XAML a resource loader provides in place of the page built below.
+        private void __InitComponentRuntime() {
+            this.LoadFromXaml(typeof(PageOrderDetail));
+            imgBtnGoBack = this.FindByName<myUserControlImageButton>("imgBtnGoBack");
+            imgBtnConfirm = this.FindByName<myUserControlImageButton>("imgBtnConfirm");
+            sLDeliveryAddress = this.FindByName<StackLayout>("sLDeliveryAddress");
+            btnDeliveryAddress = this.FindByName<Button>("btnDeliveryAddress");
+            sLTableInfo = this.FindByName<StackLayout>("sLTableInfo");
+            lblTableInfoAndGuestNo = this.FindByName<Label>("lblTableInfoAndGuestNo");
+            lvOrderDetailDisplay = this.FindByName<ListView>("lvOrderDetailDisplay");
+            lvOrderTotalDisplay = this.FindByName<ListView>("lvOrderTotalDisplay");
+            lblNote = this.FindByName<Label>("lblNote");
+            btnNote = this.FindByName<Button>("btnNote");
+            btnTip = this.FindByName<Button>("btnTip");
+            btnCoupon = this.FindByName<Button>("btnCoupon");
+            btnUseRewardForRedeem = this.FindByName<Button>("btnUseRewardForRedeem");
+            btnPayWCreditCard = this.FindByName<Button>("btnPayWCreditCard");
+        }
+
         [global::System.CodeDom.Compiler.GeneratedCodeAttribute("Xamarin.Forms.Build.Tasks.XamlG", "2.0.0.0")]
         private void InitializeComponent() {
             if (global::Xamarin.Forms.Internals.ResourceLoader.IsEnabled) {

@@ -7,6 +7,9 @@ namespace solvaRa.Views
 	{
 		private sealed partial class lk
 		{
+			internal PageOrderDetail root;
+			internal object[] parentValues;
+
 			internal object LoadDataTemplate()
 			{
 				ViewCell viewCell = new ViewCell();

@@ -1,17 +1,20 @@
-using solvaRa.ViewModels;
-using velmeTia.InterfazOrden;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
 
 namespace solvaRa.Views
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class PageOrderDetail : ContentPage
     {
-        public PageOrderDetail()
+        // Loads the order total list's rows (lvOrderTotalDisplay), as lk loads the order lines'.
+        private sealed class ll
         {
-            InitializeComponent();
+            internal PageOrderDetail root;
+            internal object[] parentValues;
 
+            internal object LoadDataTemplate()
+            {
+                return CreateOrderLineTemplate().CreateContent();
+            }
         }
 
         private static DataTemplate CreateOrderLineTemplate()

@@ -4,7 +4,7 @@ using System.Net.Http;
 using Newtonsoft.Json;
 using System;
 using System.Threading.Tasks;
-using solvaRa.Models;
+using Xamarin.Forms.Xaml;
 using System.Collections.Generic;
 using velmeTia;
 using System.Linq;

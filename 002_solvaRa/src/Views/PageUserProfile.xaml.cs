@@ -1,4 +1,3 @@
-using solvaRa.Helper;
 using velmeTia;
 using Xamarin.Forms;
 using Xamarin.Forms.PlatformConfiguration;

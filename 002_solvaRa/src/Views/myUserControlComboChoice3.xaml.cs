@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
 using velmeTia;
-using velmeTia.defineVariable;
+using static velmeTia.defineVariable;
 
 namespace solvaRa.Views
 {
