@@ -49,6 +49,7 @@ Partial Public Class defineVariable
         frmInputDigit = 8
         frmPaymentSearch = 9
         frmInputStringDigit = 10
+        FormPosition = 11
     End Enum
 
     Public Enum systemBackgroundAction
@@ -335,6 +336,7 @@ Partial Public Class defineVariable
         No = 7
         Garnish = 8
         Preset = 10
+        notSetSize = -1
     End Enum
 
     Public Enum typeInputDish
@@ -359,6 +361,7 @@ Partial Public Class defineVariable
         Normal = 0
         FullMenu = 1
         OrderDetailAndMenu = 2
+        fourColumn = 3
     End Enum
 
     Public Enum typeClientTakeOrderMode
@@ -366,6 +369,9 @@ Partial Public Class defineVariable
         SelfOrder = 1
         SelfOrderAndWaiterOrder = 2
         AllYouCanEat = 3
+        Standard = 4
+        Web = 5
+        BulidNewOrderFromStoreSetting = 6
     End Enum
 
     Public Enum typeGiftCardMethod

@@ -199,7 +199,7 @@ namespace solvaRa {
                 _ = Task.Run(async () =>
                 {
                     var itemResult = await globalVariable.posWcf.getListEGiftCard(globalVariable.globleLoginUserInfo.vLoginID
-                                                                                  , "", defineVariable.loadDataLevel.All);
+                                                                                  , "", (int)defineVariable.loadDataLevel.All);
                     var tempItemResult = itemResult;
 
                     Device.BeginInvokeOnMainThread(() =>

@@ -121,8 +121,8 @@ namespace solvaRa
             foreach (rewardTran vList in localListItemObj)
             {
                 vItemDisplay = new itemDisplay(vList, 90, 90, "", 90, 90, false, null, "logo.png");
-                vItemDisplay.vText = posCommonApi.FormatDateTime(vList.vInvoiceTime, posCommonApi.DateFormat.ddMMyyyy) + " - " + takeOrderFunction.getTranActionName(vList.vTranAction, 0);
-                vItemDisplay.vText1 = posCommonApi.FormatDateTime(vList.vInvoiceTime, posCommonApi.DateFormat.ddMMyyyy) + " - " + takeOrderFunction.getTranActionName(vList.vTranAction, 0) + Environment.NewLine+vList.vRemark + Environment.NewLine+"Store ID:"+ vList.vStoreID;
+                vItemDisplay.vText = posCommonApi.FormatDateTime(vList.vInvoiceTime, posCommonApi.DateFormat.ShortDate) + " - " + takeOrderFunction.getTranActionName(vList.vTranAction, 0);
+                vItemDisplay.vText1 = posCommonApi.FormatDateTime(vList.vInvoiceTime, posCommonApi.DateFormat.ShortDate) + " - " + takeOrderFunction.getTranActionName(vList.vTranAction, 0) + Environment.NewLine+vList.vRemark + Environment.NewLine+"Store ID:"+ vList.vStoreID;
                 vItemDisplay.vStrPrice = vList.vPoint.ToString() + " Point(s)";
                 vItemDisplay.vBackgroundColorObject = Color.Transparent;
 

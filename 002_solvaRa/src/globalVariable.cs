@@ -277,6 +277,7 @@ namespace solvaRa
         #endregion
 
         public static string globleTokenID = "";
+        public static string globalTemporaryDishID = "";
         public static order currentOrder = new order();
 
         public static void setPreferencesUserInfo(webLoginUser initWebLoginUser)
@@ -419,7 +420,7 @@ namespace solvaRa
 
         public static int currentDisplayDishIndex = 0;
         public static float kitchenDisplayFontSizeGlobal = 0;
-        public static Language kitchenDisplayLangGlobal = Language.English;
+        public static Language kitchenDisplayLangGlobal = Language.name1;
         public static typeClientTakeOrderMode globleClientTakeOrderMode = typeClientTakeOrderMode.Standard;
         public static bool isAllowPopUpSelectCreditCardTran = false;
         public static bool isRequireCashInGloble = false;

@@ -1,7 +1,6 @@
 // Stands in for Plugin.LocalNotification (the phone's notification tray): there is no tray here, so notifications are not enabled
 // and a shown one goes nowhere.
 using System.Threading.Tasks;
-using Plugin.LocalNotification.iOSOption;
 
 namespace Plugin.LocalNotification
 {
@@ -13,6 +12,22 @@ namespace Plugin.LocalNotification
         public int BadgeNumber { get; set; }
         public string ReturningData { get; set; }
         public iOSOptions iOS { get; set; } = new iOSOptions();
+    }
+
+    public class iOSOptions
+    {
+        public iOSOption.iOSPriority Priority { get; set; }
+    }
+
+    public static class iOSOption
+    {
+        public enum iOSPriority
+        {
+            Passive,
+            Active,
+            TimeSensitive,
+            Critical
+        }
     }
 
     public interface INotificationService
@@ -45,21 +60,5 @@ namespace Plugin.LocalNotification
 
             public Task<bool> Show(NotificationRequest request) => Task.FromResult(false);
         }
-    }
-}
-
-namespace Plugin.LocalNotification.iOSOption
-{
-    public enum iOSPriority
-    {
-        Passive,
-        Active,
-        TimeSensitive,
-        Critical
-    }
-
-    public class iOSOptions
-    {
-        public iOSPriority Priority { get; set; }
     }
 }

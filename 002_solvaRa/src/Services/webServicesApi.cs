@@ -71,7 +71,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempListMenuFoodType;
         }
@@ -92,7 +92,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempListMenuDish;
         }
@@ -112,7 +112,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempListMenuSubDish;
         }
@@ -163,7 +163,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempStoreInfo;
         }
@@ -204,7 +204,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempList;
         }
@@ -226,7 +226,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -248,7 +248,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -270,7 +270,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -292,7 +292,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -311,12 +311,12 @@ namespace solvaRa.Services
                 if (tempResponseMessage.IsSuccessStatusCode)
                     tempItem = JsonConvert.DeserializeObject<webLoginUser>(await tempResponseMessage.Content.ReadAsStringAsync());
                 else
-                    displayError(new Exception(), errorType.ServiceInformation, true, tempResponseMessage.ReasonPhrase, false, tempResponseMessage);
+                    displayError(new Exception(), errorType.wcf, true, tempResponseMessage.ReasonPhrase, false, tempResponseMessage);
 
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -336,12 +336,12 @@ namespace solvaRa.Services
                 if (tempResponseMessage.IsSuccessStatusCode)
                     tempItem = JsonConvert.DeserializeObject<webLoginUser>(await tempResponseMessage.Content.ReadAsStringAsync());
                 else
-                    displayError(new Exception(), errorType.ServiceInformation, true, tempResponseMessage.ReasonPhrase, false, tempResponseMessage);
+                    displayError(new Exception(), errorType.wcf, true, tempResponseMessage.ReasonPhrase, false, tempResponseMessage);
 
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -364,7 +364,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -387,7 +387,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -409,7 +409,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempList;
         }
@@ -431,7 +431,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -453,7 +453,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -475,7 +475,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -500,7 +500,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -522,7 +522,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -544,7 +544,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -574,7 +574,7 @@ namespace solvaRa.Services
             catch (Exception exp)
             {
                 tempItem.vErrorMsg = exp.Message;
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -604,7 +604,7 @@ namespace solvaRa.Services
             catch (Exception exp)
             {
                 tempItem.vErrorMsg = exp.Message;
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -626,7 +626,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempList;
         }
@@ -648,7 +648,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempList;
         }
@@ -671,7 +671,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -693,11 +693,11 @@ namespace solvaRa.Services
                 if (tempResponseMessage.IsSuccessStatusCode)
                     tempItem = JsonConvert.DeserializeObject<string>(await tempResponseMessage.Content.ReadAsStringAsync());
                 else
-                    displayError(new Exception(), errorType.Information, true, tempResponseMessage.ReasonPhrase);
+                    displayError(new Exception(), errorType.wcf, true, tempResponseMessage.ReasonPhrase);
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -716,12 +716,12 @@ namespace solvaRa.Services
                 if (tempResponseMessage.IsSuccessStatusCode)
                     tempItem = JsonConvert.DeserializeObject<reward>(await tempResponseMessage.Content.ReadAsStringAsync());
                 else
-                    displayError(new Exception(), errorType.Information, true, tempResponseMessage.ReasonPhrase);
+                    displayError(new Exception(), errorType.wcf, true, tempResponseMessage.ReasonPhrase);
 
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -740,13 +740,13 @@ namespace solvaRa.Services
                 if (tempResponseMessage.IsSuccessStatusCode)
                     tempItem = JsonConvert.DeserializeObject<Double>(await tempResponseMessage.Content.ReadAsStringAsync());
                 else
-                    displayError(new Exception(), errorType.Information, true, tempResponseMessage.ReasonPhrase);
+                    displayError(new Exception(), errorType.wcf, true, tempResponseMessage.ReasonPhrase);
 
 
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -770,13 +770,13 @@ namespace solvaRa.Services
                 if (tempResponseMessage.IsSuccessStatusCode)
                     tempItem = JsonConvert.DeserializeObject<string>(await tempResponseMessage.Content.ReadAsStringAsync());
                 else
-                    displayError(new Exception(), errorType.ServiceInformation, true, tempResponseMessage.ReasonPhrase, false, tempResponseMessage);
+                    displayError(new Exception(), errorType.wcf, true, tempResponseMessage.ReasonPhrase, false, tempResponseMessage);
 
 
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -804,7 +804,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -823,13 +823,13 @@ namespace solvaRa.Services
                 if (tempResponseMessage.IsSuccessStatusCode)
                     tempItem = JsonConvert.DeserializeObject<DateTime>(await tempResponseMessage.Content.ReadAsStringAsync());
                 else
-                    displayError(new Exception(), errorType.ServiceInformation, true, tempResponseMessage.ReasonPhrase, false, tempResponseMessage);
+                    displayError(new Exception(), errorType.wcf, true, tempResponseMessage.ReasonPhrase, false, tempResponseMessage);
 
 
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -854,13 +854,13 @@ namespace solvaRa.Services
                 if (tempResponseMessage.IsSuccessStatusCode)
                     tempItem = JsonConvert.DeserializeObject<itemDeduct>(await tempResponseMessage.Content.ReadAsStringAsync());
                 else
-                    displayError(new Exception(), errorType.ServiceInformation, true, tempResponseMessage.ReasonPhrase, false, tempResponseMessage);
+                    displayError(new Exception(), errorType.wcf, true, tempResponseMessage.ReasonPhrase, false, tempResponseMessage);
 
 
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -881,13 +881,13 @@ namespace solvaRa.Services
                 if (tempResponseMessage.IsSuccessStatusCode)
                     tempItem = JsonConvert.DeserializeObject<double>(await tempResponseMessage.Content.ReadAsStringAsync());
                 else
-                    displayError(new Exception(), errorType.ServiceInformation, true, tempResponseMessage.ReasonPhrase, false, tempResponseMessage);
+                    displayError(new Exception(), errorType.wcf, true, tempResponseMessage.ReasonPhrase, false, tempResponseMessage);
 
 
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -910,7 +910,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempList;
         }
@@ -932,7 +932,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempList;
         }
@@ -958,7 +958,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempList;
         }
@@ -984,7 +984,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempList;
         }
@@ -1009,7 +1009,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempList;
         }
@@ -1035,7 +1035,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempList;
         }
@@ -1058,7 +1058,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -1083,7 +1083,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -1107,7 +1107,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -1131,7 +1131,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -1152,7 +1152,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -1177,7 +1177,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -1203,7 +1203,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -1225,7 +1225,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -1247,7 +1247,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -1273,7 +1273,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -1295,7 +1295,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -1317,7 +1317,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempItem;
         }
@@ -1339,7 +1339,7 @@ namespace solvaRa.Services
             }
             catch (Exception exp)
             {
-                displayError(exp, errorType.Information);
+                displayError(exp, errorType.wcf);
             }
             return tempList;
         }

@@ -73,7 +73,7 @@ namespace solvaRa.Views
             }
             else
             {
-                tempMenuFoodType.getLinkMenuSubItemFoodType(globalVariable.globalTemporaryDishID);
+                tempMenuFoodType.getLinkMenuSubItemFoodType();
                 globalVariable.globalTemporaryDishID = "";
             }
             await getCurFoodTypeToItemList(tempMenuFoodType.vFoodTypeID);
@@ -555,7 +555,7 @@ namespace solvaRa.Views
             }
 
             gvCategory.IsVisible = false;
-            defineVariable.menuAllDishFoodTypeID = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.normal, false, defineVariable.restaurant.vMenuStoreID);
+            defineVariable.menuAllDishFoodTypeID = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.dish, false, defineVariable.restaurant.vMenuStoreID);
             defineVariable.menuAccessoryFoodType = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.accessory, true, defineVariable.restaurant.vMenuStoreID);
             defineVariable.menuRequestFoodType = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.request, true, defineVariable.restaurant.vMenuStoreID);
             defineVariable.menuFoodTypeID.Clear();

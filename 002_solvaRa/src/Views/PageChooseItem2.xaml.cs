@@ -411,11 +411,11 @@ namespace solvaRa.Views
                 Application.Current.Resources["myChooseItemPageColumnSpanTitle"] = 3;
             }
 
-            defineVariable.menuAllDishFoodTypeID = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.allDish, false,
+            defineVariable.menuAllDishFoodTypeID = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.dish, false,
                    defineVariable.restaurant.vMenuStoreID, "");
-            defineVariable.menuAccessoryFoodType = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.accessoryDish, true,
+            defineVariable.menuAccessoryFoodType = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.accessory, true,
                 defineVariable.restaurant.vMenuStoreID, "");
-            defineVariable.menuRequestFoodType = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.requestDish, true,
+            defineVariable.menuRequestFoodType = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.request, true,
                defineVariable.restaurant.vMenuStoreID, "");
             defineVariable.menuFoodTypeID.Clear();
             foreach (menuFoodType tempItem in defineVariable.menuAllDishFoodTypeID)

@@ -466,9 +466,9 @@ namespace solvaRa.Views
 
             gvCategory.IsVisible = false;
 
-            defineVariable.menuAllDishFoodTypeID = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.All, false, defineVariable.restaurant.vMenuStoreID, ""); //全部菜單種類,
-            defineVariable.menuAccessoryFoodType = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.Accessory, true, defineVariable.restaurant.vMenuStoreID, ""); //全部菜單種類,
-            defineVariable.menuRequestFoodType = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.Request, true, defineVariable.restaurant.vMenuStoreID, ""); //全部菜單種類,
+            defineVariable.menuAllDishFoodTypeID = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.dish, false, defineVariable.restaurant.vMenuStoreID, ""); //全部菜單種類,
+            defineVariable.menuAccessoryFoodType = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.accessory, true, defineVariable.restaurant.vMenuStoreID, ""); //全部菜單種類,
+            defineVariable.menuRequestFoodType = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.request, true, defineVariable.restaurant.vMenuStoreID, ""); //全部菜單種類,
 
             defineVariable.menuFoodTypeID.Clear();
             foreach (menuFoodType tempFoodTypeObject in defineVariable.menuAllDishFoodTypeID)

@@ -104,7 +104,7 @@ namespace solvaRa.Views
 
             if (globalVariable.currentOrder.vCoupon == 0 && defineVariable.restaurant.vIsFirstOrderUseCouponForNewUser)
             {
-                bool isHaveFirstOrderCouponBenefit = globalVariable.currentOrder.getCouponType() != (int)c_couponType.Free_Item;
+                bool isHaveFirstOrderCouponBenefit = globalVariable.currentOrder.getCouponType() != (int)defineVariable.typeCoupon.firstOrderCouponForNewUser;
                 if (isHaveFirstOrderCouponBenefit)
                 {
                     isHaveFirstOrderCouponBenefit = await globalVariable.posWcf.getWebLoginUserNumOfComing(globalVariable.globleLoginUserInfo.vLoginID) == 0;
@@ -481,9 +481,9 @@ namespace solvaRa.Views
 
             gvCategory.IsVisible = false;
 
-            defineVariable.menuAllDishFoodTypeID = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.dishType, false, defineVariable.restaurant.vMenuStoreID, "");
-            defineVariable.menuAccessoryFoodType = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.accessoryType, true, defineVariable.restaurant.vMenuStoreID, "");
-            defineVariable.menuRequestFoodType = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.requestType, true, defineVariable.restaurant.vMenuStoreID, "");
+            defineVariable.menuAllDishFoodTypeID = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.dish, false, defineVariable.restaurant.vMenuStoreID, "");
+            defineVariable.menuAccessoryFoodType = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.accessory, true, defineVariable.restaurant.vMenuStoreID, "");
+            defineVariable.menuRequestFoodType = await globalVariable.posWcf.getAllFoodType(defineVariable.foodType.request, true, defineVariable.restaurant.vMenuStoreID, "");
 
             defineVariable.menuFoodTypeID.Clear();
             foreach (var item in defineVariable.menuAllDishFoodTypeID)

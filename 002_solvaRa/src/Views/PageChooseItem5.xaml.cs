@@ -570,7 +570,7 @@ namespace solvaRa.Views
                 Application.Current.Resources["myChooseItemPageColumnSpanTitle"] = 3;
             }
 
-            defineVariable.menuAllDishFoodTypeID = await globalVariable.posWcf.getAllFoodType(velmeTia.defineVariable.foodType.sellingItem, false, defineVariable.restaurant.vMenuStoreID, "");
+            defineVariable.menuAllDishFoodTypeID = await globalVariable.posWcf.getAllFoodType(velmeTia.defineVariable.foodType.dish, false, defineVariable.restaurant.vMenuStoreID, "");
             defineVariable.menuAccessoryFoodType = await globalVariable.posWcf.getAllFoodType(velmeTia.defineVariable.foodType.accessory, true, defineVariable.restaurant.vMenuStoreID, "");
             defineVariable.menuRequestFoodType = await globalVariable.posWcf.getAllFoodType(velmeTia.defineVariable.foodType.request, true, defineVariable.restaurant.vMenuStoreID, "");
 

@@ -129,7 +129,7 @@ namespace solvaRa.Views
                 Page tempPage = new PageSelectMiscName();
                 passDataBindingContext tempPassDataBindingContext = new passDataBindingContext();
                 tempPassDataBindingContext.title = defineVariable.restaurant.vPickupOptionalName1;
-                tempPassDataBindingContext.type = (int)passDataBindingTypeEnum.typePickUpOption1;
+                tempPassDataBindingContext.type = (int)passDataBindingContext.PassDataType.InputPickupOptional1;
                 tempPage.BindingContext = tempPassDataBindingContext;
                 await Navigation.PushAsync(tempPage);
             }
@@ -138,7 +138,7 @@ namespace solvaRa.Views
                 Page tempPage = new PageSelectMiscName();
                 passDataBindingContext tempPassDataBindingContext = new passDataBindingContext();
                 tempPassDataBindingContext.title = defineVariable.restaurant.vDeliveryOptionalName1;
-                tempPassDataBindingContext.type = (int)passDataBindingTypeEnum.typeDeliveryOption1;
+                tempPassDataBindingContext.type = (int)passDataBindingContext.PassDataType.InputDeliveryOptional1;
                 tempPage.BindingContext = tempPassDataBindingContext;
                 await Navigation.PushAsync(tempPage);
             }

@@ -41,6 +41,10 @@ namespace solvaRa.Views
 
         private  Dictionary<string, string> localListLanugaugeName = new Dictionary<string, string>();
         private int localMaskLang = -1;
+        Color dishSendKitchenColor;
+        Color dishNotSendKitchenColor;
+        Color dishBackgroundColor;
+        Color lastSelectColorForListView;
 
         public PageCustomerOrderHistory()
         {
@@ -233,12 +237,12 @@ namespace solvaRa.Views
 
                     if (isShowDishSendTime)
                     {
-                        if (localOrder.vDish[dt].vStatus.ToString() == defineVariable.nameAction.Sent.ToString())
+                        if (localOrder.vDish[dt].vStatus.ToString() == defineVariable.statusSendToKitchen)
                         {
                             localdgRow.vText += " [T=" + localOrder.vDish[dt].vPrintTime.ToString("HH:mm") +
                                                 "] [Add By: " +
                                                 takeOrderFunction.getEmployeeName(localOrder.vDish[dt].vAddBy,
-                                                defineVariable.findEmpolyeeUsed.vUseEmpID) + "]";
+                                                defineVariable.nameAction.firstAndInitalLastName) + "]";
                         }
                     }
                     if (localIsFreeItem && localOrder.vDish[dt].vPrice == 0)
@@ -273,13 +277,13 @@ namespace solvaRa.Views
                         localSeparateDgRow.vCategoryLineID = localOldCategory;
                         localSeparateDgRow.vForegroundColorObject = dishNotSendKitchenColor;
 
-                        localdgRow.vID = posCommonApi.buildNewID(defineVariable.restaurant.vTerminalID, "r");
+                        localdgRow.vID = posCommonApi.buildNewID(defineVariable.rstTerminalInfo.vTerminalNo.ToString(), "r");
                         listOrderDisplay.Add(localSeparateDgRow);
                         localOldCategory = localCategory;
                         localCategory = localCategory;
                     }
 
-                    if (localOrder.vDish[dt].vStatus.ToString() == defineVariable.nameAction.Sent.ToString())
+                    if (localOrder.vDish[dt].vStatus.ToString() == defineVariable.statusSendToKitchen)
                     {
                         localdgRow.vForegroundColorObject = dishSendKitchenColor;
                     }
@@ -310,7 +314,7 @@ namespace solvaRa.Views
                             selectItemDisplay = localdgRow;
                         }
 
-                        if (localOrder.vDish[dt].vStatus.ToString() == defineVariable.nameAction.Sent.ToString())
+                        if (localOrder.vDish[dt].vStatus.ToString() == defineVariable.statusSendToKitchen)
                         {
                             localdgRow.vForegroundColorObject = dishSendKitchenColor;
                         }
@@ -607,7 +611,7 @@ namespace solvaRa.Views
 
 
             loopOrderDish.vPrintTime = posCommonApi.CDateNothing();
-            loopOrderDish.vStatus = defineVariable.nameAction.Add.ToString();
+            loopOrderDish.vStatus = defineVariable.StatusAdd;
             loopOrderDish.vAddBy = defineVariable.currentUser.vID;
             loopOrderDish.vCategory = "";
             loopOrderDish.vChangeStatus = ""; 
@@ -710,12 +714,12 @@ namespace solvaRa.Views
                 countSubDish++;
                 loopOrderSubDish.vOrderDishID = loopOrderDish.vOrderDishID;
                 loopOrderSubDish.vOrderSubDishID = posCommonApi.buildNewID(countSubDish.ToString());
-                loopOrderSubDish.vStatus = defineVariable.nameAction.Add.ToString();
+                loopOrderSubDish.vStatus = defineVariable.StatusAdd;
                 loopOrderSubDish.vClickTime = DateTime.Now.AddSeconds(countSubDish);
                 loopOrderSubDish.vDeletedStatus = 0;
                 loopOrderSubDish.vLastQuantity = 0;
 
-                if (loopOrderSubDish.vType == (int)defineVariable.subDishType.regular)
+                if (loopOrderSubDish.vType == (int)defineVariable.subDishType.accessory)
                 {
                     localSubDishAutoWithSelectionCount++;
                 }

@@ -190,7 +190,7 @@ namespace solvaRa.Views
 
                 if (localOrderDish.vOrderDishID != "")
                 {
-                    localOrder.addDish(localOrderDish);
+                    localOrder.addDish(localOrderDish, "");
 
                     if (!String.IsNullOrEmpty(txtDescription.Text.Trim()))
                     {
@@ -198,7 +198,7 @@ namespace solvaRa.Views
                         localSubDish.vIsCurrentSelect = false;
                         localOrderDish.vIsDisplaySelect = false;//display this as memo so need to re-direct the main state is display
 
-                        localOrderDish.addSubDish(localSubDish);
+                        localOrderDish.addSubDish(localSubDish, "");
                     }
 
                     addAllOptionToOrder(ref localOrder, ref localOrderDish, localMenuDish, (int)localCurrentQty, localSize, listAllSelectChoiceItem);
@@ -283,8 +283,8 @@ namespace solvaRa.Views
                 localCustomUserChoiceOption = new customComboChoice();
                 localCustomUserChoiceOption.vLocalOrder = localOrder;
                 localCustomUserChoiceOption.vIsPopUpSelectSizeWithRequest = true;
-                localCustomUserChoiceOption.vName[(int)Language.English] = tempMenuFooType.vFoodTypeName[(int)Language.English];
-                localCustomUserChoiceOption.vName[(int)Language.Chinese] = tempMenuFooType.vFoodTypeName[(int)Language.Chinese];
+                localCustomUserChoiceOption.vName[(int)Language.name1] = tempMenuFooType.vFoodTypeName[(int)Language.name1];
+                localCustomUserChoiceOption.vName[(int)Language.name2] = tempMenuFooType.vFoodTypeName[(int)Language.name2];
                 localCustomUserChoiceOption.vDescription = tempMenuFooType.getDescription();
                 localCustomUserChoiceOption.vMenuDish = localMenuDish;
                 localCustomUserChoiceOption.vObj = tempMenuFooType;
@@ -330,8 +330,8 @@ namespace solvaRa.Views
                 localItemDisplay = new itemDisplay();
                 localCustomUserChoiceOption = new customComboChoice();
                 localCustomUserChoiceOption.vLocalOrder = localOrder;
-                localCustomUserChoiceOption.vName[(int)Language.English] = tempMenuFooType.vFoodTypeName[(int)Language.English];
-                localCustomUserChoiceOption.vName[(int)Language.Chinese] = tempMenuFooType.vFoodTypeName[(int)Language.Chinese];
+                localCustomUserChoiceOption.vName[(int)Language.name1] = tempMenuFooType.vFoodTypeName[(int)Language.name1];
+                localCustomUserChoiceOption.vName[(int)Language.name2] = tempMenuFooType.vFoodTypeName[(int)Language.name2];
                 localCustomUserChoiceOption.vDescription = tempMenuFooType.getDescription();
                 localCustomUserChoiceOption.vMenuDish = localMenuDish;
                 localCustomUserChoiceOption.vObj = tempMenuFooType;
@@ -377,8 +377,8 @@ namespace solvaRa.Views
                     localItemDisplay = new itemDisplay();
                     localCustomUserChoiceOption = new customComboChoice();
                     localCustomUserChoiceOption.vLocalOrder = localOrder;
-                    localCustomUserChoiceOption.vName[(int)Language.English] = tempMenuFooType.vFoodTypeName[(int)Language.English];
-                    localCustomUserChoiceOption.vName[(int)Language.Chinese] = tempMenuFooType.vFoodTypeName[(int)Language.Chinese];
+                    localCustomUserChoiceOption.vName[(int)Language.name1] = tempMenuFooType.vFoodTypeName[(int)Language.name1];
+                    localCustomUserChoiceOption.vName[(int)Language.name2] = tempMenuFooType.vFoodTypeName[(int)Language.name2];
                     localCustomUserChoiceOption.vDescription = tempMenuFooType.getDescription();
                     localCustomUserChoiceOption.vMenuDish = localMenuDish;
                     localCustomUserChoiceOption.vObj = tempMenuFooType;
@@ -409,8 +409,8 @@ namespace solvaRa.Views
                     localCustomUserChoiceOption = new customComboChoice();
                     localItemDisplay.vLocalOrder = localOrder;
 
-                    localCustomUserChoiceOption.vName[(int)Language.English] = tempMenuFooType.vFoodTypeName[(int)Language.English];
-                    localCustomUserChoiceOption.vName[(int)Language.Chinese] = tempMenuFooType.vFoodTypeName[(int)Language.Chinese];
+                    localCustomUserChoiceOption.vName[(int)Language.name1] = tempMenuFooType.vFoodTypeName[(int)Language.name1];
+                    localCustomUserChoiceOption.vName[(int)Language.name2] = tempMenuFooType.vFoodTypeName[(int)Language.name2];
                     localCustomUserChoiceOption.vDescription = tempMenuFooType.getDescription();
                     localCustomUserChoiceOption.vMenuDish = localMenuDish;
 
@@ -440,8 +440,8 @@ namespace solvaRa.Views
                 localItemDisplay = new itemDisplay();
                 localCustomUserChoiceOption = new customComboChoice();
                 localCustomUserChoiceOption.vLocalOrder = localOrder;
-                localCustomUserChoiceOption.vName[(int)Language.English] = tempMenuFooType.vFoodTypeName[(int)Language.English];
-                localCustomUserChoiceOption.vName[(int)Language.Chinese] = tempMenuFooType.vFoodTypeName[(int)Language.Chinese];
+                localCustomUserChoiceOption.vName[(int)Language.name1] = tempMenuFooType.vFoodTypeName[(int)Language.name1];
+                localCustomUserChoiceOption.vName[(int)Language.name2] = tempMenuFooType.vFoodTypeName[(int)Language.name2];
                 localCustomUserChoiceOption.vDescription = additionOptionItem.vDescription;
                 localCustomUserChoiceOption.vMenuDish = localMenuDish;
                 localCustomUserChoiceOption.vObj = tempMenuFooType;
@@ -486,8 +486,8 @@ namespace solvaRa.Views
                 localItemDisplay = new itemDisplay();
                 localCustomUserChoiceOption = new customComboChoice();
                 localCustomUserChoiceOption.vLocalOrder = localOrder;
-                localCustomUserChoiceOption.vName[(int)Language.English] = tempMenuFooType.vFoodTypeName[(int)Language.English];
-                localCustomUserChoiceOption.vName[(int)Language.Chinese] = tempMenuFooType.vFoodTypeName[(int)Language.Chinese];
+                localCustomUserChoiceOption.vName[(int)Language.name1] = tempMenuFooType.vFoodTypeName[(int)Language.name1];
+                localCustomUserChoiceOption.vName[(int)Language.name2] = tempMenuFooType.vFoodTypeName[(int)Language.name2];
                 localCustomUserChoiceOption.vDescription = additionOptionRelatedDish.vDescription;
                 localCustomUserChoiceOption.vMenuDish = localMenuDish;
                 localCustomUserChoiceOption.vObj = tempMenuFooType;
@@ -625,7 +625,7 @@ namespace solvaRa.Views
 
         private void changeLangForForm(int initLangMask)
         {
-            if (initLangMask == (int)defineVariable.Language.English)
+            if (initLangMask == (int)defineVariable.Language.name1)
             {
                 msgAnySpecialInstruction = "Any Special Instructions?";
                 msgDescriptionExample = "Eg. No Salt. (Add food items like Shrimp via option above)";
@@ -635,7 +635,7 @@ namespace solvaRa.Views
                 msgSelectAMinimumOfOneFrom = "Select a minimum of 1 from";
                 msgPleaseSelectASize = "Please select a size";
             }
-            else if (initLangMask == (int)defineVariable.Language.Chinese)
+            else if (initLangMask == (int)defineVariable.Language.name2)
             {
                 msgAnySpecialInstruction = "有特别指示吗?";
                 msgDescriptionExample = "比如不要盐.(添加食物通过在上面的选项里,比如虾.)";
@@ -829,7 +829,7 @@ namespace solvaRa.Views
                                 }
                                 else
                                 {
-                                    if ((tempMenuSubDish.getTypeRequest() == (int)defineVariable.vSubDishType.vMergeDish) || (tempMenuSubDish.getTypeRequest() == (int)defineVariable.vSubDishType.vPopUpSelectForMergeDish))
+                                    if ((tempMenuSubDish.getTypeRequest() == (int)defineVariable.typeRequest.mergeDish) || (tempMenuSubDish.getTypeRequest() == (int)defineVariable.typeRequest.mergeDishUseSubDishPrice))
                                     {
                                         if (!takeOrderFunction.addNewRequestToMergeToOrderDish(ref initOrder, ref initOrderDish, initMenuDish, tempMenuSubDish, tempSize))
                                         {
@@ -840,7 +840,7 @@ namespace solvaRa.Views
                                         tempPrice = takeOrderFunction.getMenuSubItemPrice(tempMenuSubDish, (defineVariable.ItemPrice)tempSize, initOrder.vOrderType);
                                         tempOrderSubDish = takeOrderFunction.buildNewSubDish(initOrderDish, tempMenuSubDish, tempQty, tempPrice, 1, "", -1, tempSize);
                                         tempOrderSubDish.vSize = -1;
-                                        initOrderDish.addSubDish(tempOrderSubDish);// 1 = Request
+                                        initOrderDish.addSubDish(tempOrderSubDish, "");// 1 = Request
                                     }
 
 
@@ -853,7 +853,7 @@ namespace solvaRa.Views
                                 tempPrice = takeOrderFunction.getMenuSubItemPrice(tempMenuSubDish, (defineVariable.ItemPrice)tempSize, initOrder.vOrderType);
                                 tempOrderSubDish = takeOrderFunction.buildNewSubDish(initOrderDish, tempMenuSubDish, tempQty, tempPrice, tempMenuSubDish.vType, "", -1, tempSize);
                                 tempOrderSubDish.vSize = -1;
-                                initOrderDish.addSubDish(tempOrderSubDish);
+                                initOrderDish.addSubDish(tempOrderSubDish, "");
                             }
                         }
                     }
@@ -969,13 +969,13 @@ namespace solvaRa.Views
 
             if (initMenuDish.vEnableItemDiscount) // If enable item discount
             {
-                localOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(localOrderDish, initMenuDish.vStrItemDiscount, defineVariable.currentUser.vID, ((int)defineVariable.vSubDishType.itemMemberLevelDiscount).ToString(), "", false));
+                localOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(localOrderDish, initMenuDish.vStrItemDiscount, defineVariable.currentUser.vID, ((int)defineVariable.typeDiscount.systemDisc).ToString(), "", false));
             }
             else if (initMenuDish.vEnableItemScheduleDiscount)
             {
                 if (takeOrderFunction.vIsScheduleItemDisc(localOrder, true))
                 {
-                    localOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(localOrderDish, initMenuDish.vStrItemDiscount, "", ((int)defineVariable.vSubDishType.vItemScheduleId).ToString(), "", false));
+                    localOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(localOrderDish, initMenuDish.vStrItemDiscount, "", ((int)defineVariable.typeDiscount.scheduleDisc).ToString(), "", false));
                 }
             }
 
@@ -1004,7 +1004,7 @@ namespace solvaRa.Views
                     }
                     else if (!string.IsNullOrEmpty(priceOrPertage_VSS) && posCommonApi.Val(posCommonApi.getOnlyNumeric(priceOrPertage_VSS)) > 0)
                     {
-                        localOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(localOrderDish, priceOrPertage_VSS, "", ((int)defineVariable.vSubDishType.itemMemberLevelDiscount).ToString(), "", false));
+                        localOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(localOrderDish, priceOrPertage_VSS, "", ((int)defineVariable.typeDiscount.systemDisc).ToString(), "", false));
                     }
                 }
             }
@@ -1023,7 +1023,7 @@ namespace solvaRa.Views
                         tempPrice = takeOrderFunction.getMenuSubItemPrice(tempMenuComboSubDish, (defineVariable.ItemPrice)localOrderDish.vSize, initOrder.vOrderType);
                     }
 
-                    localOrderDish.vSubDish.Add(takeOrderFunction.buildNewSubDish(localOrderDish, tempMenuComboSubDish, 1, tempPrice));
+                    localOrderDish.vSubDish.Add(takeOrderFunction.buildNewSubDish(localOrderDish, tempMenuComboSubDish, 1, tempPrice, 0, ""));
                 }
             }
 

@@ -54,6 +54,8 @@ namespace solvaRa.Views
         public ObservableCollection<itemDisplay> localListSizeObservableCollection = new ObservableCollection<itemDisplay>();
 
         bool localIsUseAutoBySize = false;
+        Color localSelectionColor;
+        Color localUnSelectionColor;
         
         public PageItemDetail2()
         {

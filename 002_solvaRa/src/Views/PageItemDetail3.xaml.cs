@@ -108,8 +108,8 @@ namespace solvaRa.Views
 
         void displayAutoSubDishBySize()
         {
-            bool localCheck1 = takeOrderFunction.isAutoSubDishBySize(localMenuDish.vXmlDish, localSize, (int)Voucher.fType.SubDish);
-            bool localCheck2 = takeOrderFunction.isAutoSubDishBySize(localMenuDish.vXmlDish, localSize, (int)Voucher.fType.Accessory);
+            bool localCheck1 = takeOrderFunction.isAutoSubDishBySize(localMenuDish.vXmlDish, localSize, (int)defineVariable.subDishType.request);
+            bool localCheck2 = takeOrderFunction.isAutoSubDishBySize(localMenuDish.vXmlDish, localSize, (int)defineVariable.subDishType.accessory);
             if (localCheck1 || localCheck2)
             {
                 localIsUseAutoBySize = true;
@@ -185,7 +185,7 @@ namespace solvaRa.Views
                         localOrder.addDish(newOrderDish, "");
                         if (!string.IsNullOrEmpty(txtDescription.Text.Trim()))
                         {
-                            orderSubDish memoOrderSubDish = buildNewSubDishMemo(newOrderDish, txtDescription.Text.ToUpper(), localCurrentQty, 0, (int)Voucher.fType.SubDish, "");
+                            orderSubDish memoOrderSubDish = buildNewSubDishMemo(newOrderDish, txtDescription.Text.ToUpper(), localCurrentQty, 0, (int)defineVariable.subDishType.request, "");
                             memoOrderSubDish.vIsCurrentSelect = false;
                             newOrderDish.vIsDisplaySelect = false;
                             newOrderDish.addSubDish(memoOrderSubDish, "", false);
@@ -271,8 +271,8 @@ namespace solvaRa.Views
                 customComboChoice tempCustomComboChoice = new customComboChoice();
                 tempCustomComboChoice.vLocalOrder = localOrder;
                 tempCustomComboChoice.vIsPopUpSelectSizeWithRequest = true;
-                tempCustomComboChoice.vName[(int)defineVariable.Language.English] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.English];
-                tempCustomComboChoice.vName[(int)defineVariable.Language.ChineseTraditional] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.ChineseTraditional];
+                tempCustomComboChoice.vName[(int)defineVariable.Language.name1] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.name1];
+                tempCustomComboChoice.vName[(int)defineVariable.Language.name2] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.name2];
                 tempCustomComboChoice.vDescription = tempMenuFoodType.getDescription();
                 tempCustomComboChoice.vMenuDish = localMenuDish;
                 tempCustomComboChoice.vObj = tempMenuFoodType;
@@ -293,14 +293,14 @@ namespace solvaRa.Views
             // auto sub dish
             bool localIsShowAutoSubDish = false;
             string tempFt = "";
-            bool localIsUseAutoBySize = takeOrderFunction.isAutoSubDishBySize(localMenuDish.vXmlDish, localSize, (int)Voucher.fType.SubDish);//v519
+            bool localIsUseAutoBySize = takeOrderFunction.isAutoSubDishBySize(localMenuDish.vXmlDish, localSize, (int)defineVariable.subDishType.request);//v519
             if (localMenuDish.vIsAutoRequest || localIsUseAutoBySize)//v519
             {
                 localIsShowAutoSubDish = true;
                 if (localIsUseAutoBySize)
                 {
                     this.localIsUseAutoBySize = true;
-                    tempFt = takeOrderFunction.getSubFtBySizeForMenuDish(localMenuDish.vXmlDish, localSize, (int)Voucher.fType.SubDish);
+                    tempFt = takeOrderFunction.getSubFtBySizeForMenuDish(localMenuDish.vXmlDish, localSize, (int)defineVariable.subDishType.request);
                 }
                 else
                 {
@@ -315,8 +315,8 @@ namespace solvaRa.Views
                 tempItemDisplay.vUnSelectionColor = localUnSelectionColor;
                 customComboChoice tempCustomComboChoice = new customComboChoice();
                 tempCustomComboChoice.vLocalOrder = localOrder;
-                tempCustomComboChoice.vName[(int)defineVariable.Language.English] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.English];
-                tempCustomComboChoice.vName[(int)defineVariable.Language.ChineseTraditional] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.ChineseTraditional];
+                tempCustomComboChoice.vName[(int)defineVariable.Language.name1] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.name1];
+                tempCustomComboChoice.vName[(int)defineVariable.Language.name2] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.name2];
                 tempCustomComboChoice.vDescription = tempMenuFoodType.getDescription();
                 tempCustomComboChoice.vMenuDish = localMenuDish;
                 tempCustomComboChoice.vObj = tempMenuFoodType;
@@ -337,14 +337,14 @@ namespace solvaRa.Views
             // Accessory
             bool localIsShowAutoAccessory = false;
             tempFt = "";
-            bool localIsUseAccessoryAutoBySize = takeOrderFunction.isAutoSubDishBySize(localMenuDish.vXmlDish, localSize, (int)Voucher.fType.Accessory);//v519
+            bool localIsUseAccessoryAutoBySize = takeOrderFunction.isAutoSubDishBySize(localMenuDish.vXmlDish, localSize, (int)defineVariable.subDishType.accessory);//v519
             if (localMenuDish.vIsAutoAccessory || localIsUseAccessoryAutoBySize)//v519
             {
                 localIsShowAutoAccessory = true;
                 if (localIsUseAccessoryAutoBySize)//v519
                 {
                     this.localIsUseAutoBySize = true;
-                    tempFt = takeOrderFunction.getSubFtBySizeForMenuDish(localMenuDish.vXmlDish, localSize, (int)Voucher.fType.Accessory);
+                    tempFt = takeOrderFunction.getSubFtBySizeForMenuDish(localMenuDish.vXmlDish, localSize, (int)defineVariable.subDishType.accessory);
                 }
                 else
                 {
@@ -362,8 +362,8 @@ namespace solvaRa.Views
                     tempItemDisplay.vUnSelectionColor = localUnSelectionColor;
                     customComboChoice tempCustomComboChoice = new customComboChoice();
                     tempCustomComboChoice.vLocalOrder = localOrder;
-                    tempCustomComboChoice.vName[(int)defineVariable.Language.English] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.English];
-                    tempCustomComboChoice.vName[(int)defineVariable.Language.ChineseTraditional] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.ChineseTraditional];
+                    tempCustomComboChoice.vName[(int)defineVariable.Language.name1] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.name1];
+                    tempCustomComboChoice.vName[(int)defineVariable.Language.name2] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.name2];
                     tempCustomComboChoice.vDescription = tempMenuFoodType.getDescription();
                     tempCustomComboChoice.vMenuDish = localMenuDish;
                     tempCustomComboChoice.vObj = tempMenuFoodType;
@@ -393,8 +393,8 @@ namespace solvaRa.Views
                     tempItemDisplay.vUnSelectionColor = localUnSelectionColor;
                     customComboChoice tempCustomComboChoice = new customComboChoice();
                     tempItemDisplay.vLocalOrder = localOrder;
-                    tempCustomComboChoice.vName[(int)defineVariable.Language.English] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.English];
-                    tempCustomComboChoice.vName[(int)defineVariable.Language.ChineseTraditional] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.ChineseTraditional];
+                    tempCustomComboChoice.vName[(int)defineVariable.Language.name1] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.name1];
+                    tempCustomComboChoice.vName[(int)defineVariable.Language.name2] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.name2];
                     tempCustomComboChoice.vDescription = tempMenuFoodType.getDescription();
                     tempCustomComboChoice.vMenuDish = localMenuDish;
                     tempCustomComboChoice.vObj = tempMenuFoodType;
@@ -424,8 +424,8 @@ namespace solvaRa.Views
                 tempItemDisplay.vUnSelectionColor = localUnSelectionColor;
                 customComboChoice tempCustomComboChoice = new customComboChoice();
                 tempCustomComboChoice.vLocalOrder = localOrder;
-                tempCustomComboChoice.vName[(int)defineVariable.Language.English] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.English];
-                tempCustomComboChoice.vName[(int)defineVariable.Language.ChineseTraditional] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.ChineseTraditional];
+                tempCustomComboChoice.vName[(int)defineVariable.Language.name1] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.name1];
+                tempCustomComboChoice.vName[(int)defineVariable.Language.name2] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.name2];
                 tempCustomComboChoice.vDescription = tempReturnData.vDescription;
                 tempCustomComboChoice.vMenuDish = localMenuDish;//v27
                 tempCustomComboChoice.vObj = tempMenuFoodType;
@@ -452,7 +452,7 @@ namespace solvaRa.Views
                 stackLayoutAllOption.Children.Add(lblAnyOtherSpecialInstruction);
 
                 Label lblExample = new Label();
-                if (globalVariable.currentShopType == (int)defineVariable.ShopType.quickService)
+                if (globalVariable.currentShopType == (int)defineVariable.typeInputDish.quickServiceMode)
                 {
                     lblExample.Text = "";
                 }
@@ -479,8 +479,8 @@ namespace solvaRa.Views
                 tempItemDisplay.vUnSelectionColor = localUnSelectionColor;
                 customComboChoice tempCustomComboChoice = new customComboChoice();
                 tempCustomComboChoice.vLocalOrder = localOrder;
-                tempCustomComboChoice.vName[(int)defineVariable.Language.English] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.English];
-                tempCustomComboChoice.vName[(int)defineVariable.Language.ChineseTraditional] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.ChineseTraditional];
+                tempCustomComboChoice.vName[(int)defineVariable.Language.name1] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.name1];
+                tempCustomComboChoice.vName[(int)defineVariable.Language.name2] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.name2];
 
                 tempCustomComboChoice.vDescription = tempReturnData.vDescription;
                 tempCustomComboChoice.vMenuDish = localMenuDish;
@@ -626,7 +626,7 @@ namespace solvaRa.Views
 
         void changeLangForForm(int initLangMask)
         {
-            if (initLangMask == (int)defineVariable.Language.English)
+            if (initLangMask == (int)defineVariable.Language.name1)
             {
                 msgAnySpecialInstruction = "Any Special Instructions?";
                 msgDescriptionExample = "Eg. No Salt. (Add food items like Shrimp via option above)";
@@ -635,7 +635,7 @@ namespace solvaRa.Views
                 msgSelectAMinimumOfOneFrom = "Select a minimum of 1 from";
                 msgPleaseSelectASize = "Please select a size";
             }
-            else if (initLangMask == (int)defineVariable.Language.ChineseTraditional)
+            else if (initLangMask == (int)defineVariable.Language.name2)
             {
                 msgAnySpecialInstruction = "有特别指示吗?";
                 msgDescriptionExample = "比如不要盐.(添加食物通过在上面的选项里,比如虾.)";
@@ -821,7 +821,7 @@ namespace solvaRa.Views
                         tempMenuSubDish = (menuSubDish)tempOrderItemInfo.vItemObj;
                         if (tempMenuSubDish.vItemID != "")
                         {
-                            if (tempMenuSubDish.vType == (int)Voucher.fType.SubDish)//v52
+                            if (tempMenuSubDish.vType == (int)defineVariable.subDishType.request)//v52
                             {
                                 if (!string.IsNullOrEmpty(initMenuDish.getPopUpSelectSizeWithRequestName().Trim()))//v541
                                 {
@@ -837,7 +837,7 @@ namespace solvaRa.Views
 
                                     }
                                 }
-                                else if (tempMenuSubDish.getTypeRequest() == (int)defineVariable.ItemRequestType.specialRequest || tempMenuSubDish.getTypeRequest() == (int)defineVariable.ItemRequestType.smartRequest)//v541
+                                else if (tempMenuSubDish.getTypeRequest() == (int)defineVariable.typeRequest.mergeDish || tempMenuSubDish.getTypeRequest() == (int)defineVariable.typeRequest.mergeDishUseSubDishPrice)//v541
                                 {
                                     if (!takeOrderFunction.addNewRequestToMergeToOrderDish(ref initOrder, ref initOrderDish, initMenuDish, tempMenuSubDish, tempSize))
                                     {
@@ -846,7 +846,7 @@ namespace solvaRa.Views
                                 else
                                 {
                                     tempPrice = takeOrderFunction.getMenuSubItemPrice(tempMenuSubDish, (defineVariable.ItemPrice)tempSize, initOrder.vOrderType);
-                                    tempOrderSubDish = takeOrderFunction.buildNewSubDish( initOrderDish, tempMenuSubDish, tempOrderItemInfo.vQty * qty, tempPrice, (int)Voucher.fType.SubDish, "", -1, tempSize);
+                                    tempOrderSubDish = takeOrderFunction.buildNewSubDish( initOrderDish, tempMenuSubDish, tempOrderItemInfo.vQty * qty, tempPrice, (int)defineVariable.subDishType.request, "", -1, tempSize);
                                     tempOrderSubDish.vSize = -1;
                                     tempOrderSubDish.setIsRequireSelectionItem(tempOrderItemInfo.vIsRequireSelectionItem);
                                     initOrderDish.addSubDish(tempOrderSubDish, "", false);
@@ -969,7 +969,7 @@ namespace solvaRa.Views
                     tempMenuSubDish = (menuSubDish)tempOrderItemInfo.vItemObj;
                     if (tempMenuSubDish.vItemID != "")
                     {
-                        if (tempMenuSubDish.vType == (int)Voucher.fType.SubDish)
+                        if (tempMenuSubDish.vType == (int)defineVariable.subDishType.request)
                         {
                             if (!string.IsNullOrEmpty(tempSubDish.getPopUpSelectSizeWithRequestName().Trim()))//v541
                             {
@@ -982,7 +982,7 @@ namespace solvaRa.Views
                                     localSize1 = tempMenuSubDish.vDefaultSize;
                                 }
                             }
-                            else if (tempMenuSubDish.getTypeRequest() != (int)defineVariable.ItemRequestType.specialRequest && tempMenuSubDish.getTypeRequest() != (int)defineVariable.ItemRequestType.smartRequest)//v541
+                            else if (tempMenuSubDish.getTypeRequest() != (int)defineVariable.typeRequest.mergeDish && tempMenuSubDish.getTypeRequest() != (int)defineVariable.typeRequest.mergeDishUseSubDishPrice)//v541
                             {
                                 tempPrice = takeOrderFunction.getMenuSubItemPrice(tempMenuSubDish, (defineVariable.ItemPrice)localSize1, localOrder.vOrderType);
                                 tempTotal += tempPrice * (tempOrderItemInfo.vQty * localQty);
@@ -1025,7 +1025,7 @@ namespace solvaRa.Views
             {
                 tempOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(tempOrderDish,
                     initMenuDish.vStrItemDiscount, defineVariable.currentUser.vID,
-                  ((int)Voucher.fDiscFuncType.itemDiscount).ToString(), "", false, ""));
+                  ((int)defineVariable.typeDiscount.systemDisc).ToString(), "", false, ""));
             }
             else if (initMenuDish.vEnableItemScheduleDiscount)
             {
@@ -1033,7 +1033,7 @@ namespace solvaRa.Views
                 {
                     tempOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(tempOrderDish,
                         initMenuDish.vStrItemDiscount, "",
-                      ((int)Voucher.fDiscFuncType.itemScheduleDiscount).ToString(), "", false, ""));
+                      ((int)defineVariable.typeDiscount.scheduleDisc).ToString(), "", false, ""));
                 }
             }
             else if (initMenuDish.vGroupDisc > 0)
@@ -1064,7 +1064,7 @@ namespace solvaRa.Views
                         {
                             tempOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(tempOrderDish,
                                 tempStrDiscAmtPr, "",
-                              ((int)Voucher.fDiscFuncType.itemDiscount).ToString(), "", false, ""));
+                              ((int)defineVariable.typeDiscount.systemDisc).ToString(), "", false, ""));
                         }
                     }
                 }

@@ -12,6 +12,8 @@ using Xamarin.Forms.PlatformConfiguration;
 using Xamarin.Forms.PlatformConfiguration.iOSSpecific;
 using Xamarin.Forms.Xaml;
 using Color = Xamarin.Forms.Color;
+using Page = Xamarin.Forms.Page;
+using NavigationPage = Xamarin.Forms.NavigationPage;
 using DataTable = System.Data.DataTable;
 
 namespace solvaRa.Views
@@ -197,7 +199,7 @@ namespace solvaRa.Views
 
         private async Task startPlaceYourOrderButton()
         {
-            if (!globalVariable.isAllowAppVersion(posCommonApi.Val(globalVariable.appVersion), defineVariable.restaurant.vAppVersionRequire))
+            if (!globalVariable.isAllowAppVersion(posCommonApi.Val(globalVariable.versionNo), defineVariable.restaurant.vAppVersionRequire))
             {
                 await DisplayAlert("Require New Version", "Please update new version app", "Ok");
                 await globalVariable.updateApp();
@@ -349,7 +351,7 @@ namespace solvaRa.Views
                 await loadData();
 
                 var tempSender = lvOrderType2.FlowLastTappedItem as itemDisplay;
-                if (tempSender.vID == defineVariable.OrderType.Delivery && defineVariable.restaurant.vIsUseThirdPartyAppForDelivery)
+                if (tempSender.vID == defineVariable.orderTypeDelivery && defineVariable.restaurant.vIsUseThirdPartyAppForDelivery)
                 {
                     await globalVariable.openThirdPartyDeliveryApp();
                     return;
@@ -369,7 +371,7 @@ namespace solvaRa.Views
             if (lvOrderType2.SelectedItem != null)
             {
                 var tempSender = lvOrderType2.SelectedItem as itemDisplay;
-                if (tempSender.vID == defineVariable.OrderType.Delivery && defineVariable.restaurant.vIsUseThirdPartyAppForDelivery)
+                if (tempSender.vID == defineVariable.orderTypeDelivery && defineVariable.restaurant.vIsUseThirdPartyAppForDelivery)
                 {
                     await globalVariable.openThirdPartyDeliveryApp();
                     return;
@@ -610,9 +612,9 @@ namespace solvaRa.Views
             itemDisplay tempitemDisplay = new itemDisplay(null);
             if (!defineVariable.restaurant.vDoNotUseDeliveryForWebOrder || defineVariable.restaurant.vIsUseThirdPartyAppForDelivery)
             {
-                tempitemDisplay = new itemDisplay(defineVariable.OrderType.Delivery);
-                tempitemDisplay.vID = defineVariable.OrderType.Delivery;
-                tempitemDisplay.vText = takeOrderFunction.getOrderTypeName(defineVariable.OrderType.Delivery, globalVariable.maskLang);
+                tempitemDisplay = new itemDisplay(defineVariable.orderTypeDelivery);
+                tempitemDisplay.vID = defineVariable.orderTypeDelivery;
+                tempitemDisplay.vText = takeOrderFunction.getOrderTypeName(defineVariable.orderTypeDelivery, globalVariable.maskLang);
                 tempitemDisplay.vItemHeight = localOrderTypeItemHeight;
                 tempitemDisplay.vItemWidth = localOrderTypeItemWidth;
                 tempitemDisplay.vImageHeight = tempitemDisplay.vItemHeight - localOrderTypeImageHeight;
@@ -622,9 +624,9 @@ namespace solvaRa.Views
             }
             if (!defineVariable.restaurant.vDoNotUsePickupForWebOrder)
             {
-                tempitemDisplay = new itemDisplay(defineVariable.OrderType.PickUp);
-                tempitemDisplay.vID = defineVariable.OrderType.PickUp;
-                tempitemDisplay.vText = takeOrderFunction.getOrderTypeName(defineVariable.OrderType.PickUp, globalVariable.maskLang);
+                tempitemDisplay = new itemDisplay(defineVariable.orderTypePickUp);
+                tempitemDisplay.vID = defineVariable.orderTypePickUp;
+                tempitemDisplay.vText = takeOrderFunction.getOrderTypeName(defineVariable.orderTypePickUp, globalVariable.maskLang);
                 tempitemDisplay.vItemHeight = localOrderTypeItemHeight;
                 tempitemDisplay.vImageHeight = tempitemDisplay.vItemHeight - localOrderTypeImageHeight;
                 tempitemDisplay.vItemWidth = localOrderTypeItemWidth;
@@ -634,9 +636,9 @@ namespace solvaRa.Views
             }
             if (!defineVariable.restaurant.vDoNotUseStayForWebOrder)
             {
-                tempitemDisplay = new itemDisplay(defineVariable.OrderType.Stay);
-                tempitemDisplay.vID = defineVariable.OrderType.Stay;
-                tempitemDisplay.vText = takeOrderFunction.getOrderTypeName(defineVariable.OrderType.Stay, globalVariable.maskLang);
+                tempitemDisplay = new itemDisplay(defineVariable.orderTypeStay);
+                tempitemDisplay.vID = defineVariable.orderTypeStay;
+                tempitemDisplay.vText = takeOrderFunction.getOrderTypeName(defineVariable.orderTypeStay, globalVariable.maskLang);
                 tempitemDisplay.vItemHeight = localOrderTypeItemHeight;
                 tempitemDisplay.vImageHeight = tempitemDisplay.vItemHeight - localOrderTypeImageHeight;
                 tempitemDisplay.vItemWidth = localOrderTypeItemWidth;
@@ -646,9 +648,9 @@ namespace solvaRa.Views
             }
             if (!defineVariable.restaurant.vDoNotUseDineInForWebOrder)
             {
-                tempitemDisplay = new itemDisplay(defineVariable.OrderType.DineIn);
-                tempitemDisplay.vID = defineVariable.OrderType.DineIn;
-                tempitemDisplay.vText = takeOrderFunction.getOrderTypeName(defineVariable.OrderType.DineIn, globalVariable.maskLang);
+                tempitemDisplay = new itemDisplay(defineVariable.orderTypeDineIn);
+                tempitemDisplay.vID = defineVariable.orderTypeDineIn;
+                tempitemDisplay.vText = takeOrderFunction.getOrderTypeName(defineVariable.orderTypeDineIn, globalVariable.maskLang);
                 tempitemDisplay.vItemHeight = localOrderTypeItemHeight;
                 tempitemDisplay.vImageHeight = tempitemDisplay.vItemHeight - localOrderTypeImageHeight;
                 tempitemDisplay.vItemWidth = localOrderTypeItemWidth;
@@ -689,10 +691,10 @@ namespace solvaRa.Views
             globalVariable.currentOrder.vTaxRate = takeOrderFunction.getRstTax(globalVariable.currentOrder.vOrderType);
             globalVariable.currentOrder.vInitialOrderBy = localUserID;
             globalVariable.currentOrder.vInitialOrderTime = DateTime.Now;
-            globalVariable.currentOrder.vTypeOrder = (int)defineVariable.TypeOrder.WebOrder;
+            globalVariable.currentOrder.vTypeOrder = (int)defineVariable.typeOfOrder.webOrder;
             globalVariable.currentOrder.vStoreID = initStoreID;
 
-            globalVariable.currentOrder.setAppVersion(globalVariable.appVersion);
+            globalVariable.currentOrder.setAppVersion(globalVariable.versionNo);
             globalVariable.currentOrder.setIsUseOfflinePartialPayment(true);
             globalVariable.globleClientTakeOrderMode = defineVariable.typeClientTakeOrderMode.BulidNewOrderFromStoreSetting;
         }
@@ -703,7 +705,7 @@ namespace solvaRa.Views
 
             globalVariable.currentOrder.vOrderType = localSelectOrderType;
             globalVariable.currentOrder = takeOrderFunction.reBuildWebOrderSetting(ref globalVariable.currentOrder, defineVariable.restaurant, tempNow);
-            globalVariable.currentOrder.setAppVersion(globalVariable.appVersion);
+            globalVariable.currentOrder.setAppVersion(globalVariable.versionNo);
 
             localPlaceOrderTimeType = 0;
             if (localPlaceOrderTimeType == 1)                                 //  Customize

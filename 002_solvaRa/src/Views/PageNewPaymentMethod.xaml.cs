@@ -4,7 +4,9 @@ using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
 using velmeTia;
 using static velmeTia.defineVariable;
+using Xamarin.Forms.PlatformConfiguration;
 using Xamarin.Forms.PlatformConfiguration.iOSSpecific;
+using Page = Xamarin.Forms.PlatformConfiguration.iOSSpecific.Page;
 
 namespace solvaRa.Views
 {

@@ -49,7 +49,7 @@ namespace solvaRa.Views
                     if (isShowDishSendTime == true && globalVariable.currentOrder.vDish[i].vStatus.ToString() == "Sent")
                     {
                         localNewRow.vText = localNewRow.vText + " [T=" + globalVariable.currentOrder.vDish[i].vPrintTime.ToString("HH:mm") + "] " +
-                            " [Add By: " + takeOrderFunction.getEmployeeName(globalVariable.currentOrder.vDish[i].vAddBy, defineVariable.nameAction.drEmployeeShortName) + "]";
+                            " [Add By: " + takeOrderFunction.getEmployeeName(globalVariable.currentOrder.vDish[i].vAddBy, defineVariable.nameAction.firstAndInitalLastName) + "]";
                     }
 
                     if (localIsFreeItem == true && globalVariable.currentOrder.vDish[i].vPrice == 0)
@@ -218,8 +218,8 @@ namespace solvaRa.Views
             {
                 localStrTemp = takeOrderFunction.getOrderTypeName(globalVariable.currentOrder.vOrderType, globalVariable.maskLang)
                     + " " + globalVariable.currentOrder.vAutoSendTime.DayOfWeek.ToString()
-                    + " @ " + posCommonApi.FormatDateTime(globalVariable.currentOrder.vAutoSendTime, posCommonApi.DateFormat.HHmm)
-                    + " - " + posCommonApi.FormatDateTime(globalVariable.currentOrder.vAutoSendTime.AddMinutes(15), posCommonApi.DateFormat.HHmm);
+                    + " @ " + posCommonApi.FormatDateTime(globalVariable.currentOrder.vAutoSendTime, posCommonApi.DateFormat.ShortTime)
+                    + " - " + posCommonApi.FormatDateTime(globalVariable.currentOrder.vAutoSendTime.AddMinutes(15), posCommonApi.DateFormat.ShortTime);
             }
 
             localStrTemp = localStrTemp
@@ -246,19 +246,19 @@ namespace solvaRa.Views
             itemDisplay localItem1 = new itemDisplay();
 
             localItem1 = new itemDisplay();
-            localItem1.vText = posCommonApi.getTextOfItem(msgSubtotal) + ":";
-            localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vSubTotal);
+            localItem1.vText = msgSubtotal + ":";
+            localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vSubTotal);
             localItem1.vBackgroundColorObject = Color.Transparent;
             listOrderTotalDisplay.Add(localItem1);
 
             if (globalVariable.currentOrder.vDiscount != 0)
             {
-                string localDiscountType = takeOrderFunction.getDiscountTypeName(globalVariable.currentOrder.vXmlNote, globalVariable.currentOrder.getDiscountType(), globalVariable.maskLang);
+                string localDiscountType = takeOrderFunction.getDiscountName(globalVariable.maskLang, takeOrderFunction.getDiscountType(globalVariable.currentOrder.vXmlNote));
                 if (globalVariable.currentOrder.vIsDiscountByPercent == true)
                 {
                     localItem1 = new itemDisplay();
                     localItem1.vText = (globalVariable.currentOrder.vDiscountRate * 100).ToString("0.00") + "% " + localDiscountType + ":";
-                    localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vDiscount);
+                    localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vDiscount);
                     localItem1.vBackgroundColorObject = Color.Transparent;
                     localItem1.vForegroundColorObject = localImportColor;
                     listOrderTotalDisplay.Add(localItem1);
@@ -267,7 +267,7 @@ namespace solvaRa.Views
                 {
                     localItem1 = new itemDisplay();
                     localItem1.vText = localDiscountType + ":";
-                    localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vDiscount);
+                    localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vDiscount);
                     localItem1.vBackgroundColorObject = Color.Transparent;
                     localItem1.vForegroundColorObject = localImportColor;
                     listOrderTotalDisplay.Add(localItem1);
@@ -280,7 +280,7 @@ namespace solvaRa.Views
                 {
                     localItem1 = new itemDisplay();
                     localItem1.vText = (globalVariable.currentOrder.vVipDiscountRate * 100).ToString("0.00") + "% " + msgVipDiscount + ":";
-                    localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vVipDiscount);
+                    localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vVipDiscount);
                     localItem1.vBackgroundColorObject = Color.Transparent;
                     localItem1.vForegroundColorObject = localImportColor;
                     listOrderTotalDisplay.Add(localItem1);
@@ -290,7 +290,7 @@ namespace solvaRa.Views
                     localItem1 = new itemDisplay();
 
                     localItem1.vText = msgVipDiscount + ":";
-                    localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vVipDiscount);
+                    localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vVipDiscount);
                     localItem1.vBackgroundColorObject = Color.Transparent;
                     localItem1.vForegroundColorObject = localImportColor;
                     listOrderTotalDisplay.Add(localItem1);
@@ -307,7 +307,7 @@ namespace solvaRa.Views
                 {
                     localItem1 = new itemDisplay();
                     localItem1.vText = (globalVariable.currentOrder.vCouponRate * 100).ToString("0.00") + "% " + localDiscountTypeName + ":";
-                    localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vCoupon);
+                    localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vCoupon);
                     localItem1.vBackgroundColorObject = Color.Transparent;
                     localItem1.vForegroundColorObject = localImportColor;
                     listOrderTotalDisplay.Add(localItem1);
@@ -317,7 +317,7 @@ namespace solvaRa.Views
                     localItem1 = new itemDisplay();
 
                     localItem1.vText = localDiscountTypeName + ":";
-                    localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vCoupon);
+                    localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vCoupon);
                     localItem1.vBackgroundColorObject = Color.Transparent;
                     localItem1.vForegroundColorObject = localImportColor;
                     listOrderTotalDisplay.Add(localItem1);
@@ -332,7 +332,7 @@ namespace solvaRa.Views
                 {
                     localItem1 = new itemDisplay();
                     localItem1.vText = (globalVariable.currentOrder.vMiscChargeRate * 100).ToString("0.00") + "% " + takeOrderFunction.getMiscChargeName(globalVariable.maskLang) + ":";
-                    localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vMiscCharge);
+                    localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vMiscCharge);
                     localItem1.vBackgroundColorObject = Color.Transparent;
                     listOrderTotalDisplay.Add(localItem1);
                 }
@@ -341,7 +341,7 @@ namespace solvaRa.Views
                     localItem1 = new itemDisplay();
 
                     localItem1.vText = takeOrderFunction.getMiscChargeName(globalVariable.maskLang) + ":";
-                    localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vMiscCharge);
+                    localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vMiscCharge);
                     localItem1.vBackgroundColorObject = Color.Transparent;
                     listOrderTotalDisplay.Add(localItem1);
 
@@ -353,7 +353,7 @@ namespace solvaRa.Views
                 localItem1 = new itemDisplay();
 
                 localItem1.vText = msgDeliveryFee + ":";
-                localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vDeliveryFee);
+                localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vDeliveryFee);
                 localItem1.vBackgroundColorObject = Color.Transparent;
                 listOrderTotalDisplay.Add(localItem1);
 
@@ -375,7 +375,7 @@ namespace solvaRa.Views
                 localItem1 = new itemDisplay();
 
                 localItem1.vText = msgTax + ":";
-                localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vTax);
+                localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vTax);
                 localItem1.vBackgroundColorObject = Color.Transparent;
                 listOrderTotalDisplay.Add(localItem1);
             }
@@ -398,7 +398,7 @@ namespace solvaRa.Views
                 {
                     localItem1 = new itemDisplay();
                     localItem1.vText = (globalVariable.currentOrder.vMiscChargeRate * 100).ToString("0.00") + "% " + takeOrderFunction.getMiscChargeName(globalVariable.maskLang) + ":";
-                    localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vMiscCharge);
+                    localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vMiscCharge);
                     localItem1.vBackgroundColorObject = Color.Transparent;
                     listOrderTotalDisplay.Add(localItem1);
                 }
@@ -407,7 +407,7 @@ namespace solvaRa.Views
                     localItem1 = new itemDisplay();
 
                     localItem1.vText = takeOrderFunction.getMiscChargeName(globalVariable.maskLang) + ":";
-                    localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vMiscCharge);
+                    localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vMiscCharge);
                     localItem1.vBackgroundColorObject = Color.Transparent;
                     listOrderTotalDisplay.Add(localItem1);
 
@@ -421,7 +421,7 @@ namespace solvaRa.Views
                     localItem1 = new itemDisplay();
 
                     localItem1.vText = (globalVariable.currentOrder.vTipRate * 100).ToString("0.00") + "% " + msgTip + ":";
-                    localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vTip);
+                    localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vTip);
                     localItem1.vBackgroundColorObject = Color.Transparent;
                     listOrderTotalDisplay.Add(localItem1);
                 }
@@ -430,7 +430,7 @@ namespace solvaRa.Views
                     localItem1 = new itemDisplay();
 
                     localItem1.vText = msgTip + ":";
-                    localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vTip);
+                    localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vTip);
                     localItem1.vBackgroundColorObject = Color.Transparent;
                     listOrderTotalDisplay.Add(localItem1);
 
@@ -442,7 +442,7 @@ namespace solvaRa.Views
                 localItem1 = new itemDisplay();
 
                 localItem1.vText = msgSplitAmount + ":";
-                localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vSplitAmount);
+                localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vSplitAmount);
                 localItem1.vBackgroundColorObject = Color.Transparent;
                 listOrderTotalDisplay.Add(localItem1);
             }
@@ -452,7 +452,7 @@ namespace solvaRa.Views
                 localItem1 = new itemDisplay();
 
                 localItem1.vText = msgRoundOffAmount + ":";
-                localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vRoundOffMoney);
+                localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vRoundOffMoney);
                 localItem1.vBackgroundColorObject = Color.Transparent;
                 listOrderTotalDisplay.Add(localItem1);
             }
@@ -467,7 +467,7 @@ namespace solvaRa.Views
                 {
                     localItem1 = new itemDisplay();
                     localItem1.vText = (globalVariable.currentOrder.vCouponRate * 100).ToString("0.00") + "% " + localDiscountTypeName + ":";
-                    localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vCoupon);
+                    localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vCoupon);
                     localItem1.vBackgroundColorObject = Color.Transparent;
                     localItem1.vForegroundColorObject = localImportColor;
                     listOrderTotalDisplay.Add(localItem1);
@@ -477,7 +477,7 @@ namespace solvaRa.Views
                     localItem1 = new itemDisplay();
 
                     localItem1.vText = localDiscountTypeName + ":";
-                    localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vCoupon);
+                    localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vCoupon);
                     localItem1.vBackgroundColorObject = Color.Transparent;
                     localItem1.vForegroundColorObject = localImportColor;
                     listOrderTotalDisplay.Add(localItem1);
@@ -489,7 +489,7 @@ namespace solvaRa.Views
             localItem1 = new itemDisplay();
 
             localItem1.vText = msgTotal + ":";
-            localItem1.vStrPrice = posCommonApi.toCurrency(globalVariable.currentOrder.vTotal);
+            localItem1.vStrPrice = posCommonApi.FormatCurrency(globalVariable.currentOrder.vTotal);
             localItem1.vBackgroundColorObject = Color.Transparent;
             listOrderTotalDisplay.Add(localItem1);
 

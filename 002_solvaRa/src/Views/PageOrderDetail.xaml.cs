@@ -356,7 +356,7 @@ namespace solvaRa.Views
             }
             catch (Exception exceptionError)
             {
-                globalVariable.displayError(exceptionError, defineVariable.errorType.showMsgBox, true, "Tip Option", true);
+                globalVariable.displayError(exceptionError, defineVariable.errorType.application, true, "Tip Option", true);
                 btnTip.IsEnabled = true;
             }
         }

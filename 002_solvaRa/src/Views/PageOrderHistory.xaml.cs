@@ -76,7 +76,7 @@ namespace solvaRa.Views
             foreach(order _items in _orderlist)
             {
                 _itemDisplay= new itemDisplay(_items, 90, 90, "", 90, 90, false, null, "logo.png");
-                _itemDisplay.vLeftText ="#" + _items.vWebOrderInvoiceNo.ToString()+" - "+ posCommonApi.FormatDateTime(_items.vCheckInTime, posCommonApi.DateFormat.DDMMYYYYHHNN);
+                _itemDisplay.vLeftText ="#" + _items.vWebOrderInvoiceNo.ToString()+" - "+ posCommonApi.FormatDateTime(_items.vCheckInTime, posCommonApi.DateFormat.GeneralDate);
                 _itemDisplay.vCenterText = _items.vOrderStatus;
                 _itemDisplay.vRightText = posCommonApi.FormatCurrency(_items.vTotal);
                 listItemDisplay.Add(_itemDisplay);

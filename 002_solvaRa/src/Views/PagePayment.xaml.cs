@@ -58,7 +58,7 @@ namespace solvaRa.Views
             }
             catch (Exception ex)
             {
-                globalVariable.displayError(ex, defineVariable.errorType.DisplayToUser,true , "Apple Pay Error");
+                globalVariable.displayError(ex, defineVariable.errorType.application,true , "Apple Pay Error");
                 setLockForPayment(false, 0);
 
             }
@@ -80,7 +80,7 @@ namespace solvaRa.Views
             }
             catch (Exception ex)
             {
-            globalVariable.displayError(ex, defineVariable.errorType.DisplayToUser,true, "Google Pay Error");
+            globalVariable.displayError(ex, defineVariable.errorType.application,true, "Google Pay Error");
                 setLockForPayment(false, 0);
 
             }
@@ -401,11 +401,11 @@ namespace solvaRa.Views
             initialSystemControl();
             if (Device.RuntimePlatform=="iOS")
             {
-                localOrder.setOrderFromPlatform((int)defineVariable.orderPlatform.orderFromOnlinePhone);
+                localOrder.setOrderFromPlatform((int)defineVariable.typeOrderFromPlatform.apple);
             }
             else if (Device.RuntimePlatform == "Android")
             {
-                localOrder.setOrderFromPlatform((int)defineVariable.orderPlatform.orderFromOnlineTablet);
+                localOrder.setOrderFromPlatform((int)defineVariable.typeOrderFromPlatform.android);
             }
             MessagingCenter.Subscribe<App,bool>(this, "googlePayButtonAvaiable", (sender,arg)=>
             {
@@ -584,7 +584,7 @@ namespace solvaRa.Views
             if (defineVariable.restaurant.vIsUseCashCoupon == true)
             {
                 int tempCouponType = localOrder.getCouponType();
-                if ((tempCouponType == (int)globleVariableApplication.couponType.NoCoupon) || (tempCouponType == (int)globleVariableApplication.couponType.cashVouture))
+                if ((tempCouponType == (int)defineVariable.typeCoupon.regularCoupon) || (tempCouponType == (int)defineVariable.typeCoupon.CashDiscountCoupon))
                 {
                     if (initPaymentID == "Cash")
                     {
@@ -609,7 +609,7 @@ namespace solvaRa.Views
                             localOrder.vIsCouponByPercent = false;
 
                         }
-                        localOrder.setCouponType((int)globleVariableApplication.couponType.cashVouture);
+                        localOrder.setCouponType((int)defineVariable.typeCoupon.CashDiscountCoupon);
                     }
                     else
                     {
@@ -617,11 +617,11 @@ namespace solvaRa.Views
                         localOrder.vCouponRate = 0;
                         localOrder.vCouponID = "";
                         localOrder.vIsCouponByPercent = false;
-                        localOrder.setCouponType((int)globleVariableApplication.couponType.NoCoupon);
+                        localOrder.setCouponType((int)defineVariable.typeCoupon.regularCoupon);
                     }
                     localOrder.calculateOrder();
                     lblTitle.Text = "Payment " + posCommonApi.FormatCurrency(localOrder.vTotal);
-                    lblCboPaymethod.Text = "Pay in cash and get " + defineVariable.restaurant.vStrCashCouponAmount + " " + takeOrderFunction.getTypeCouponName("", (int)globleVariableApplication.couponType.cashVouture);
+                    lblCboPaymethod.Text = "Pay in cash and get " + defineVariable.restaurant.vStrCashCouponAmount + " " + takeOrderFunction.getTypeCouponName("", (int)defineVariable.typeCoupon.CashDiscountCoupon);
                     
                     lblCboPaymethod.IsVisible = true;
 

@@ -6,6 +6,7 @@ using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
 using Xamarin.Forms.PlatformConfiguration;
 using Xamarin.Forms.PlatformConfiguration.iOSSpecific;
+using Page = Xamarin.Forms.Page;
 
 using Plugin.FirebasePushNotification;
 
@@ -68,7 +69,7 @@ namespace solvaRa.Views
                     string tempS = "";
                     giftCard tempGiftcard = tempPage.BindingContext as giftCard;
                     tempS = "eGiftCard#:" + takeOrderFunction.getHideCreditCard(tempGiftcard.vID) + Environment.NewLine
-                            + "Balance:" + tempGiftcard.vBalance.FormatCurrency();
+                            + "Balance:" + posCommonApi.FormatCurrency(tempGiftcard.vBalance);
                     if(tempGiftcard.vBalance >= globalVariable.currentOrder.vTotal)
                     {
                         tempS += Environment.NewLine + "Are you sure want this eGiftCard?";
@@ -108,9 +109,9 @@ namespace solvaRa.Views
                     else
                     {
                         tempS = "eGiftCard#:" + takeOrderFunction.getHideCreditCard(tempGiftCard.vID) + Environment.NewLine
-                                + "Balance:" + tempGiftCard.vBalance.FormatCurrency();
+                                + "Balance:" + posCommonApi.FormatCurrency(tempGiftCard.vBalance);
                         globalVariable.currentOrder.calculatePartialAmountTotal();
-                        if (tempGiftCard.vBalance >= (globalVariable.currentOrder.vTotal - globalVariable.currentOrder.getTotalPartialPaymentAmount()).myMathRound(2))
+                        if (tempGiftCard.vBalance >= posCommonApi.myMathRound(globalVariable.currentOrder.vTotal - globalVariable.currentOrder.getTotalPartialPaymentAmount(), 2))
                         {
                             tempS += Environment.NewLine + "Are you sure want this eGiftCard?";
                             if (await DisplayAlert("eGifCard", tempS, "Yes", "No"))
@@ -129,7 +130,7 @@ namespace solvaRa.Views
                             globalVariable.currentOrder.calculatePartialAmountTotal();
                             displayTotal();
                             tempS += Environment.NewLine + "The balance is not enough for this order" + Environment.NewLine
-                                  + "you still need to pay remaind balance:" + (globalVariable.currentOrder.vTotal - globalVariable.currentOrder.getTotalPartialPaymentAmount()).FormatCurrency();
+                                  + "you still need to pay remaind balance:" + posCommonApi.FormatCurrency(globalVariable.currentOrder.vTotal - globalVariable.currentOrder.getTotalPartialPaymentAmount());
                             await DisplayAlert("eGifCard", tempS,"Ok");
                         }
                     }
@@ -156,7 +157,7 @@ namespace solvaRa.Views
             }
             catch(Exception ex)
             {
-                globalVariable.displayError(ex, defineVariable.errorType.api, true, "Apple Pay Error");
+                globalVariable.displayError(ex, defineVariable.errorType.application, true, "Apple Pay Error");
             }
             finally
             {
@@ -180,7 +181,7 @@ namespace solvaRa.Views
             }
             catch (Exception ex)
             {
-                globalVariable.displayError(ex, defineVariable.errorType.api, true, "Google Pay Error");
+                globalVariable.displayError(ex, defineVariable.errorType.application, true, "Google Pay Error");
             }
             finally
             {
@@ -195,7 +196,7 @@ namespace solvaRa.Views
                 await DisplayAlert("Require","Delivery Address","Ok");
                 return false;
             }
-            if(!initIsSkipCreditCardCheck && localPaymentMethod.vID == "" && getSelectPaymentType().isCreditCard())
+            if(!initIsSkipCreditCardCheck && localPaymentMethod.vID == "" && takeOrderFunction.isCreditCard(getSelectPaymentType()))
             {
                 await DisplayAlert("Require", "Credit Card Infomaton", "Ok");
                 return false;
@@ -224,7 +225,7 @@ namespace solvaRa.Views
                 globalVariable.currentOrder.vCustomerInfo = getFromScreen(defineVariable.restaurant, getSelectPaymentType());
                 globalVariable.currentOrder.vCustomerInfo.vCustomerID = globalVariable.currentOrder.vOrderID;
                 string tempReturnMsg = "";
-                if (!getSelectPaymentType().isCreditCard())
+                if (!takeOrderFunction.isCreditCard(getSelectPaymentType()))
                 {
                     tempReturnMsg = "";
                 }
@@ -260,7 +261,7 @@ namespace solvaRa.Views
             {
                 tempReturnMsg = "Your eGiftCard#:" + takeOrderFunction.getHideCreditCard(initPaymentTypeID) + Environment.NewLine + " was  succesfully charged." + Environment.NewLine;
             }
-            else if (!initPaymentType.isCreditCard())
+            else if (!takeOrderFunction.isCreditCard(initPaymentType))
             {
                 tempReturnMsg = "";
             }
@@ -292,13 +293,13 @@ namespace solvaRa.Views
             order tempOrder = await globalVariable.posWcf.payWebOrder(initLoginID, initTypeTransaction, initOrder);
             if ((tempOrder.vOrderID != "") && (tempOrder.vErrorMsg == ""))
             {
-                if(tempOrder.isUsePartialPayment() && tempOrder.vTotal != tempOrder.getTotalPartialPaymentAmount().myMathRound(2))
+                if(tempOrder.isUsePartialPayment() && tempOrder.vTotal != posCommonApi.myMathRound(tempOrder.getTotalPartialPaymentAmount(), 2))
                 {
                     globalVariable.currentOrder = tempOrder;
                     displayTotal();
                     tempStatus = false;
                     localWaitingPaymentResult = 4;
-                    displayPaymentResult("Please continue to pay remaind balance:" + (globalVariable.currentOrder.vTotal - globalVariable.currentOrder.getTotalPartialPaymentAmount()).FormatCurrency());
+                    displayPaymentResult("Please continue to pay remaind balance:" + posCommonApi.FormatCurrency(globalVariable.currentOrder.vTotal - globalVariable.currentOrder.getTotalPartialPaymentAmount()));
                 }
                 else
                 {
@@ -307,7 +308,7 @@ namespace solvaRa.Views
                     globalVariable.globleIsFinishSubmitOrder = true;
                     string tempMsg = "The order was submited."
                                      + Environment.NewLine + "Web order#:" + tempOrder.vWebOrderInvoiceNo.ToString()
-                                     + Environment.NewLine + "Total Paid:" + tempOrder.vTotal.FormatCurrency();
+                                     + Environment.NewLine + "Total Paid:" + posCommonApi.FormatCurrency(tempOrder.vTotal);
                     if (tempOrder.isUsePartialPayment())
                     {
                         List<string> tempPaymentMsg = tempOrder.getPartialPaymentInfoInList();
@@ -431,7 +432,7 @@ namespace solvaRa.Views
             if(cboPaymethod.SelectedItem != null)
             {
                 string tempPaymentID = this.listPaymentType.FirstOrDefault(x => x.Value == cboPaymethod.SelectedItem.ToString()).Key;
-                if (tempPaymentID.isCreditCard())
+                if (takeOrderFunction.isCreditCard(tempPaymentID))
                 {
                     sLPaymentMethod.IsVisible = true;
                 }
@@ -455,7 +456,7 @@ namespace solvaRa.Views
 
         void displayTotal()
         {
-            this.lblTitle.Text = "Payment " + (globalVariable.currentOrder.vTotal - globalVariable.currentOrder.getTotalPartialPaymentAmount()).FormatCurrency();
+            this.lblTitle.Text = "Payment " + posCommonApi.FormatCurrency(globalVariable.currentOrder.vTotal - globalVariable.currentOrder.getTotalPartialPaymentAmount());
         }
 
         void initialSystemControl()
@@ -695,7 +696,7 @@ namespace solvaRa.Views
             string tempRemark1 = globalVariable.currentOrder.vCustomerInfo.getRemark1();
             globalVariable.currentOrder.vCustomerFName = tempCustomerInfo.vFirstName;
             globalVariable.currentOrder.vCustomerLName = tempCustomerInfo.vLastName;
-            if (tempPaymentType.isCreditCard())
+            if (takeOrderFunction.isCreditCard(tempPaymentType))
             {
                 tempCustomerInfo.vComment = "<Remark1>" + tempRemark1 + "</Remark1><cc>" + this.localPaymentMethod.vAccount + "</cc><ccExpDate>" + this.localPaymentMethod.vExpireDate + "</ccExpDate><kitchenRemark></kitchenRemark>";
                 tempCustomerInfo.vComment += "<cardType>" + tempPaymentType + "</cardType>";
@@ -755,25 +756,25 @@ namespace solvaRa.Views
             if (defineVariable.restaurant.vIsUseCashCoupon)
             {
                 int tempTypeCoupon = globalVariable.currentOrder.getCouponType();
-                if (tempTypeCoupon == (int)defineVariable.CouponType.none || tempTypeCoupon == (int)defineVariable.CouponType.payCashCoupon)
+                if (tempTypeCoupon == (int)defineVariable.typeCoupon.regularCoupon || tempTypeCoupon == (int)defineVariable.typeCoupon.CashDiscountCoupon)
                 {
                     if (initPaymentID == "Cash")
                     {
                         if (defineVariable.restaurant.vStrCashCouponAmount.Contains("%"))
                         {
                             globalVariable.currentOrder.vCoupon = 0;
-                            globalVariable.currentOrder.vCouponRate = (posCommonApi.Val(posCommonApi.getPercentageOff(defineVariable.restaurant.vStrCashCouponAmount)) / 100).myMathRound(2);
+                            globalVariable.currentOrder.vCouponRate = posCommonApi.myMathRound(posCommonApi.Val(posCommonApi.getPercentageOff(defineVariable.restaurant.vStrCashCouponAmount)) / 100, 2);
                             globalVariable.currentOrder.vCouponID = "";
                             globalVariable.currentOrder.vIsCouponByPercent = true;
                         }
                         else
                         {
-                            globalVariable.currentOrder.vCoupon = (posCommonApi.Val(defineVariable.restaurant.vStrCashCouponAmount) / 100).myMathRound(2);
+                            globalVariable.currentOrder.vCoupon = posCommonApi.myMathRound(posCommonApi.Val(defineVariable.restaurant.vStrCashCouponAmount) / 100, 2);
                             globalVariable.currentOrder.vCouponRate = 0;
                             globalVariable.currentOrder.vCouponID = "";
                             globalVariable.currentOrder.vIsCouponByPercent = false;
                         }
-                        globalVariable.currentOrder.setCouponType((int)defineVariable.CouponType.payCashCoupon);
+                        globalVariable.currentOrder.setCouponType((int)defineVariable.typeCoupon.CashDiscountCoupon);
                     }
                     else
                     {
@@ -781,11 +782,11 @@ namespace solvaRa.Views
                         globalVariable.currentOrder.vCouponRate = 0;
                         globalVariable.currentOrder.vCouponID = "";
                         globalVariable.currentOrder.vIsCouponByPercent = false;
-                        globalVariable.currentOrder.setCouponType((int)defineVariable.CouponType.none);
+                        globalVariable.currentOrder.setCouponType((int)defineVariable.typeCoupon.regularCoupon);
                     }
                     globalVariable.currentOrder.calculateOrder();
-                    this.lblTitle.Text = "Payment " + globalVariable.currentOrder.vTotal.FormatCurrency();
-                    this.lblCboPaymethod.Text = "Pay in cash and get " + defineVariable.restaurant.vStrCashCouponAmount + " " + takeOrderFunction.getTypeCouponName("", (int)defineVariable.CouponType.payCashCoupon);
+                    this.lblTitle.Text = "Payment " + posCommonApi.FormatCurrency(globalVariable.currentOrder.vTotal);
+                    this.lblCboPaymethod.Text = "Pay in cash and get " + defineVariable.restaurant.vStrCashCouponAmount + " " + takeOrderFunction.getTypeCouponName("", (int)defineVariable.typeCoupon.CashDiscountCoupon);
                     this.lblCboPaymethod.IsVisible = true;
                 }
             }
@@ -941,13 +942,13 @@ namespace solvaRa.Views
             string tempMsg = "";
             if (initOrder.getWebOrderPaymentID() != "")
             {
-                tempMsg = "Your " + (initOrder.vPaymentType.getPaymentTypeName()) + " " + initOrder.getWebOrderPaymentID().getHideCreditCard() + Environment.NewLine + " was  succesfully charged." + Environment.NewLine;
+                tempMsg = "Your " + (takeOrderFunction.getPaymentTypeName(initOrder.vPaymentType, globalVariable.maskLang)) + " " + takeOrderFunction.getHideCreditCard(initOrder.getWebOrderPaymentID()) + Environment.NewLine + " was  succesfully charged." + Environment.NewLine;
             }
             globalVariable.globleIsFinishSubmitOrder = true;
 
             string tempMsgForOrderInfo = "The order was submited."
                                             + Environment.NewLine + "Web order#:" + tempOrder.vWebOrderInvoiceNo.ToString()
-                                            + Environment.NewLine + "Total Paid:" + tempOrder.vTotal.FormatCurrency();
+                                            + Environment.NewLine + "Total Paid:" + posCommonApi.FormatCurrency(tempOrder.vTotal);
             if (tempOrder.isUsePartialPayment())
             {
                 List<string> tempPaymentMsg = tempOrder.getPartialPaymentInfoInList();

@@ -23,7 +23,7 @@ namespace solvaRa.Views
         private async void BtnConfirmDateAndTime_Clicked(object sender, EventArgs e)
         {
             DateTime tempDateTime; returnData tempReturnData;
-            globalVariable.globleInputString = posCommonApi.FormatDateTime(this.dPPickDate.Date, posCommonApi.DateFormat.INV) + " " + this.tpTime.Time.ToString();
+            globalVariable.globleInputString = posCommonApi.FormatDateTime(this.dPPickDate.Date, posCommonApi.DateFormat.ShortDate) + " " + this.tpTime.Time.ToString();
             tempReturnData = new returnData();
             tempDateTime = Convert.ToDateTime(globalVariable.globleInputString);
             DateTime localTime = await globalVariable.posWcf.getServerTime(

@@ -18,6 +18,8 @@ namespace solvaRa.Views
 		private customComboChoice localComboChoice;
 		private object localObj;
 		private string localBaseUri;
+		private Color localSelectionColor;
+		private Color localUnSelectionColor;
 		public myUserControlButtonItem3()
 		{
 			localName = "";

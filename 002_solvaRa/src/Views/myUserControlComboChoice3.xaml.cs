@@ -18,6 +18,8 @@ namespace solvaRa.Views
         private List<object> localListSelectItem = new List<object>();
         private double localTotalPrice;
         private string msgItems = "Items";
+        private Color localSelectionColor;
+        private Color localUnSelectionColor;
         private customComboChoice localCustomComboChoice;
         public event EventHandler itemClick;
 
@@ -206,14 +208,14 @@ namespace solvaRa.Views
                     else if (localObj is menuSubDish)
                     {
                         menuSubDish localSubDish = (menuSubDish)localObj;
-                        int localIsSize = (int)ItemPrice.isDefualt;
+                        int localIsSize = (int)ItemPrice.notSetSize;
                         if (localSubDish.vType == 1) //1:fix size, default size isDefault
                         {
                             if (localCustomComboChoice.vIsPopUpSelectSizeWithRequest == true)
                             {
                                 if (localSubDish.vDefaultSize == -1)
                                 {
-                                    localIsSize = (int)ItemPrice.isDefualt;
+                                    localIsSize = (int)ItemPrice.notSetSize;
                                 }
                                 else
                                 {
@@ -224,7 +226,7 @@ namespace solvaRa.Views
                             }
                             else
                             {
-                                if ((localSubDish.getTypeRequest() == (int)menuNoDish.requestOtherDish) || (localSubDish.getTypeRequest() == (int)menuNoDish.requestBreadType))
+                                if ((localSubDish.getTypeRequest() == (int)typeRequest.mergeDish) || (localSubDish.getTypeRequest() == (int)typeRequest.mergeDishUseSubDishPrice))
                                 {
                                     localSubTotal = takeOrderFunction.getMenuDishAndRequestWithPrice(localCustomComboChoice.vLocalOrder, localCustomComboChoice.vMenuDish, localSubDish, localIsSize);
                                     total = total + (localCustomComboChoice.vQty * localSubTotal);

@@ -75,7 +75,7 @@ namespace solvaRa.Views
                 itE.vText = velmeTia.takeOrderFunction.getOrderDishNameForPrint(localOrderDish, globalVariable.maskLang, ref isFixPrice, 0, false, false, false, false);
                 if (isShowDishSendTime && localOrderDish.vStatus.ToString() == "Sent")
 
-                    itE.vText = " [T=" + localOrderDish.vPrintTime.ToString("HH:mm") + "] [Add By: " + velmeTia.takeOrderFunction.getEmployeeName(localOrderDish.vAddBy, velmeTia.defineVariable.nameAction.Online) + "]";
+                    itE.vText = " [T=" + localOrderDish.vPrintTime.ToString("HH:mm") + "] [Add By: " + velmeTia.takeOrderFunction.getEmployeeName(localOrderDish.vAddBy, velmeTia.defineVariable.nameAction.firstAndInitalLastName) + "]";
 
                 if (isFixPrice == true && localOrderDish.vPrice == 0)
                 {
