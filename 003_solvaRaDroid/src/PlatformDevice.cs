@@ -7,6 +7,8 @@ using System;
 using Xamarin.Forms;
 using static Android.Gms.Wallet.WalletConstants;
 
+[assembly: Dependency(typeof(solvaRa.Droid.PlatformDevice))]
+
 namespace solvaRa.Droid
 {
     class PlatformDevice : IPlatformDevice

@@ -9,6 +9,41 @@ namespace solvaRa.Droid {
     ///  </summary>
     public partial class Resource {
         
+        public partial class Drawable {
+            
+            // aapt resource value: 0x7f080000
+            public const int googlepayButton_Google_V2 = 2131230720;
+            
+            static Drawable() {
+                global::Android.Runtime.ResourceIdManager.UpdateIdValues();
+            }
+            
+            private Drawable() {
+            }
+        }
+        
+        public partial class Layout {
+            
+            // aapt resource value: 0x7f0b0000
+            public const int Tabbar = 2131427328;
+            
+            // aapt resource value: 0x7f0b0001
+            public const int Toolbar = 2131427329;
+            
+            static Layout() {
+                global::Android.Runtime.ResourceIdManager.UpdateIdValues();
+            }
+            
+            private Layout() {
+            }
+        }
+        
+        public partial class Style {
+            
+            // aapt resource value: 0x7f100000
+            public const int MainTheme = 2131755008;
+        }
+        
         public partial class Styleable {
             
             private Styleable() {
