@@ -1,0 +1,68 @@
+using solvaRa.Views;
+using velmeTia;
+using AndroidHost;
+using Xamarin.Forms;
+using Xamarin.Forms.Platform.Android;
+using Xunit;
+
+namespace solvaRa.Droid.Tests
+{
+    public class MainActivityTests
+    {
+        static Phone StartPhone()
+        {
+            Phone phone = new Phone();
+            phone.Start(typeof(MainActivity).Assembly);
+            return phone;
+        }
+
+        [Fact]
+        public void StartShowsPageMainFromMainActivity()
+        {
+            Phone phone = StartPhone();
+
+            Assert.IsType<MainActivity>(phone.Activity);
+            Assert.IsType<PageMain>(Platform.Current.ShownPage);
+        }
+
+        [Fact]
+        public void BackIsIgnoredWhileDisabledElseGoesBack()
+        {
+            Phone phone = StartPhone();
+            Platform.Current.Application.MainPage.Navigation.PushAsync(new ContentPage());
+            phone.Settle();
+
+            globalVariable.globleIsDisableBackButton = true;
+            phone.Back();
+            phone.Settle();
+            Assert.IsType<ContentPage>(Platform.Current.ShownPage);
+
+            globalVariable.globleIsDisableBackButton = false;
+            phone.Back();
+            phone.Settle();
+            Assert.IsType<PageMain>(Platform.Current.ShownPage);
+        }
+
+        [Fact]
+        public void GooglePayIsHiddenAndARequestEndsCancelled()
+        {
+            Phone phone = StartPhone();
+            defineVariable.restaurant.vIsSupportGooglePayForApp = true;
+            PagePayment page = new PagePayment { BindingContext = new order { vOrderID = "1", vTotal = 12.5 } };
+            Platform.Current.Application.MainPage.Navigation.PushModalAsync(page);
+            phone.Settle();
+            string[] answer = null;
+            MessagingCenter.Subscribe<App, string[]>(this, "googlePayRequestConfirm", (sender, arg) => answer = arg);
+
+            ((IButtonController)page.FindByName<ImageButton>("btnGooglePay")).SendClicked();
+            phone.Settle();
+            MessagingCenter.Unsubscribe<App, string[]>(this, "googlePayRequestConfirm");
+
+            Assert.False(page.FindByName<Frame>("sLGooglePay").IsVisible);
+            Assert.Equal(new[] { "", "", "" }, answer);
+            Assert.Null(Platform.Current.Dialog);
+            Assert.True(page.IsEnabled);
+            Assert.False(globalVariable.globleIsDisableBackButton);
+        }
+    }
+}
