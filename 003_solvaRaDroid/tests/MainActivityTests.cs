@@ -9,18 +9,17 @@ namespace solvaRa.Droid.Tests
 {
     public class MainActivityTests
     {
-        static Phone StartPhone()
+        readonly Phone phone = new Phone();
+
+        // Started before a test's body is compiled, since the app's statics (globalVariable) need Xamarin.Forms set up first.
+        public MainActivityTests()
         {
-            Phone phone = new Phone();
             phone.Start(typeof(MainActivity).Assembly);
-            return phone;
         }
 
         [Fact]
         public void StartShowsPageMainFromMainActivity()
         {
-            Phone phone = StartPhone();
-
             Assert.IsType<MainActivity>(phone.Activity);
             Assert.IsType<PageMain>(Platform.Current.ShownPage);
         }
@@ -28,7 +27,6 @@ namespace solvaRa.Droid.Tests
         [Fact]
         public void BackIsIgnoredWhileDisabledElseGoesBack()
         {
-            Phone phone = StartPhone();
             Platform.Current.Application.MainPage.Navigation.PushAsync(new ContentPage());
             phone.Settle();
 
@@ -46,7 +44,6 @@ namespace solvaRa.Droid.Tests
         [Fact]
         public void GooglePayIsHiddenAndARequestEndsCancelled()
         {
-            Phone phone = StartPhone();
             defineVariable.restaurant.vIsSupportGooglePayForApp = true;
             PagePayment page = new PagePayment { BindingContext = new order { vOrderID = "1", vTotal = 12.5 } };
             Platform.Current.Application.MainPage.Navigation.PushModalAsync(page);
