@@ -40,13 +40,13 @@ namespace Xamarin.Forms.Platform.Android
             Platform platform = new Platform(application, activity);
             Current = platform;
             MessagingCenter.Subscribe<Page, AlertArguments>(platform, Page.AlertSignalName, (sender, arguments) => platform.dialogs.Add(new PlatformDialog(
-                arguments.Title, arguments.Message, new[] { arguments.Accept, arguments.Cancel }, false, null,
+                arguments.Title, arguments.Message, new[] { arguments.Accept, arguments.Cancel }, null, null,
                 (button, text) => platform.Answered(() => arguments.SetResult(button != null && button == arguments.Accept)))));
             MessagingCenter.Subscribe<Page, ActionSheetArguments>(platform, Page.ActionSheetSignalName, (sender, arguments) => platform.dialogs.Add(new PlatformDialog(
-                arguments.Title, null, new[] { arguments.Destruction }.Concat(arguments.Buttons).Concat(new[] { arguments.Cancel }), false, null,
+                arguments.Title, null, new[] { arguments.Destruction }.Concat(arguments.Buttons).Concat(new[] { arguments.Cancel }), null, null,
                 (button, text) => platform.Answered(() => arguments.SetResult(button ?? arguments.Cancel)))));
             MessagingCenter.Subscribe<Page, PromptArguments>(platform, Page.PromptSignalName, (sender, arguments) => platform.dialogs.Add(new PlatformDialog(
-                arguments.Title, arguments.Message, new[] { arguments.Accept, arguments.Cancel }, true, arguments.InitialValue,
+                arguments.Title, arguments.Message, new[] { arguments.Accept, arguments.Cancel }, arguments.Placeholder ?? "", arguments.InitialValue,
                 (button, text) => platform.Answered(() => arguments.SetResult(button != null && button == arguments.Accept ? text : null)))));
             application.DescendantAdded += (sender, e) => EnableElement(e.Element);
             application.ModalPushing += (sender, e) =>
@@ -129,17 +129,18 @@ namespace Xamarin.Forms.Platform.Android
         }
     }
 
-    // An alert, action sheet or prompt on the phone's screen: its buttons (in the order shown) and, for a prompt, the text typed in.
+    // An alert, action sheet or prompt on the phone's screen: its buttons (in the order shown) and, for a prompt, its placeholder and
+    // the text typed in.
     public sealed class PlatformDialog
     {
         readonly Action<string, string> answer;
 
-        internal PlatformDialog(string initTitle, string initMessage, IEnumerable<string> initButtons, bool initTakesText, string initText, Action<string, string> initAnswer)
+        internal PlatformDialog(string initTitle, string initMessage, IEnumerable<string> initButtons, string initPlaceholder, string initText, Action<string, string> initAnswer)
         {
             Title = initTitle;
             Message = initMessage;
             Buttons = initButtons.Where(button => button != null).ToList();
-            TakesText = initTakesText;
+            Placeholder = initPlaceholder;
             Text = initText ?? "";
             answer = initAnswer;
         }
@@ -150,7 +151,8 @@ namespace Xamarin.Forms.Platform.Android
 
         public IReadOnlyList<string> Buttons { get; }
 
-        public bool TakesText { get; }
+        // Null for a dialog that takes no text.
+        public string Placeholder { get; }
 
         public string Text { get; set; }
 

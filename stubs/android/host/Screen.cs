@@ -74,9 +74,9 @@ namespace AndroidHost
             {
                 text.AppendLine(dialog.Message);
             }
-            if (dialog.TakesText)
+            if (dialog.Placeholder != null)
             {
-                WriteItem(0, "text: " + dialog.Text, null, value => dialog.Text = value);
+                WriteItem(0, "entry (" + dialog.Placeholder + "): " + dialog.Text, null, value => dialog.Text = value);
             }
             foreach (string button in dialog.Buttons)
             {
