@@ -57,7 +57,7 @@ namespace AndroidHost
             {
                 return Run(command);
             }
-            catch (ArgumentException e)
+            catch (CommandException e)
             {
                 Console.WriteLine("(" + e.Message + ")");
                 return true;

@@ -44,25 +44,30 @@ namespace AndroidHost
 
         public void Tap(int number)
         {
-            (GetItem(number).tap ?? throw new ArgumentException("[" + number + "] takes no tap"))();
+            (GetItem(number).tap ?? throw new CommandException("[" + number + "] takes no tap"))();
         }
 
         public void Type(int number, string value)
         {
-            (GetItem(number).type ?? throw new ArgumentException("[" + number + "] takes no typing"))(value);
+            (GetItem(number).type ?? throw new CommandException("[" + number + "] takes no typing"))(value);
         }
 
         // Presses the dialog's button named so.
         public void Answer(string button)
         {
-            (platform.Dialog ?? throw new ArgumentException("No dialog is shown")).Answer(button);
+            PlatformDialog dialog = platform.Dialog ?? throw new CommandException("No dialog is shown");
+            if (!dialog.Buttons.Contains(button))
+            {
+                throw new CommandException("The dialog has no button " + button);
+            }
+            dialog.Answer(button);
         }
 
         (Action tap, Action<string> type) GetItem(int number)
         {
             if (number < 1 || number > items.Count)
             {
-                throw new ArgumentException("No [" + number + "] on the screen");
+                throw new CommandException("No [" + number + "] on the screen");
             }
             return items[number - 1];
         }
@@ -264,7 +269,7 @@ namespace AndroidHost
         {
             if (!IsEnabled(element))
             {
-                throw new ArgumentException("It is disabled");
+                throw new CommandException("It is disabled");
             }
             action();
         };
@@ -304,5 +309,13 @@ namespace AndroidHost
         }
 
         static string SourceName(ImageSource source) => (source as FileImageSource)?.File ?? (source as UriImageSource)?.Uri?.ToString() ?? source?.GetType().Name ?? "";
+    }
+
+    // A command that does not fit the screen (no such number, a disabled view, no dialog).
+    public sealed class CommandException : Exception
+    {
+        public CommandException(string message) : base(message)
+        {
+        }
     }
 }
