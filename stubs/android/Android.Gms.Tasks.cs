@@ -1,5 +1,5 @@
 // Stands in for Google Play services' Android.Gms.Tasks (Xamarin.GooglePlayServices.Tasks): a task finished with success or failure,
-// whose listeners are told on the activity's main thread.
+// whose listeners are told on the activity's main thread; and Android.Gms.Common.Apis: the status a failed call carries.
 using Android.App;
 using Android.Gms.Common.Apis;
 using Android.OS;
