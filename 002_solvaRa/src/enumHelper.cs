@@ -53,7 +53,7 @@ namespace solvaRa {
             this.vItemInt = 0;
             this.vTextLeft = "";
 
-            // a menu item brings its names, picture and ID
+            // a menu item or a name (misc) brings its names (its text in the language shown), picture and ID
             this.vName = new List<string> { "", "" };
             if (initItem is menuFoodType)
             {
@@ -72,6 +72,12 @@ namespace solvaRa {
                 this.vImage = ((menuSubDish)initItem).vImage;
                 this.vItemID = ((menuSubDish)initItem).vItemID;
             }
+            else if (initItem is misc)
+            {
+                this.vName = ((misc)initItem).vName;
+                this.vID = ((misc)initItem).vID;
+            }
+            this.vText = this.vName[globalVariable.maskLang];
         }
 
         public itemDisplay(object initItem = null, double initImageWidth = 0, double initImageHeight = 0, string initIconText = "",

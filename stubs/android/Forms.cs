@@ -2,6 +2,7 @@
 // whose main thread is Android.OS.Looper.MainLooper.
 using System;
 using System.IO;
+using System.IO.IsolatedStorage;
 using System.Net.Http;
 using System.Reflection;
 using System.Security.Cryptography;
@@ -95,7 +96,7 @@ namespace Xamarin.Forms
                 return response.IsSuccessStatusCode ? await response.Content.ReadAsStreamAsync().ConfigureAwait(false) : null;
             }
 
-            public IIsolatedStorageFile GetUserStoreForApplication() => throw new NotSupportedException("The phone stand-in keeps no image cache.");
+            public IIsolatedStorageFile GetUserStoreForApplication() => new ApplicationStorage(IsolatedStorageFile.GetUserStoreForAssembly());
 
             public void OpenUriAction(Uri uri) => Console.WriteLine("(open) " + uri);
 
@@ -126,6 +127,30 @@ namespace Xamarin.Forms
                 int lines = width > 0 ? (int)Math.Ceiling(text.Length * fontSize * 0.55 / width) : 1;
                 return new SizeRequest(new Size(width, Math.Max(1, lines) * fontSize * 1.2));
             }
+        }
+
+        // The app's own storage (where UriImageSource keeps its image cache), on the machine's isolated storage as on Android (the
+        // assembly's store: a program run here has no application identity).
+        sealed class ApplicationStorage : IIsolatedStorageFile
+        {
+            readonly IsolatedStorageFile storage;
+
+            public ApplicationStorage(IsolatedStorageFile initStorage)
+            {
+                storage = initStorage;
+            }
+
+            public Task CreateDirectoryAsync(string path) => Task.Run(() => storage.CreateDirectory(path));
+
+            public Task<bool> GetDirectoryExistsAsync(string path) => Task.FromResult(storage.DirectoryExists(path));
+
+            public Task<bool> GetFileExistsAsync(string path) => Task.FromResult(storage.FileExists(path));
+
+            public Task<DateTimeOffset> GetLastWriteTimeAsync(string path) => Task.FromResult(storage.GetLastWriteTime(path));
+
+            public Task<Stream> OpenFileAsync(string path, FileMode mode, FileAccess access) => Task.FromResult<Stream>(storage.OpenFile(path, mode, access));
+
+            public Task<Stream> OpenFileAsync(string path, FileMode mode, FileAccess access, FileShare share) => Task.FromResult<Stream>(storage.OpenFile(path, mode, access, share));
         }
 
         // Drives animations from the main thread, about 60 frames a second.

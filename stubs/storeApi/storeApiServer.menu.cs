@@ -19,9 +19,9 @@ namespace storeApi
             addRoute("GET", "getMenuDishWs", 2, (a, b) => data.listDish.FirstOrDefault(x => x.vItemID == decodeArg(a[0]) && isOfStore(x.vStoreID, decodeArg(a[1]))) ?? new menuDish());
             addRoute("GET", "getListSubDishItemByFoodTypeWs", 3, (a, b) => getSorted(data.listSubDish.Where(x => x.vFoodTypeID == decodeArg(a[0])
                 && (!bool.Parse(a[1]) || x.vIsWebOrder)), bool.Parse(a[2])));
-            addRoute("GET", "getMenuAccessoryWs", 1, (a, b) => getSubDishOfType(x => x == (int)defineVariable.foodType.accessory, decodeArg(a[0])));
-            addRoute("GET", "getMenuRequestWs", 1, (a, b) => getSubDishOfType(x => x == (int)defineVariable.foodType.request, decodeArg(a[0])));
-            addRoute("GET", "getMenuCookingStyleWs", 2, (a, b) => getSubDishOfType(x => bool.Parse(a[0]) ? x > 0 : x == (int)defineVariable.foodType.cookingStyle, decodeArg(a[1])));
+            addRoute("GET", "getMenuAccessoryWs", 1, (a, b) => getSubDishOfType(x => x == (int)defineVariable.subDishType.accessory, decodeArg(a[0])));
+            addRoute("GET", "getMenuRequestWs", 1, (a, b) => getSubDishOfType(x => x == (int)defineVariable.subDishType.request, decodeArg(a[0])));
+            addRoute("GET", "getMenuCookingStyleWs", 2, (a, b) => getSubDishOfType(x => bool.Parse(a[0]) || x == (int)defineVariable.subDishType.cookingStyle, decodeArg(a[1])));
             addRoute("GET", "getMenuSubDishWs", 2, (a, b) => data.listSubDish.FirstOrDefault(x => x.vItemID == decodeArg(a[0]) && isOfStore(x.vStoreID, decodeArg(a[1]))) ?? new menuSubDish());
             addRoute("POST", "saveMenuDishWs", 0, (a, b) =>
             {

@@ -146,6 +146,13 @@ namespace AndroidHost
                         entry.SendCompleted();
                     }));
                     return;
+                case SearchBar searchBar:
+                    WriteItem(depth, "search (" + searchBar.Placeholder + "): " + searchBar.Text + Disabled(searchBar), null, Enabled<string>(searchBar, value =>
+                    {
+                        searchBar.Text = value;
+                        ((ISearchBarController)searchBar).OnSearchButtonPressed();
+                    }));
+                    return;
                 case Editor editor:
                     WriteItem(depth, "editor (" + editor.Placeholder + "): " + editor.Text + Disabled(editor), null, Enabled<string>(editor, value => editor.Text = value));
                     return;
