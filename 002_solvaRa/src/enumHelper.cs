@@ -53,7 +53,7 @@ namespace solvaRa {
             this.vItemInt = 0;
             this.vTextLeft = "";
 
-            // a menu item or a name (misc) brings its names (its text in the language shown), picture and ID
+            // a menu item, a name (misc), a table or its section brings its names (its text in the language shown), picture and ID
             this.vName = new List<string> { "", "" };
             if (initItem is menuFoodType)
             {
@@ -76,6 +76,16 @@ namespace solvaRa {
             {
                 this.vName = ((misc)initItem).vName;
                 this.vID = ((misc)initItem).vID;
+            }
+            else if (initItem is tableSection)
+            {
+                this.vName = new List<string> { ((tableSection)initItem).vName1, ((tableSection)initItem).vName2 };
+                this.vID = ((tableSection)initItem).vSectionID;
+            }
+            else if (initItem is table)
+            {
+                this.vName = new List<string> { ((table)initItem).vName, ((table)initItem).vName };
+                this.vID = ((table)initItem).vID;
             }
             this.vText = this.vName[globalVariable.maskLang];
         }

@@ -7,6 +7,7 @@ using Xunit;
 
 namespace solvaRa.Droid.Tests
 {
+    [Collection("phone")]
     public class MainActivityTests
     {
         readonly Phone phone = new Phone();
