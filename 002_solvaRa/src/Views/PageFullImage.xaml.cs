@@ -20,6 +20,15 @@ namespace solvaRa.Views
             btnCancel.Clicked += BtnCancel_Clicked;
 
         }
+
+        // Shows the picture tapped (an Image's tap handler) full screen.
+        public static async void imageTapped(object sender, EventArgs e)
+        {
+            PageFullImage tempPage = new PageFullImage();
+            tempPage.BindingContext = (sender as Image).Source;
+            await (sender as Image).Navigation.PushModalAsync(tempPage);
+        }
+
         void BtnCancel_Clicked(object sender, EventArgs e)
         {
             

@@ -79,6 +79,10 @@ namespace solvaRa.Views
             flvSize.FlowColumnCount = 5;
 
             txtDescription.MaxLength = 45;
+
+            TapGestureRecognizer tempImageTap = new TapGestureRecognizer();
+            tempImageTap.Tapped += PageFullImage.imageTapped;
+            imgDish.GestureRecognizers.Add(tempImageTap);
         }
 
         private void FlvSize_FlowItemTapped(object sender, ItemTappedEventArgs e)

@@ -71,6 +71,10 @@ namespace solvaRa.Views
             txtDescription.MaxLength = 45;
             btnAddToOrder.Clicked += BtnAddToOrder_Clicked;
 
+            TapGestureRecognizer tempImageTap = new TapGestureRecognizer();
+            tempImageTap.Tapped += PageFullImage.imageTapped;
+            imgDish.GestureRecognizers.Add(tempImageTap);
+
 
         }
 
