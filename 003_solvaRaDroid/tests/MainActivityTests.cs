@@ -7,6 +7,13 @@ using Xunit;
 
 namespace solvaRa.Droid.Tests
 {
+    // One phone: the classes that start the app share its statics and main thread, so they run in one collection, one after another,
+    // with one store server stand-in for the app to be pointed at.
+    [CollectionDefinition("phone")]
+    public class phoneCollection : ICollectionFixture<solvaRa.Tests.storeApiServerFixture>
+    {
+    }
+
     [Collection("phone")]
     public class MainActivityTests
     {
