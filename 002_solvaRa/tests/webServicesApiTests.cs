@@ -301,7 +301,7 @@ namespace solvaRa.Tests
         {
             Assert.Equal("SAVE10", (await posWcf.getListOfCoupon(1, "", "", fixture.store.vWebOrderTimeZone)).Single().vItemID);
             Assert.Equal(2, (await posWcf.getAllItemDeduct(1)).Count);
-            Assert.Equal(10.0, (await posWcf.getItemDeduct("save10", 1, "", fixture.store.vWebOrderTimeZone, "s1")).vAmountRate);
+            Assert.Equal(0.1, (await posWcf.getItemDeduct("save10", 1, "", fixture.store.vWebOrderTimeZone, "s1")).vAmountRate);
             itemDeduct tempEnded = await posWcf.getItemDeduct("OLD5", 1, "", fixture.store.vWebOrderTimeZone, "s1");
             Assert.Equal("", tempEnded.vID);
             Assert.StartsWith("The coupon expired", tempEnded.vErrorMsg);

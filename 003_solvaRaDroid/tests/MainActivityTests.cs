@@ -5,15 +5,20 @@ using Xamarin.Forms;
 using Xamarin.Forms.Platform.Android;
 using Xunit;
 
+// The phone's main looper and the app's statics are one per process: the tests start the app one at a time.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 namespace solvaRa.Droid.Tests
 {
-    public class MainActivityTests
+    public class MainActivityTests : IClassFixture<solvaRa.Tests.storeApiServerFixture>
     {
         readonly Phone phone = new Phone();
 
-        // Started before a test's body is compiled, since the app's statics (globalVariable) need Xamarin.Forms set up first.
-        public MainActivityTests()
+        // Started before a test's body is compiled, since the app's statics (globalVariable) need Xamarin.Forms set up first; the app
+        // is pointed at the store server stand-in on this machine.
+        public MainActivityTests(solvaRa.Tests.storeApiServerFixture initFixture)
         {
+            Xamarin.Essentials.Preferences.Set("primaryWebUriEndPoint", initFixture.baseUrl);
             phone.Start(typeof(MainActivity).Assembly);
         }
 

@@ -95,7 +95,8 @@ namespace Xamarin.Forms
                 return response.IsSuccessStatusCode ? await response.Content.ReadAsStreamAsync().ConfigureAwait(false) : null;
             }
 
-            public IIsolatedStorageFile GetUserStoreForApplication() => throw new NotSupportedException("The phone stand-in keeps no image cache.");
+            // The app's own storage, where Xamarin.Forms caches the images it loads from the web.
+            public IIsolatedStorageFile GetUserStoreForApplication() => new AppStorage(System.IO.IsolatedStorage.IsolatedStorageFile.GetUserStoreForAssembly());
 
             public void OpenUriAction(Uri uri) => Console.WriteLine("(open) " + uri);
 
@@ -126,6 +127,28 @@ namespace Xamarin.Forms
                 int lines = width > 0 ? (int)Math.Ceiling(text.Length * fontSize * 0.55 / width) : 1;
                 return new SizeRequest(new Size(width, Math.Max(1, lines) * fontSize * 1.2));
             }
+        }
+
+        sealed class AppStorage : IIsolatedStorageFile
+        {
+            readonly System.IO.IsolatedStorage.IsolatedStorageFile storage;
+
+            public AppStorage(System.IO.IsolatedStorage.IsolatedStorageFile initStorage)
+            {
+                storage = initStorage;
+            }
+
+            public Task CreateDirectoryAsync(string path) => Task.Run(() => storage.CreateDirectory(path));
+
+            public Task<bool> GetDirectoryExistsAsync(string path) => Task.FromResult(storage.DirectoryExists(path));
+
+            public Task<bool> GetFileExistsAsync(string path) => Task.FromResult(storage.FileExists(path));
+
+            public Task<DateTimeOffset> GetLastWriteTimeAsync(string path) => Task.FromResult(storage.GetLastWriteTime(path));
+
+            public Task<Stream> OpenFileAsync(string path, FileMode mode, FileAccess access) => Task.FromResult<Stream>(storage.OpenFile(path, mode, access));
+
+            public Task<Stream> OpenFileAsync(string path, FileMode mode, FileAccess access, FileShare share) => Task.FromResult<Stream>(storage.OpenFile(path, mode, access, share));
         }
 
         // Drives animations from the main thread, about 60 frames a second.

@@ -58,6 +58,14 @@ namespace Xamarin.Forms.Platform.Android
             if (application.MainPage is Shell shell)
             {
                 shell.Navigated += (sender, e) => MakeShellPage(shell);
+                // A tab chosen: its page is made when the state changes, as the tab's renderer does (Navigated waits for it to appear).
+                shell.PropertyChanged += (sender, e) =>
+                {
+                    if (e.PropertyName == Shell.CurrentStateProperty.PropertyName)
+                    {
+                        MakeShellPage(shell);
+                    }
+                };
                 MakeShellPage(shell);
             }
             application.MainPage.SendAppearing();
