@@ -1,10 +1,11 @@
 using System;
 using System.Collections.Generic;
+using System.ComponentModel;
 using velmeTia;
 using Xamarin.Forms;
 namespace solvaRa {
 
-    public class itemDisplay {
+    public class itemDisplay : INotifyPropertyChanged {
         public itemDisplay(object initItem, double initImageWidth, double initImageHeight, string initIconText,
                            double iconFontSize, double iconHeight, bool isVisibleCheckButton,
                            object initParameter, string initVImage) {
@@ -72,6 +73,17 @@ namespace solvaRa {
                 this.vImage = ((menuSubDish)initItem).vImage;
                 this.vItemID = ((menuSubDish)initItem).vItemID;
             }
+            // a customer's address or card brings its text and whether it is the default
+            else if (initItem is deliveryAddress)
+            {
+                this.vText = initItem.ToString();
+                this.vIsCheck = this.vIsVisibleCheckButton = ((deliveryAddress)initItem).vIsUseDefault;
+            }
+            else if (initItem is paymentMethod)
+            {
+                this.vText = ((paymentMethod)initItem).vMaskAccount;
+                this.vIsCheck = this.vIsVisibleCheckButton = ((paymentMethod)initItem).vIsUseDefault;
+            }
         }
 
         public itemDisplay(object initItem = null, double initImageWidth = 0, double initImageHeight = 0, string initIconText = "",
@@ -85,7 +97,10 @@ namespace solvaRa {
 
         public object vObjItem { get; set; }
         public object vObjParameter { get; set; }
-        public string vText { get; set; }
+        public event PropertyChangedEventHandler PropertyChanged;
+
+        string text;
+        public string vText { get => text; set { text = value; PropertyChanged?.Invoke(this, new PropertyChangedEventArgs(nameof(vText))); } }
         public Int16 vInt16 { get; set; }
         public string vImage { get; set; }
         public string vImageB { get; set; }
@@ -104,7 +119,8 @@ namespace solvaRa {
         public Int16 vLightColor { get; set; }
         public string vIconSource { get; set; }
         public bool vIsLightColorVisibility { get; set; }
-        public bool vIsVisibleCheckButton { get; set; }
+        bool isVisibleCheckButton;
+        public bool vIsVisibleCheckButton { get => isVisibleCheckButton; set { isVisibleCheckButton = value; PropertyChanged?.Invoke(this, new PropertyChangedEventArgs(nameof(vIsVisibleCheckButton))); } }
         public bool vVisPress { get; set; }
         public Int32 vVisPressSpeed { get; set; }
         public bool vIsOpen { get; set; }
@@ -152,7 +168,8 @@ namespace solvaRa {
         public double vPrice { get; set; }
         public double vTotal { get; set; }
         public bool vIsCheck { get; set; }
-        public bool vIsVisibleButton { get; set; }
+        bool isVisibleButton;
+        public bool vIsVisibleButton { get => isVisibleButton; set { isVisibleButton = value; PropertyChanged?.Invoke(this, new PropertyChangedEventArgs(nameof(vIsVisibleButton))); } }
         public bool vIsVisibleButton1 { get; set; }
         public double vItemHeight { get; set; }
         public double vItemWidth { get; set; }

@@ -58,6 +58,13 @@ namespace Xamarin.Forms.Platform.Android
             if (application.MainPage is Shell shell)
             {
                 shell.Navigated += (sender, e) => MakeShellPage(shell);
+                shell.PropertyChanged += (sender, e) =>
+                {
+                    if (e.PropertyName == nameof(Shell.CurrentState))
+                    {
+                        MakeShellPage(shell);
+                    }
+                };
                 MakeShellPage(shell);
             }
             application.MainPage.SendAppearing();
