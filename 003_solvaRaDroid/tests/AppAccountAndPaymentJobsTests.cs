@@ -1,0 +1,143 @@
+using System;
+using System.Linq;
+using System.Runtime.CompilerServices;
+using System.Text.RegularExpressions;
+using System.Threading.Tasks;
+using solvaRa.Tests;
+using solvaRa.Views;
+using velmeTia;
+using AndroidHost;
+using Xamarin.Essentials;
+using Xamarin.Forms.Platform.Android;
+using Xunit;
+
+namespace solvaRa.Droid.Tests
+{
+    // The customer's account, delivery addresses, payment methods and paying, each driven from the app's start on the phone
+    // stand-in against the store server stand-in, through the screen as a customer uses it.
+    public class AppAccountAndPaymentJobsTests : IClassFixture<storeApiServerFixture>
+    {
+        readonly Phone phone = new Phone();
+        readonly storeApiServerFixture storeServer;
+
+        public AppAccountAndPaymentJobsTests(storeApiServerFixture initServer)
+        {
+            storeServer = initServer;
+            Preferences.Set("primaryWebUriEndPoint", storeServer.baseUrl);
+            Preferences.Set("loginID", "");
+            Preferences.Set("loginPassword", "");
+            phone.Start(typeof(MainActivity).Assembly);
+            forgetTheLastRun();
+        }
+
+        [Fact]
+        public void aCustomerRegistersSignsInResetsChangesAndDeletesTheAccount()
+        {
+            tap("tab: More");
+            tap("row: Sign In");
+            tap("Register New Account");
+            type("(First Name)", "Ann");
+            type("(Last Name)", "Lee");
+            type("(Phone No)", "217-555-0111");
+            type("(Email)", "ann@example.com");
+            type("(New Password)", "secret1");
+            type("(Confirm Password)", "secret1");
+            tap("button: Register");
+            waitFor("row: Profile");
+
+            tap("row: Sign Out");
+            answer("Sign Out");
+            tap("row: Sign In");
+            type("(Email)", "ann@example.com");
+            type("(Password)", "wrong");
+            tap("button: Login");
+            waitFor("Invalid login ID or password.");
+            answer("Ok");
+
+            tap("Forget Password");
+            waitFor("The password sent to your email already.");
+            answer("Ok");
+            string mailedPassword = Regex.Match(storeApi.mailOutbox.listMail.Last(x => x[0] == "ann@example.com")[2], @"\d+").Value;
+            type("(Password)", mailedPassword);
+            tap("button: Login");
+            waitFor("row: Profile");
+
+            tap("row: Profile");
+            type("(First Name)", "Anna");
+            tap("button: Update");
+            waitFor("Updated Sucessed.");
+            tap("Change Password");
+            type("(Current Password)", mailedPassword);
+            type("(New Password)", "secret2");
+            type("(Confirm Password)", "secret2");
+            tap("button: Update Password");
+            waitFor("Updated Sucessed.");
+            webLoginUser account = storeServer.server.data.getWebLoginUser("ann@example.com");
+            Assert.Equal("Anna", account.vFirstName);
+            Assert.Equal("secret2", defineVariable.mySecurity.Decrypt(account.vPassword));
+
+            tap("Cancel Update Password");
+            tap("Delete Account");
+            type("entry ()", "secret2");
+            answer("Request code for delete account");
+            waitFor("Check your email for request code");
+            answer("Ok");
+            string mailedCode = Regex.Match(storeApi.mailOutbox.listMail.Last(x => x[0] == "ann@example.com")[2], @"\d{6}").Value;
+            tap("Delete Account");
+            type("entry ()", "secret2");
+            answer("Enter Code for delete account");
+            type("(One Time Code)", mailedCode);
+            answer("OK");
+            waitFor("Account Deleted");
+            answer("Ok");
+            waitFor("row: Sign In");
+            Assert.Null(storeServer.server.data.getWebLoginUser("ann@example.com"));
+        }
+
+        // A new run of the app starts with no customer signed in and no order, as a new process would.
+        [MethodImpl(MethodImplOptions.NoInlining)]
+        void forgetTheLastRun()
+        {
+            globalVariable.globleLoginUserInfo = new webLoginUser();
+            globalVariable.currentOrder = new order();
+        }
+
+        // The numbered item on the screen whose line holds the text.
+        int find(string text)
+        {
+            string screenText = phone.Screen.Text;
+            Match item = Regex.Matches(screenText, @"\[(\d+)\] (.*)").Cast<Match>().FirstOrDefault(x => x.Groups[2].Value.Contains(text));
+            Assert.True(item != null, "No \"" + text + "\" on the screen:" + Environment.NewLine + screenText);
+            return int.Parse(item.Groups[1].Value);
+        }
+
+        void tap(string text)
+        {
+            phone.Screen.Tap(find(text));
+            phone.Settle();
+        }
+
+        void type(string text, string value)
+        {
+            phone.Screen.Type(find(text), value);
+            phone.Settle();
+        }
+
+        void answer(string button)
+        {
+            waitFor("button: " + button);
+            phone.Screen.Answer(button);
+            phone.Settle();
+        }
+
+        // Lets the app work (its calls to the server) until the screen shows the text.
+        void waitFor(string text)
+        {
+            for (int attempt = 0; attempt < 20 && !phone.Screen.Text.Contains(text); attempt++)
+            {
+                phone.Settle();
+            }
+            Assert.Contains(text, phone.Screen.Text);
+        }
+    }
+}
