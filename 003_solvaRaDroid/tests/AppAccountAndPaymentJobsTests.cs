@@ -94,12 +94,63 @@ namespace solvaRa.Droid.Tests
             Assert.Null(storeServer.server.data.getWebLoginUser("ann@example.com"));
         }
 
+        [Fact]
+        public void aCustomerAddsCardsMakesOneTheDefaultAndDeletesOne()
+        {
+            signIn("bo@example.com");
+            tap("row: Payment Method");
+            tap("Add Another Card");
+            type("(Card Name)", "Bo Chen");
+            type("(Card Type)", "Visa");
+            type("(1234 5678 9012 3456)", "4111111111111111");
+            type("(CVV)", "123");
+            type("(Zip Code)", "62704");
+            tap("button: Done");
+            waitFor("Invalid Expire Date");
+            answer("ok");
+            type("(Month)", "12");
+            type("(Year)", "28");
+            tap("button: Done");
+            waitFor("************1111");
+
+            tap("Add Another Card");
+            type("(Card Name)", "Bo Chen");
+            type("(Card Type)", "Mastercard");
+            type("(1234 5678 9012 3456)", "5555555555554444");
+            type("(Month)", "01");
+            type("(Year)", "30");
+            type("(CVV)", "456");
+            type("(Zip Code)", "62704");
+            tap("button: Done");
+            waitFor("row: ************4444");
+            tap("row: ************4444");
+            Assert.Equal("5555555555554444", defineVariable.mySecurity.Decrypt(Task.Run(() => storeServer.posWcf.getDefaultPaymentMethod("bo@example.com")).Result.vAccount));
+
+            tap("tappable: Edit");
+            tap("row: ************1111");
+            answer("Delete");
+            waitForGone("************1111");
+            Assert.Equal(new[] { "************4444" }, Task.Run(() => storeServer.posWcf.getListPaymentMethod("bo@example.com")).Result.Select(x => x.vMaskAccount));
+        }
+
         // A new run of the app starts with no customer signed in and no order, as a new process would.
         [MethodImpl(MethodImplOptions.NoInlining)]
         void forgetTheLastRun()
         {
             globalVariable.globleLoginUserInfo = new webLoginUser();
             globalVariable.currentOrder = new order();
+        }
+
+        // A customer with an account (made as the sign-in page's register would) signs in from the More tab.
+        void signIn(string loginID)
+        {
+            Task.Run(() => storeServer.posWcf.registerNewAccountWs(new webLoginUser { vLoginID = loginID, vPassword = defineVariable.mySecurity.Encrypt("secret1"), vFirstName = "Bo", vLastName = "Chen", vPhoneNo = "2175550122" })).Wait();
+            tap("tab: More");
+            tap("row: Sign In");
+            type("(Email)", loginID);
+            type("(Password)", "secret1");
+            tap("button: Login");
+            waitFor("row: Profile");
         }
 
         // The numbered item on the screen whose line holds the text.
@@ -137,7 +188,16 @@ namespace solvaRa.Droid.Tests
             {
                 phone.Settle();
             }
-            Assert.Contains(text, phone.Screen.Text);
+            Assert.True(phone.Screen.Text.Contains(text), "No \"" + text + "\" on the screen:" + Environment.NewLine + phone.Screen.Text);
+        }
+
+        void waitForGone(string text)
+        {
+            for (int attempt = 0; attempt < 20 && phone.Screen.Text.Contains(text); attempt++)
+            {
+                phone.Settle();
+            }
+            Assert.DoesNotContain(text, phone.Screen.Text);
         }
     }
 }
