@@ -7,7 +7,8 @@ using solvaRa.Tests;
 using solvaRa.Views;
 using velmeTia;
 using AndroidHost;
-using Xamarin.Essentials;
+using Preferences = Xamarin.Essentials.Preferences;
+using Xamarin.Forms;
 using Xamarin.Forms.Platform.Android;
 using Xunit;
 
@@ -133,6 +134,35 @@ namespace solvaRa.Droid.Tests
             Assert.Equal(new[] { "************4444" }, Task.Run(() => storeServer.posWcf.getListPaymentMethod("bo@example.com")).Result.Select(x => x.vMaskAccount));
         }
 
+        [Fact]
+        public void aCustomerAddsAddressesChoosesTheDefaultAndTheCartChargesDeliveryByTheDistance()
+        {
+            signIn("cy@example.com");
+            startOrderInTheCart("Delivery");
+            tap("button: " + new deliveryAddress());
+            tap("Add Another Address");
+            type("(House Number)", "12");
+            type("(Street Name)", "Oak St");
+            type("(City)", "Springfield");
+            type("(State)", "IL");
+            type("(Zip Code)", "62704");
+            tap("button: Done");
+            waitFor("row: 12 Oak St  Springfield IL 62704");
+            tap("Add Another Address");
+            type("(House Number)", "5");
+            type("(Street Name)", "Elm St");
+            type("(City)", "Springfield");
+            type("(State)", "IL");
+            type("(Zip Code)", "62703");
+            tap("button: Done");
+            tap("row: 5 Elm St");
+            tap("button: Done");
+            waitFor("button: 5 Elm St  Springfield IL 62703");
+            // 2.82 miles from the store (62701) to 62703 at 1.50 a mile; the rules tax the fee with the food.
+            waitFor("row: Delivery Fee: | ¤4.23");
+            waitFor("row: Total: | ¤16.13");
+        }
+
         // A new run of the app starts with no customer signed in and no order, as a new process would.
         [MethodImpl(MethodImplOptions.NoInlining)]
         void forgetTheLastRun()
@@ -151,6 +181,36 @@ namespace solvaRa.Droid.Tests
             type("(Password)", "secret1");
             tap("button: Login");
             waitFor("row: Profile");
+        }
+
+        // An order of the type in the cart, built by the calls the main page and a dish's page make, and the cart shown as the
+        // menu pages show it.
+        void startOrderInTheCart(string orderType)
+        {
+            tap("tab: Main");
+            tap("tappable: " + orderType);
+            answer("Ok");
+            SearchBar search = Platform.Current.ShownPage.FindByName<SearchBar>("txtSearch");
+            ((ISearchBarController)search).OnSearchButtonPressed();
+            phone.Settle();
+            tap("100 Main St");
+            answer("Ok");
+            waitFor("Choose A Time");
+            menuDish dish = Task.Run(() => globalVariable.posWcf.getMenuDish("d4")).Result;
+            globalVariable.currentOrder.addDish(takeOrderFunction.buildNewOrderDish(dish, 1, (defineVariable.ItemPrice)dish.vDefaultSize, dish.vDefaultSize, "", "", globalVariable.currentOrder, ""), "");
+            globalVariable.currentOrder.calculateOrder();
+            run(Platform.Current.ShownPage.Navigation.PushAsync(new PageOrderDetail()));
+        }
+
+        // Lets the app work until the task it runs has ended.
+        void run(Task task)
+        {
+            for (int attempt = 0; attempt < 20 && !task.IsCompleted; attempt++)
+            {
+                phone.Settle();
+            }
+            task.Wait();
+            phone.Settle();
         }
 
         // The numbered item on the screen whose line holds the text.
