@@ -27,6 +27,9 @@ namespace solvaRa.Droid.Tests
             Preferences.Set("primaryWebUriEndPoint", storeServer.baseUrl);
             Preferences.Set("loginID", "");
             Preferences.Set("loginPassword", "");
+            // The store takes web orders around the clock, so that a job does not hang on the hour it runs.
+            storeServer.server.data.store.vWebOrderOpenTime = storeServer.server.data.listMultiStoreInfo[0].vWebOrderOpenTime = DateTime.MinValue;
+            storeServer.server.data.store.vWebOrderCloseTime = storeServer.server.data.listMultiStoreInfo[0].vWebOrderCloseTime = DateTime.MinValue.AddDays(1).AddSeconds(-1);
             phone.Start(typeof(MainActivity).Assembly);
             forgetTheLastRun();
         }
@@ -163,6 +166,39 @@ namespace solvaRa.Droid.Tests
             waitFor("row: Total: | ¤16.13");
         }
 
+        [Fact]
+        public void aCustomerPaysWithTheCardOnFileAndWithAnEGiftCard()
+        {
+            signIn("di@example.com");
+            addCard("di@example.com");
+            startOrderInTheCart("Pick Up");
+            tap("button: Pay");
+            type("(Select a Payment Method)", "Visa");
+            waitFor("button: ************1111");
+            tap("confirm.png");
+            order paid = storeServer.server.data.listOrder.Last();
+            waitFor("The order was submited." + Environment.NewLine + "Web order#:" + paid.vWebOrderInvoiceNo + Environment.NewLine + "Total Paid:¤11.63");
+            Assert.Equal("di@example.com", paid.vCustomerID);
+            tap("button: Cancel");
+            waitFor("tappable: Pick Up");
+
+            tap("tab: Promos");
+            tap("row: eGiftCard | ¤25.00");
+            tap("button: Pay");
+            waitFor("button: ************1111");
+            tap("confirm.png");
+            answer("Ok");
+            startOrderInTheCart("Pick Up");
+            tap("button: Pay");
+            tap("giftCard.png");
+            tap("Balance:¤25.00");
+            tap("button: Done");
+            answer("Yes");
+            giftCard card = storeServer.server.data.listGiftCard.Single(x => x.vBalance < 25);
+            waitFor("Your eGiftCard#:" + takeOrderFunction.getHideCreditCard(card.vID));
+            Assert.Equal(25 - 11.63, card.vBalance, 2);
+        }
+
         // A new run of the app starts with no customer signed in and no order, as a new process would.
         [MethodImpl(MethodImplOptions.NoInlining)]
         void forgetTheLastRun()
@@ -181,6 +217,19 @@ namespace solvaRa.Droid.Tests
             type("(Password)", "secret1");
             tap("button: Login");
             waitFor("row: Profile");
+        }
+
+        // A card on file, saved by the call the new payment method page makes.
+        void addCard(string loginID)
+        {
+            paymentMethod card = new paymentMethod { vID = posCommonApi.buildNewID("d", ""), vCustomerID = loginID, vIsUseDefault = true, vCardType = "Visa",
+                vMaskAccount = takeOrderFunction.getHideCreditCard("4111111111111111") };
+            card.vCardName = defineVariable.mySecurity.Encrypt("Di Wu");
+            card.vAccount = defineVariable.mySecurity.Encrypt("4111111111111111");
+            card.vExpireDate = defineVariable.mySecurity.Encrypt("1228");
+            card.vCVV = defineVariable.mySecurity.Encrypt("123");
+            card.vZipCode = defineVariable.mySecurity.Encrypt("62704");
+            Assert.True(Task.Run(() => storeServer.posWcf.savePaymentMethodAsTokenWs(card)).Result);
         }
 
         // An order of the type in the cart, built by the calls the main page and a dish's page make, and the cart shown as the
