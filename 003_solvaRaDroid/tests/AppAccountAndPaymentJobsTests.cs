@@ -199,6 +199,38 @@ namespace solvaRa.Droid.Tests
             Assert.Equal(25 - 11.63, card.vBalance, 2);
         }
 
+        [Fact]
+        public void aCardChargedInRealTimeIsDeclinedAndTheCustomerCanPayAnotherWay()
+        {
+            signIn("ed@example.com");
+            addCard("ed@example.com");
+            startOrderInTheCart("Pick Up");
+            // The store starts charging cards in real time; the cart loads the changed settings before paying.
+            storeApi.storeData data = storeServer.server.data;
+            data.store.vIsRealTimeWebOrderPayment = true;
+            data.store.vLastUpdateTime = data.store.vLastUpdateTime.AddSeconds(1);
+            try
+            {
+                tap("button: Pay");
+                type("(Select a Payment Method)", "Other Credit Card");
+                waitFor("button: ************1111");
+                tap("confirm.png");
+                waitFor("Declined: the card was not charged 11.63.");
+                tap("button: Cancel");
+                waitFor("image button: confirm.png");
+                Assert.DoesNotContain(data.listOrder, x => x.vCustomerID == "ed@example.com");
+
+                type("(Select a Payment Method)", "Cash");
+                tap("confirm.png");
+                waitFor("The order was submited.");
+                Assert.Equal("Received", data.listOrder.Single(x => x.vCustomerID == "ed@example.com").vOrderStatus);
+            }
+            finally
+            {
+                data.store.vIsRealTimeWebOrderPayment = false;
+            }
+        }
+
         // A new run of the app starts with no customer signed in and no order, as a new process would.
         [MethodImpl(MethodImplOptions.NoInlining)]
         void forgetTheLastRun()

@@ -84,6 +84,8 @@ namespace storeApi
                 initOrder.vErrorMsg = cardChargeGateway.charge(posCommonApi.getSingleTagXml(initOrder.vCustomerInfo.vComment, "cc"), initOrder.vTotal);
                 if (initOrder.vErrorMsg != "")
                 {
+                    // A declined card: the app shows why at once and lets the customer pay another way.
+                    initOrder.vHostResponseCodeWebOrder = 3;
                     return initOrder;
                 }
             }
