@@ -231,6 +231,49 @@ namespace solvaRa.Droid.Tests
             }
         }
 
+        [Fact]
+        public void anAddressBeyondTheDeliveryMilesIsRefusedAndTheOrderIsNotPaid()
+        {
+            signIn("fay@example.com");
+            startOrderInTheCart("Delivery");
+            tap("plusQty.png");
+            tap("button: " + new deliveryAddress());
+            tap("Add Another Address");
+            type("(House Number)", "5");
+            type("(Street Name)", "Lake St");
+            type("(City)", "Chatham");
+            type("(State)", "IL");
+            type("(Zip Code)", "62629");
+            tap("button: Done");
+            waitFor("row: 5 Lake St");
+            tap("button: Done");
+            answer("Ok");
+            tap("button: Pay");
+            waitFor("We do not delivery this area");
+            answer("Ok");
+            Assert.IsType<PageOrderDetail>(Platform.Current.ShownPage);
+            Assert.DoesNotContain("Delivery Fee", phone.Screen.Text);
+        }
+
+        [Fact]
+        public void anAccountIsNotDeletedWithAWrongPasswordOrCode()
+        {
+            signIn("gus@example.com");
+            tap("row: Profile");
+            tap("Delete Account");
+            type("entry ()", "wrong");
+            waitFor("Wrong Password");
+            answer("Ok");
+            tap("Delete Account");
+            type("entry ()", "secret1");
+            answer("Enter Code for delete account");
+            type("(One Time Code)", "123456");
+            answer("OK");
+            waitFor("Failed for delete account.");
+            answer("Ok");
+            Assert.NotNull(storeServer.server.data.getWebLoginUser("gus@example.com"));
+        }
+
         // A new run of the app starts with no customer signed in and no order, as a new process would.
         [MethodImpl(MethodImplOptions.NoInlining)]
         void forgetTheLastRun()
