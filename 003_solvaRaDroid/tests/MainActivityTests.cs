@@ -15,6 +15,16 @@ namespace solvaRa.Droid.Tests
         public MainActivityTests()
         {
             phone.Start(typeof(MainActivity).Assembly);
+            CloseAlerts();
+        }
+
+        // Where the app reaches no store server its pages say so in alerts, which the user closes.
+        void CloseAlerts()
+        {
+            while (Platform.Current.Dialog != null)
+            {
+                phone.Execute("back");
+            }
         }
 
         [Fact]
@@ -27,17 +37,14 @@ namespace solvaRa.Droid.Tests
         [Fact]
         public void BackIsIgnoredWhileDisabledElseGoesBack()
         {
-            Platform.Current.Application.MainPage.Navigation.PushAsync(new ContentPage());
-            phone.Settle();
+            phone.Run(() => Platform.Current.Application.MainPage.Navigation.PushAsync(new ContentPage()));
 
             globalVariable.globleIsDisableBackButton = true;
-            phone.Back();
-            phone.Settle();
+            phone.Execute("back");
             Assert.IsType<ContentPage>(Platform.Current.ShownPage);
 
             globalVariable.globleIsDisableBackButton = false;
-            phone.Back();
-            phone.Settle();
+            phone.Execute("back");
             Assert.IsType<PageMain>(Platform.Current.ShownPage);
         }
 
@@ -46,13 +53,12 @@ namespace solvaRa.Droid.Tests
         {
             defineVariable.restaurant.vIsSupportGooglePayForApp = true;
             PagePayment page = new PagePayment { BindingContext = new order { vOrderID = "1", vTotal = 12.5 } };
-            Platform.Current.Application.MainPage.Navigation.PushModalAsync(page);
-            phone.Settle();
+            phone.Run(() => Platform.Current.Application.MainPage.Navigation.PushModalAsync(page));
+            CloseAlerts();
             string[] answer = null;
             MessagingCenter.Subscribe<App, string[]>(this, "googlePayRequestConfirm", (sender, arg) => answer = arg);
 
-            ((IButtonController)page.FindByName<ImageButton>("btnGooglePay")).SendClicked();
-            phone.Settle();
+            phone.Run(((IButtonController)page.FindByName<ImageButton>("btnGooglePay")).SendClicked);
             MessagingCenter.Unsubscribe<App, string[]>(this, "googlePayRequestConfirm");
 
             Assert.False(page.FindByName<Frame>("sLGooglePay").IsVisible);

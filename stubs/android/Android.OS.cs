@@ -24,15 +24,18 @@ namespace Android.OS
         }
     }
 
-    // The main (UI) thread: work posted to it runs one item at a time on the thread that prepared it, as Android's looper runs it.
+    // The main (UI) thread: work posted to it runs one item at a time on the thread that runs the looper, with the looper as the
+    // synchronization context (so awaits inside the work come back to it), as Android's main looper runs it.
     public sealed class Looper
     {
         readonly BlockingCollection<Action> queue = new BlockingCollection<Action>();
+        readonly SynchronizationContext context;
         volatile bool quitting;
 
         Looper()
         {
             Thread = Thread.CurrentThread;
+            context = new LooperSynchronizationContext(this);
         }
 
         public static Looper MainLooper { get; private set; }
@@ -44,7 +47,6 @@ namespace Android.OS
         public static void PrepareMainLooper()
         {
             MainLooper = new Looper();
-            SynchronizationContext.SetSynchronizationContext(new LooperSynchronizationContext(MainLooper));
         }
 
         public void Post(Action action)
@@ -55,31 +57,51 @@ namespace Android.OS
         // Runs the posted work until none has come for the quiet period.
         public void RunUntilIdle(TimeSpan quietPeriod)
         {
-            while (!quitting && queue.TryTake(out Action action, quietPeriod))
+            RunInContext(() =>
             {
-                action();
-            }
+                while (!quitting && queue.TryTake(out Action action, quietPeriod))
+                {
+                    action();
+                }
+            });
         }
 
         // Runs the posted work until Quit, calling onIdle each time the thread has gone quiet.
         public void Loop(Action onIdle, TimeSpan quietPeriod)
         {
-            while (!quitting)
+            RunInContext(() =>
             {
-                RunUntilIdle(quietPeriod);
-                if (quitting)
+                while (!quitting)
                 {
-                    break;
+                    RunUntilIdle(quietPeriod);
+                    if (quitting)
+                    {
+                        break;
+                    }
+                    onIdle();
+                    queue.Take()();
                 }
-                onIdle();
-                queue.Take()();
-            }
+            });
         }
 
         public void Quit()
         {
             quitting = true;
             queue.Add(() => { });
+        }
+
+        void RunInContext(Action run)
+        {
+            SynchronizationContext previous = SynchronizationContext.Current;
+            SynchronizationContext.SetSynchronizationContext(context);
+            try
+            {
+                run();
+            }
+            finally
+            {
+                SynchronizationContext.SetSynchronizationContext(previous);
+            }
         }
 
         sealed class LooperSynchronizationContext : SynchronizationContext

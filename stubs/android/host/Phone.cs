@@ -23,39 +23,46 @@ namespace AndroidHost
 
         public Screen Screen => new Screen(Platform.Current);
 
-        // Starts the app in the package (the head's assembly) on the calling thread, which becomes the main thread, and waits until
-        // it has settled.
+        // Starts the app in the package (the head's assembly) on a main thread run by the calling thread, and waits until it has
+        // settled.
         public void Start(Assembly package)
         {
             Looper.PrepareMainLooper();
-            Type applicationType = package.GetTypes().FirstOrDefault(type => type.GetCustomAttribute<ApplicationAttribute>() != null) ?? typeof(Application);
-            Type launcherType = package.GetTypes().Single(type => type.GetCustomAttribute<ActivityAttribute>()?.MainLauncher == true);
-            Application = instrumentation.NewApplication(applicationType);
-            instrumentation.CallApplicationOnCreate(Application);
-            Activity = instrumentation.NewActivity(launcherType, Application, new Intent(Intent.ActionMain));
-            instrumentation.CallActivityOnCreate(Activity, null);
-            instrumentation.CallActivityOnStart(Activity);
-            instrumentation.CallActivityOnResume(Activity);
-            Settle();
+            Run(() =>
+            {
+                Type applicationType = package.GetTypes().FirstOrDefault(type => type.GetCustomAttribute<ApplicationAttribute>() != null) ?? typeof(Application);
+                Type launcherType = package.GetTypes().Single(type => type.GetCustomAttribute<ActivityAttribute>()?.MainLauncher == true);
+                Application = instrumentation.NewApplication(applicationType);
+                instrumentation.CallApplicationOnCreate(Application);
+                Activity = instrumentation.NewActivity(launcherType, Application, new Intent(Intent.ActionMain));
+                instrumentation.CallActivityOnCreate(Activity, null);
+                instrumentation.CallActivityOnStart(Activity);
+                instrumentation.CallActivityOnResume(Activity);
+            });
         }
 
-        public void Settle()
+        // Runs the action on the main thread and waits until the app has settled.
+        public void Run(Action action)
         {
+            Looper.MainLooper.Post(action);
             Looper.MainLooper.RunUntilIdle(QuietPeriod);
         }
 
-        // Presses the phone's back button.
-        public void Back()
+        // Runs one typed command on the main thread (see RunCommand) and waits until the app has settled.
+        public bool Execute(string command)
         {
-            Activity.OnBackPressed();
+            bool isRunning = true;
+            Run(() => isRunning = RunCommand(command));
+            return isRunning;
         }
 
-        // Runs one typed command: "tap N", "type N TEXT", "answer BUTTON", "back"; false for "quit" or once the activity has finished.
-        public bool Execute(string command)
+        // Runs one typed command, on the main thread: "tap N", "type N TEXT", "answer BUTTON", "back"; false for "quit" or once the
+        // activity has finished.
+        internal bool RunCommand(string command)
         {
             try
             {
-                return Run(command);
+                return Perform(command);
             }
             catch (CommandException e)
             {
@@ -64,7 +71,7 @@ namespace AndroidHost
             }
         }
 
-        bool Run(string command)
+        bool Perform(string command)
         {
             string[] words = command.Trim().Split(new[] { ' ' }, 3, StringSplitOptions.RemoveEmptyEntries);
             string verb = words.Length > 0 ? words[0].ToLowerInvariant() : "";
@@ -76,7 +83,7 @@ namespace AndroidHost
                 case "quit":
                     return false;
                 case "back":
-                    Back();
+                    Activity.OnBackPressed();
                     break;
                 case "tap" when words.Length == 2 && int.TryParse(words[1], out int tapNumber):
                     Screen.Tap(tapNumber);

@@ -44,7 +44,7 @@ namespace AndroidHost
                     Looper.MainLooper.Post(() =>
                     {
                         isCommandSettling = true;
-                        if (postedCommand == null || !phone.Execute(postedCommand))
+                        if (postedCommand == null || !phone.RunCommand(postedCommand))
                         {
                             Looper.MainLooper.Quit();
                         }
