@@ -1,4 +1,3 @@
-using cyriVikUIStandardPage.ViewModels;
 
 using System;
 using System.Collections.ObjectModel;
@@ -55,6 +54,8 @@ namespace solvaRa.Views
         public ObservableCollection<itemDisplay> localListSizeObservableCollection = new ObservableCollection<itemDisplay>();
 
         bool localIsUseAutoBySize = false;
+        Color localSelectionColor;
+        Color localUnSelectionColor;
         
         public PageItemDetail2()
         {
