@@ -149,6 +149,13 @@ namespace AndroidHost
                 case Editor editor:
                     WriteItem(depth, "editor (" + editor.Placeholder + "): " + editor.Text + Disabled(editor), null, Enabled<string>(editor, value => editor.Text = value));
                     return;
+                case SearchBar searchBar:
+                    WriteItem(depth, "search (" + searchBar.Placeholder + "): " + searchBar.Text + Disabled(searchBar), null, Enabled<string>(searchBar, value =>
+                    {
+                        searchBar.Text = value;
+                        searchBar.OnSearchButtonPressed();
+                    }));
+                    return;
                 case Picker picker:
                     WriteItem(depth, "picker (" + picker.Title + "): " + picker.SelectedItem + " [" + string.Join(" | ", picker.Items) + "]" + Disabled(picker), null,
                         Enabled<string>(picker, value => picker.SelectedIndex = picker.Items.IndexOf(value) >= 0 ? picker.Items.IndexOf(value) : int.Parse(value) - 1));
