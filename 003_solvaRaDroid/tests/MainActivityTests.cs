@@ -1,3 +1,4 @@
+using solvaRa.Tests;
 using solvaRa.Views;
 using velmeTia;
 using AndroidHost;
@@ -7,31 +8,25 @@ using Xunit;
 
 namespace solvaRa.Droid.Tests
 {
-    public class MainActivityTests
+    public class MainActivityTests : IClassFixture<storeApiServerFixture>
     {
         readonly Phone phone = new Phone();
 
         // Started before a test's body is compiled, since the app's statics (globalVariable) need Xamarin.Forms set up first.
-        public MainActivityTests()
+        public MainActivityTests(storeApiServerFixture storeServer)
         {
+            // The app pointed at the store server stand-in, as the host's --pref does.
+            Xamarin.Essentials.Preferences.Set("primaryWebUriEndPoint", storeServer.baseUrl);
             phone.Start(typeof(MainActivity).Assembly);
-            CloseAlerts();
-        }
-
-        // Where the app reaches no store server its pages say so in alerts, which the user closes.
-        void CloseAlerts()
-        {
-            while (Platform.Current.Dialog != null)
-            {
-                phone.Execute("back");
-            }
         }
 
         [Fact]
-        public void StartShowsPageMainFromMainActivity()
+        public void StartShowsPageMainWithTheOrderTypesFromMainActivity()
         {
             Assert.IsType<MainActivity>(phone.Activity);
             Assert.IsType<PageMain>(Platform.Current.ShownPage);
+            Assert.Contains("tappable: Pick Up", phone.Screen.Text);
+            Assert.Contains("tappable: Delivery", phone.Screen.Text);
         }
 
         [Fact]
@@ -54,7 +49,6 @@ namespace solvaRa.Droid.Tests
             defineVariable.restaurant.vIsSupportGooglePayForApp = true;
             PagePayment page = new PagePayment { BindingContext = new order { vOrderID = "1", vTotal = 12.5 } };
             phone.Run(() => Platform.Current.Application.MainPage.Navigation.PushModalAsync(page));
-            CloseAlerts();
             string[] answer = null;
             MessagingCenter.Subscribe<App, string[]>(this, "googlePayRequestConfirm", (sender, arg) => answer = arg);
 
