@@ -57,7 +57,13 @@ namespace Xamarin.Forms.Platform.Android
             EnableElement(application.MainPage);
             if (application.MainPage is Shell shell)
             {
-                shell.Navigated += (sender, e) => MakeShellPage(shell);
+                shell.PropertyChanged += (sender, e) =>
+                {
+                    if (e.PropertyName == nameof(Shell.CurrentState))
+                    {
+                        MakeShellPage(shell);
+                    }
+                };
                 MakeShellPage(shell);
             }
             application.MainPage.SendAppearing();
