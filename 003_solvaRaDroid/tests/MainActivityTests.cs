@@ -1,3 +1,4 @@
+using solvaRa.Tests;
 using solvaRa.Views;
 using velmeTia;
 using AndroidHost;
@@ -7,37 +8,38 @@ using Xunit;
 
 namespace solvaRa.Droid.Tests
 {
-    public class MainActivityTests
+    public class MainActivityTests : IClassFixture<storeApiServerFixture>
     {
         readonly Phone phone = new Phone();
 
         // Started before a test's body is compiled, since the app's statics (globalVariable) need Xamarin.Forms set up first.
-        public MainActivityTests()
+        public MainActivityTests(storeApiServerFixture storeServer)
         {
+            // The app pointed at the store server stand-in, as the host's --pref does.
+            Xamarin.Essentials.Preferences.Set("primaryWebUriEndPoint", storeServer.baseUrl);
             phone.Start(typeof(MainActivity).Assembly);
         }
 
         [Fact]
-        public void StartShowsPageMainFromMainActivity()
+        public void StartShowsPageMainWithTheOrderTypesFromMainActivity()
         {
             Assert.IsType<MainActivity>(phone.Activity);
             Assert.IsType<PageMain>(Platform.Current.ShownPage);
+            Assert.Contains("tappable: Pick Up", phone.Screen.Text);
+            Assert.Contains("tappable: Delivery", phone.Screen.Text);
         }
 
         [Fact]
         public void BackIsIgnoredWhileDisabledElseGoesBack()
         {
-            Platform.Current.Application.MainPage.Navigation.PushAsync(new ContentPage());
-            phone.Settle();
+            phone.Run(() => Platform.Current.Application.MainPage.Navigation.PushAsync(new ContentPage()));
 
             globalVariable.globleIsDisableBackButton = true;
-            phone.Back();
-            phone.Settle();
+            phone.Execute("back");
             Assert.IsType<ContentPage>(Platform.Current.ShownPage);
 
             globalVariable.globleIsDisableBackButton = false;
-            phone.Back();
-            phone.Settle();
+            phone.Execute("back");
             Assert.IsType<PageMain>(Platform.Current.ShownPage);
         }
 
@@ -46,13 +48,11 @@ namespace solvaRa.Droid.Tests
         {
             defineVariable.restaurant.vIsSupportGooglePayForApp = true;
             PagePayment page = new PagePayment { BindingContext = new order { vOrderID = "1", vTotal = 12.5 } };
-            Platform.Current.Application.MainPage.Navigation.PushModalAsync(page);
-            phone.Settle();
+            phone.Run(() => Platform.Current.Application.MainPage.Navigation.PushModalAsync(page));
             string[] answer = null;
             MessagingCenter.Subscribe<App, string[]>(this, "googlePayRequestConfirm", (sender, arg) => answer = arg);
 
-            ((IButtonController)page.FindByName<ImageButton>("btnGooglePay")).SendClicked();
-            phone.Settle();
+            phone.Run(((IButtonController)page.FindByName<ImageButton>("btnGooglePay")).SendClicked);
             MessagingCenter.Unsubscribe<App, string[]>(this, "googlePayRequestConfirm");
 
             Assert.False(page.FindByName<Frame>("sLGooglePay").IsVisible);
