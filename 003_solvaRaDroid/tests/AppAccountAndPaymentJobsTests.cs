@@ -2,7 +2,6 @@ using System;
 using System.Linq;
 using System.Runtime.CompilerServices;
 using System.Text.RegularExpressions;
-using System.Threading.Tasks;
 using solvaRa.Tests;
 using solvaRa.Views;
 using velmeTia;
@@ -128,13 +127,13 @@ namespace solvaRa.Droid.Tests
             tap("button: Done");
             waitFor("row: ************4444");
             tap("row: ************4444");
-            Assert.Equal("5555555555554444", defineVariable.mySecurity.Decrypt(Task.Run(() => storeServer.posWcf.getDefaultPaymentMethod("bo@example.com")).Result.vAccount));
+            Assert.Equal("5555555555554444", defineVariable.mySecurity.Decrypt(storeServer.posWcf.getDefaultPaymentMethod("bo@example.com").Result.vAccount));
 
             tap("tappable: Edit");
             tap("row: ************1111");
             answer("Delete");
             waitForGone("************1111");
-            Assert.Equal(new[] { "************4444" }, Task.Run(() => storeServer.posWcf.getListPaymentMethod("bo@example.com")).Result.Select(x => x.vMaskAccount));
+            Assert.Equal(new[] { "************4444" }, storeServer.posWcf.getListPaymentMethod("bo@example.com").Result.Select(x => x.vMaskAccount));
         }
 
         [Fact]
@@ -285,7 +284,7 @@ namespace solvaRa.Droid.Tests
         // A customer with an account (made as the sign-in page's register would) signs in from the More tab.
         void signIn(string loginID)
         {
-            Task.Run(() => storeServer.posWcf.registerNewAccountWs(new webLoginUser { vLoginID = loginID, vPassword = defineVariable.mySecurity.Encrypt("secret1"), vFirstName = "Bo", vLastName = "Chen", vPhoneNo = "2175550122" })).Wait();
+            storeServer.posWcf.registerNewAccountWs(new webLoginUser { vLoginID = loginID, vPassword = defineVariable.mySecurity.Encrypt("secret1"), vFirstName = "Bo", vLastName = "Chen", vPhoneNo = "2175550122" }).Wait();
             tap("tab: More");
             tap("row: Sign In");
             type("(Email)", loginID);
@@ -304,7 +303,7 @@ namespace solvaRa.Droid.Tests
             card.vExpireDate = defineVariable.mySecurity.Encrypt("1228");
             card.vCVV = defineVariable.mySecurity.Encrypt("123");
             card.vZipCode = defineVariable.mySecurity.Encrypt("62704");
-            Assert.True(Task.Run(() => storeServer.posWcf.savePaymentMethodAsTokenWs(card)).Result);
+            Assert.True(storeServer.posWcf.savePaymentMethodAsTokenWs(card).Result);
         }
 
         // An order of the type in the cart, built by the calls the main page and a dish's page make, and the cart shown as the
@@ -314,27 +313,17 @@ namespace solvaRa.Droid.Tests
             tap("tab: Main");
             tap("tappable: " + orderType);
             answer("Ok");
-            SearchBar search = Platform.Current.ShownPage.FindByName<SearchBar>("txtSearch");
-            ((ISearchBarController)search).OnSearchButtonPressed();
-            phone.Settle();
+            type("search (", "Springfield");
             tap("100 Main St");
             answer("Ok");
             waitFor("Choose A Time");
-            menuDish dish = Task.Run(() => globalVariable.posWcf.getMenuDish("d4")).Result;
-            globalVariable.currentOrder.addDish(takeOrderFunction.buildNewOrderDish(dish, 1, (defineVariable.ItemPrice)dish.vDefaultSize, dish.vDefaultSize, "", "", globalVariable.currentOrder, ""), "");
-            globalVariable.currentOrder.calculateOrder();
-            run(Platform.Current.ShownPage.Navigation.PushAsync(new PageOrderDetail()));
-        }
-
-        // Lets the app work until the task it runs has ended.
-        void run(Task task)
-        {
-            for (int attempt = 0; attempt < 20 && !task.IsCompleted; attempt++)
+            menuDish dish = globalVariable.posWcf.getMenuDish("d4").Result;
+            phone.Run(() =>
             {
-                phone.Settle();
-            }
-            task.Wait();
-            phone.Settle();
+                globalVariable.currentOrder.addDish(takeOrderFunction.buildNewOrderDish(dish, 1, (defineVariable.ItemPrice)dish.vDefaultSize, dish.vDefaultSize, "", "", globalVariable.currentOrder, ""), "");
+                globalVariable.currentOrder.calculateOrder();
+                Platform.Current.ShownPage.Navigation.PushAsync(new PageOrderDetail());
+            });
         }
 
         // The numbered item on the screen whose line holds the text.
@@ -348,21 +337,20 @@ namespace solvaRa.Droid.Tests
 
         void tap(string text)
         {
-            phone.Screen.Tap(find(text));
-            phone.Settle();
+            int number = find(text);
+            phone.Run(() => phone.Screen.Tap(number));
         }
 
         void type(string text, string value)
         {
-            phone.Screen.Type(find(text), value);
-            phone.Settle();
+            int number = find(text);
+            phone.Run(() => phone.Screen.Type(number, value));
         }
 
         void answer(string button)
         {
             waitFor("button: " + button);
-            phone.Screen.Answer(button);
-            phone.Settle();
+            phone.Run(() => phone.Screen.Answer(button));
         }
 
         // Lets the app work (its calls to the server) until the screen shows the text.
@@ -370,7 +358,7 @@ namespace solvaRa.Droid.Tests
         {
             for (int attempt = 0; attempt < 20 && !phone.Screen.Text.Contains(text); attempt++)
             {
-                phone.Settle();
+                phone.Run(() => { });
             }
             Assert.True(phone.Screen.Text.Contains(text), "No \"" + text + "\" on the screen:" + Environment.NewLine + phone.Screen.Text);
         }
@@ -379,7 +367,7 @@ namespace solvaRa.Droid.Tests
         {
             for (int attempt = 0; attempt < 20 && phone.Screen.Text.Contains(text); attempt++)
             {
-                phone.Settle();
+                phone.Run(() => { });
             }
             Assert.DoesNotContain(text, phone.Screen.Text);
         }

@@ -6,6 +6,9 @@ using Xamarin.Forms;
 using Xamarin.Forms.Platform.Android;
 using Xunit;
 
+// One phone a process (its main looper, the platform, the app's statics): the test classes run one at a time.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 namespace solvaRa.Droid.Tests
 {
     public class MainActivityTests : IClassFixture<storeApiServerFixture>
