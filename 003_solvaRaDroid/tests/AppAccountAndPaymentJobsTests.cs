@@ -161,8 +161,8 @@ namespace solvaRa.Droid.Tests
             tap("button: Done");
             waitFor("button: 5 Elm St  Springfield IL 62703");
             // 2.82 miles from the store (62701) to 62703 at 1.50 a mile; the rules tax the fee with the food.
-            waitFor("row: Delivery Fee: | ¤4.23");
-            waitFor("row: Total: | ¤16.13");
+            waitFor("row: Delivery Fee: | " + posCommonApi.FormatCurrency(4.23));
+            waitFor("row: Total: | " + posCommonApi.FormatCurrency(16.13));
         }
 
         [Fact]
@@ -175,14 +175,15 @@ namespace solvaRa.Droid.Tests
             type("(Select a Payment Method)", "Visa");
             waitFor("button: ************1111");
             tap("confirm.png");
+            waitFor("The order was submited.");
             order paid = storeServer.server.data.listOrder.Last();
-            waitFor("The order was submited." + Environment.NewLine + "Web order#:" + paid.vWebOrderInvoiceNo + Environment.NewLine + "Total Paid:¤11.63");
+            Assert.Contains("Web order#:" + paid.vWebOrderInvoiceNo + Environment.NewLine + "Total Paid:" + posCommonApi.FormatCurrency(11.63), phone.Screen.Text);
             Assert.Equal("di@example.com", paid.vCustomerID);
             tap("button: Cancel");
             waitFor("tappable: Pick Up");
 
             tap("tab: Promos");
-            tap("row: eGiftCard | ¤25.00");
+            tap("row: eGiftCard | " + posCommonApi.FormatCurrency(25));
             tap("button: Pay");
             waitFor("button: ************1111");
             tap("confirm.png");
@@ -190,7 +191,7 @@ namespace solvaRa.Droid.Tests
             startOrderInTheCart("Pick Up");
             tap("button: Pay");
             tap("giftCard.png");
-            tap("Balance:¤25.00");
+            tap("Balance:" + posCommonApi.FormatCurrency(25));
             tap("button: Done");
             answer("Yes");
             giftCard card = storeServer.server.data.listGiftCard.Single(x => x.vBalance < 25);
@@ -353,23 +354,18 @@ namespace solvaRa.Droid.Tests
             phone.Run(() => phone.Screen.Answer(button));
         }
 
-        // Lets the app work (its calls to the server) until the screen shows the text.
-        void waitFor(string text)
-        {
-            for (int attempt = 0; attempt < 20 && !phone.Screen.Text.Contains(text); attempt++)
-            {
-                phone.Run(() => { });
-            }
-            Assert.True(phone.Screen.Text.Contains(text), "No \"" + text + "\" on the screen:" + Environment.NewLine + phone.Screen.Text);
-        }
+        void waitFor(string text) => waitUntil(screenText => screenText.Contains(text), "No \"" + text + "\" on the screen:");
 
-        void waitForGone(string text)
+        void waitForGone(string text) => waitUntil(screenText => !screenText.Contains(text), "\"" + text + "\" stays on the screen:");
+
+        // Lets the app work (its calls to the server) until the screen is as awaited.
+        void waitUntil(Func<string, bool> isAwaited, string failure)
         {
-            for (int attempt = 0; attempt < 20 && phone.Screen.Text.Contains(text); attempt++)
+            for (int attempt = 0; attempt < 20 && !isAwaited(phone.Screen.Text); attempt++)
             {
                 phone.Run(() => { });
             }
-            Assert.DoesNotContain(text, phone.Screen.Text);
+            Assert.True(isAwaited(phone.Screen.Text), failure + Environment.NewLine + phone.Screen.Text);
         }
     }
 }
