@@ -1,11 +1,7 @@
 using System;
 using System.Collections.Generic;
-using System.IO;
 using System.Linq;
 using System.Text.RegularExpressions;
-using System.Threading;
-using System.Threading.Tasks;
-using AndroidHost;
 using solvaRa.Tests;
 using solvaRa.Views;
 using velmeTia;
@@ -14,172 +10,144 @@ using Xunit;
 
 namespace solvaRa.Droid.Tests
 {
-    // Issue 7's jobs 10-13 (order history and reorder, rewards, promotions, e-gift cards), driven from MainActivity's start on the phone
-    // stand-in against the store server stand-in. The customer signs in with the calls PageLoginIn makes; past orders are paid through
-    // webServicesApi as PagePayment pays them. A store setting a job needs is changed in the server's seed file, which the app takes
-    // in when a tab page shows.
-    public class AppHistoryRewardsGiftJobsTests : IClassFixture<storeApiServerFixture>, IDisposable
+    // Order history and reorder, rewards, promotions and e-gift cards, each driven from the app's start on the phone stand-in against
+    // the store server stand-in, through the screen as a customer uses it. Past orders are sent by the call the pay page makes.
+    public class AppHistoryRewardsGiftJobsTests : AppJobTests
     {
-        readonly Phone phone = new Phone();
-        readonly storeApiServerFixture fixture;
-
-        public AppHistoryRewardsGiftJobsTests(storeApiServerFixture initFixture)
+        public AppHistoryRewardsGiftJobsTests(storeApiServerFixture initServer) : base(initServer)
         {
-            fixture = initFixture;
-            Xamarin.Essentials.Preferences.Set("primaryWebUriEndPoint", fixture.baseUrl);
-            phone.Start(typeof(MainActivity).Assembly);
-        }
-
-        // The phone as found: no server named, no store loaded, no one signed in.
-        public void Dispose()
-        {
-            Xamarin.Essentials.Preferences.Set("primaryWebUriEndPoint", null);
-            globalVariable.globleLoginUserInfo = new webLoginUser();
-            globalVariable.setPreferencesUserInfo(globalVariable.globleLoginUserInfo);
-            defineVariable.restaurant = new storeInfo();
         }
 
         [Fact]
-        public void orderHistoryShowsThePastOrdersAndTheirDetailsAndAddsAPastDishToTheNewOrder()
+        public void aCustomerSeesThePastOrdersAndTheirDetailsAndAddsAPastDishToTheNewOrder()
         {
-            changeStoreSetting("\"vTypeListMenuLayout\": 0", "\"vTypeListMenuLayout\": 5");
             signIn("olga@example.com");
-            order tempFirst = placeOrder("olga@example.com", "d4");
-            order tempSecond = placeOrder("olga@example.com", "d1", "d4");
+            order first = placeOrder("olga@example.com", "d4");
+            order second = placeOrder("olga@example.com", "d1", "d4");
 
-            tapOn("tab: More");
-            tapOn("row: Order History");
-            Assert.Matches("row: #" + tempSecond.vWebOrderInvoiceNo + " - [^\\n]*\\| Received \\| " + Regex.Escape(posCommonApi.FormatCurrency(tempSecond.vTotal))
-                + "\\s+\\[\\d+\\] row: #" + tempFirst.vWebOrderInvoiceNo + " ", phone.Screen.Text);
-            tapOn("row: #" + tempFirst.vWebOrderInvoiceNo + " ");
-            Assert.Contains("Total:" + posCommonApi.FormatCurrency(tempFirst.vTotal), phone.Screen.Text);
+            tap("row: Order History");
+            waitFor("row: #" + first.vWebOrderInvoiceNo + " ");
+            Assert.Matches("row: #" + second.vWebOrderInvoiceNo + " - [^\\n]*\\| Received \\| " + Regex.Escape(posCommonApi.FormatCurrency(second.vTotal))
+                + "\\s+\\[\\d+\\] row: #" + first.vWebOrderInvoiceNo + " ", phone.Screen.Text);
+            tap("row: #" + first.vWebOrderInvoiceNo + " ");
+            waitFor("Total:" + posCommonApi.FormatCurrency(first.vTotal));
             answer("Ok");
-            tapOn("goBack.png");
+            tap("goBack.png");
 
-            tapOn("tab: Main");
-            goToMenu();
-            tapOn("tappable: History");
-            Assert.Contains("row: 1 | [A1] SPRING ROLLS | 3.95", phone.Screen.Text);
-            Assert.Contains(posCommonApi.FormatCurrency(tempSecond.vTotal), phone.Screen.Text);
-            tapOn("row: 1 | [A1] SPRING ROLLS");
-            tapOn("button: Add a Dish");
+            goToTheMenuOfHistory();
+            tap("tappable: History");
+            waitFor("row: 1 | [A1] SPRING ROLLS | 3.95");
+            Assert.Contains("label: " + posCommonApi.FormatCurrency(second.vTotal), phone.Screen.Text);
+            tap("row: 1 | [A1] SPRING ROLLS");
+            tap("button: Add a Dish");
             answer("Ok");
-            tapOn("button: Cancel");
-            Assert.Contains("tappable: Cart (1)", phone.Screen.Text);
+            tap("button: Cancel");
+            waitFor("tappable: Cart (1)");
             Assert.Equal("d1", globalVariable.currentOrder.vDish.Single().vItemID);
         }
 
         [Fact]
-        public void rewardPointsTheirHistoryAScannedCodeAndMyQRCode()
+        public void aCustomerSeesThePointsAndTheirHistoryAddsPointsByAScannedCodeAndShowsMyQRCode()
         {
-            changeStoreSetting("\"vIsUseCustomerSelfScanForGettingRewardPoint\": true,", "\"vIsUseCustomerSelfScanForGettingRewardPoint\": true, \"vIsShowRedeemRewardPointInStoreButtonForClient\": true,");
+            changeStoreSetting(store => store.vIsShowRedeemRewardPointInStoreButtonForClient = true);
             signIn("quinn@example.com");
             placeOrder("quinn@example.com", "d4");
-            Assert.True(fixture.getPosClient().addNewRewardTranScanByCustomerWs(new rewardTran { vID = "scan-quinn", vPoint = 50, vInvoiceTime = DateTime.Now }));
+            Assert.True(storeServer.getPosClient().addNewRewardTranScanByCustomerWs(new rewardTran { vID = "scan-quinn", vPoint = 50, vInvoiceTime = DateTime.Now }));
 
-            tapOn("tab: Reward");
-            Assert.Contains("Total Reward Point(s): 10.95 | Total Redeem Amount: " + posCommonApi.FormatCurrency(0.11), phone.Screen.Text);
-            tapOn("Reward History");
-            Assert.Contains("Add Value | 10.95 Point(s)", phone.Screen.Text);
-            phone.Back();
-            phone.Settle();
-            tapOn("Scan to Earn Point");
+            tap("tab: Reward");
+            waitFor("Total Reward Point(s): 10.95 | Total Redeem Amount: " + posCommonApi.FormatCurrency(0.11));
+            tap("Reward History");
+            waitFor("Add Value | 10.95 Point(s)");
+            tap("tappable: Cancel");
             scan("https://maple.example/reward?data=scan-quinn");
-            Assert.Contains("Added 50 point(s).", phone.Screen.Text);
+            waitFor("Added 50 point(s).");
             answer("Ok");
-            Assert.Contains("Total Reward Point(s): 60.95", phone.Screen.Text);
+            waitFor("Total Reward Point(s): 60.95");
 
-            tapOn("Gain Points At Store");
-            Assert.Contains("label: quinn@example.com", phone.Screen.Text);
+            tap("Gain Points At Store");
+            waitFor("label: quinn@example.com");
             Assert.Equal("quinn@example.com", ((ZXing.Net.Mobile.Forms.ZXingBarcodeImageView)((PageMyID)Platform.Current.ShownPage).FindByName("imgQrCode")).BarcodeValue);
         }
 
         [Fact]
-        public void promotionsShowTheGiftCardsForSaleTheFreeItemsAndTheCoupons()
+        public void aCustomerSeesTheGiftCardsForSaleTheFreeItemsAndTheCoupons()
         {
-            changeStoreSetting("\"vIsShowCouponList\": true,", "\"vIsShowCouponList\": true, \"vFreeCouponItemFoodTypeID\": \"ft9\",");
-            fixture.server.data.listDish.Add(new menuDish { vItemID = "f1", vFoodTypeID = "ft9", vDishName = new List<string> { "Egg Tart", "蛋挞" }, vXmlDish = "<freeItemForOrderTotal>30</freeItemForOrderTotal>", vIsWebOrder = true, vStoreID = "s1" });
+            storeServer.server.data.listDish.Add(new menuDish { vItemID = "f1", vFoodTypeID = "ft9", vDishName = new List<string> { "Egg Tart", "蛋挞" },
+                vXmlDish = "<freeItemForOrderTotal>30</freeItemForOrderTotal>", vIsWebOrder = true, vStoreID = "s1" });
+            changeStoreSetting(store => store.vFreeCouponItemFoodTypeID = "ft9");
 
-            tapOn("tab: Promos");
+            tap("tab: Promos");
 
-            Assert.Contains("eGiftCard: 2     Coupon: 2", phone.Screen.Text);
+            waitFor("eGiftCard: 2     Coupon: 2");
             Assert.Contains("row: eGiftCard | " + posCommonApi.FormatCurrency(45) + " | " + posCommonApi.FormatCurrency(50) + " | Discount: -5.00", phone.Screen.Text);
-            Assert.Contains("row: Coupon | Over \n" + posCommonApi.FormatCurrency(30) + "+ | Egg Tart | Purchase Over", phone.Screen.Text.Replace("\r", ""));
+            Assert.Contains("+ | Egg Tart | Purchase Over " + posCommonApi.FormatCurrency(30) + "+", phone.Screen.Text);
             Assert.Contains("row: Coupon | 10% | Coupon Code:SAVE10", phone.Screen.Text);
             Assert.DoesNotContain("OLD5", phone.Screen.Text);
         }
 
         [Fact]
-        public void eGiftCardsAreBoughtListedAndPassedOnToAFriend()
+        public void aCustomerBuysEGiftCardsSeesThemAndPassesOneOnToAFriend()
         {
-            changeStoreSetting("\"vIsUseEGiftCard\": true,", "\"vIsUseEGiftCard\": true, \"vWebOrderVisa\": true,");
             signIn("rosa@example.com");
-            paymentMethod tempCard = new paymentMethod { vID = "p-rosa", vCustomerID = "rosa@example.com", vCardName = defineVariable.mySecurity.Encrypt("Rosa Diaz"), vCardType = "Visa",
-                vAccount = defineVariable.mySecurity.Encrypt("4111111111111111"), vExpireDate = defineVariable.mySecurity.Encrypt("1230"), vMaskAccount = takeOrderFunction.getHideCreditCard("4111111111111111") };
-            Assert.True(call(() => fixture.posWcf.savePaymentMethodAsTokenWs(tempCard)));
-            Assert.True(call(() => fixture.posWcf.setPaymentMethodDefaultAddress(tempCard)));
+            addCard("rosa@example.com");
 
-            tapOn("tab: Promos");
-            tapOn("row: eGiftCard | " + posCommonApi.FormatCurrency(45));
-            tapOn("tappable: Add");
-            Assert.Contains("label: " + posCommonApi.FormatCurrency(90), phone.Screen.Text);
-            tapOn("button: Pay");
-            typeInto("picker (Select a Payment Method)", "Visa");
-            tapOn("confirm.png");
-            Assert.Contains("Total Paid:" + posCommonApi.FormatCurrency(90), phone.Screen.Text);
+            tap("tab: Promos");
+            tap("row: eGiftCard | " + posCommonApi.FormatCurrency(45));
+            tap("tappable: Add");
+            waitFor("label: " + posCommonApi.FormatCurrency(90));
+            tap("button: Pay");
+            type("(Select a Payment Method)", "Visa");
+            waitFor("button: ************1111");
+            tap("confirm.png");
+            waitFor("Total Paid:" + posCommonApi.FormatCurrency(90));
             answer("Ok");
 
-            tapOn("tab: More");
-            tapOn("row: eGiftCard Wallet");
-            List<giftCard> tempCards = call(() => fixture.posWcf.getListEGiftCard("rosa@example.com"));
+            tap("tab: More");
+            tap("row: eGiftCard Wallet");
+            List<giftCard> cards = storeServer.posWcf.getListEGiftCard("rosa@example.com").Result;
+            waitFor("Card#:" + cards[1].vID);
             Assert.Equal(2, Regex.Matches(phone.Screen.Text, "Balance:" + Regex.Escape(posCommonApi.FormatCurrency(50))).Count);
-            tapOn("Card#:" + tempCards[0].vID);
+            tap("Card#:" + cards[0].vID);
             answer("Send eGiftcard to your friend");
             answer("Ok");
-            tapOn("goBack.png");
+            tap("goBack.png");
+            tap("row: Sign Out");
+            answer("Sign Out");
 
             signIn("sam@example.com");
-            tapOn("row: eGiftCard Wallet");
-            tapOn("button: Get Free eGiftCard");
-            typeInto("entry", "rosa@example.com");
-            answer("OK");
-            typeInto("entry", tempCards[0].vID);
-            answer("OK");
-            Assert.Contains("You got the giftcard.", phone.Screen.Text);
+            getAGiftCard("rosa@example.com", cards[0].vID);
+            waitFor("You got the giftcard.");
             answer("Ok");
-            Assert.Contains("Card#:" + tempCards[0].vID, phone.Screen.Text);
-            Assert.Equal(tempCards[1].vID, call(() => fixture.posWcf.getListEGiftCard("rosa@example.com")).Single().vID);
+            waitFor("Card#:" + cards[0].vID);
+            Assert.Equal(cards[1].vID, storeServer.posWcf.getListEGiftCard("rosa@example.com").Result.Single().vID);
         }
 
         [Fact]
         public void aReorderTakesTodaysPricesAndLeavesOutWhatIsNoLongerSold()
         {
-            changeStoreSetting("\"vTypeListMenuLayout\": 0", "\"vTypeListMenuLayout\": 5");
             signIn("uma@example.com");
             placeOrder("uma@example.com", "d1", "d4");
-            menuDish tempSpringRolls = fixture.server.data.listDish.Single(x => x.vItemID == "d1");
-            menuDish tempLoMein = fixture.server.data.listDish.Single(x => x.vItemID == "d4");
-            tempSpringRolls.vIsOutOfStock = true;
-            tempLoMein.vDishPrice[5] = 11.5;
+            menuDish springRolls = storeServer.server.data.listDish.Single(x => x.vItemID == "d1");
+            menuDish loMein = storeServer.server.data.listDish.Single(x => x.vItemID == "d4");
+            springRolls.vIsOutOfStock = true;
+            loMein.vDishPrice[5] = 11.5;
             try
             {
-                tapOn("tab: More");
-                tapOn("tab: Main");
-                goToMenu();
-                tapOn("tappable: History");
-                tapOn("button: Add All");
+                goToTheMenuOfHistory();
+                tap("tappable: History");
+                tap("button: Add All");
 
-                Assert.Contains("Spring Rolls - Out Of Stock", phone.Screen.Text);
+                waitFor("Spring Rolls - Out Of Stock");
                 answer("Ok");
-                orderDish tempDish = globalVariable.currentOrder.vDish.Single();
-                Assert.Equal("d4", tempDish.vItemID);
-                Assert.Equal(11.5, tempDish.vPrice);
-                Assert.Contains("tappable: Cart (1)", phone.Screen.Text);
+                waitFor("tappable: Cart (1)");
+                orderDish dish = globalVariable.currentOrder.vDish.Single();
+                Assert.Equal("d4", dish.vItemID);
+                Assert.Equal(11.5, dish.vPrice);
             }
             finally
             {
-                tempSpringRolls.vIsOutOfStock = false;
-                tempLoMein.vDishPrice[5] = 10.95;
+                springRolls.vIsOutOfStock = false;
+                loMein.vDishPrice[5] = 10.95;
             }
         }
 
@@ -187,148 +155,98 @@ namespace solvaRa.Droid.Tests
         public void aScannedCodeGivesItsPointsOnceAndOnlyWithItsData()
         {
             signIn("vic@example.com");
-            Assert.True(fixture.getPosClient().addNewRewardTranScanByCustomerWs(new rewardTran { vID = "scan-vic", vPoint = 20, vInvoiceTime = DateTime.Now }));
-            tapOn("tab: Reward");
+            Assert.True(storeServer.getPosClient().addNewRewardTranScanByCustomerWs(new rewardTran { vID = "scan-vic", vPoint = 20, vInvoiceTime = DateTime.Now }));
+            tap("tab: Reward");
 
-            tapOn("Scan to Earn Point");
             scan("scan-vic");
-            Assert.Contains("Invalid QR Code", phone.Screen.Text);
+            waitFor("Invalid QR Code");
             answer("Ok");
-            tapOn("Scan to Earn Point");
             scan("https://maple.example/reward?data=scan-vic");
             answer("Ok");
-            tapOn("Scan to Earn Point");
             scan("https://maple.example/reward?data=scan-vic");
 
-            Assert.Contains("The QR code was used already.", phone.Screen.Text);
+            waitFor("The QR code was used already.");
             answer("Ok");
-            Assert.Contains("Total Reward Point(s): 20", phone.Screen.Text);
+            waitFor("Total Reward Point(s): 20");
         }
 
         [Fact]
         public void aGiftCardIsNotTakenOnceItsOwnerCancelsSendingIt()
         {
             signIn("wes@example.com");
-            Assert.True(fixture.getPosClient().addNewGiftCardAndTransactionWs(new giftCard { vID = "E-wes", vBalance = 30, vXmlSetting = "<customerID>wes@example.com</customerID>" },
+            Assert.True(storeServer.getPosClient().addNewGiftCardAndTransactionWs(new giftCard { vID = "E-wes", vBalance = 30, vXmlSetting = "<customerID>wes@example.com</customerID>" },
                 new giftCardTran { vID = "gt-wes", vGiftCardID = "E-wes", vTranAction = "Issue", vPurchaseAmount = 30 }));
-            tapOn("tab: More");
-            tapOn("row: eGiftCard Wallet");
-            tapOn("Card#:E-wes");
+            tap("row: eGiftCard Wallet");
+            tap("Card#:E-wes");
             answer("Send eGiftcard to your friend");
             answer("Ok");
-            tapOn("Card#:E-wes");
-            Assert.Contains("Status: Waiting For Receiving", phone.Screen.Text);
+            tap("Card#:E-wes");
+            waitFor("Status: Waiting For Receiving");
             answer("Cancel Sending eGiftcard");
             answer("Ok");
-            tapOn("goBack.png");
+            tap("goBack.png");
+            tap("row: Sign Out");
+            answer("Sign Out");
 
             signIn("xia@example.com");
-            tapOn("row: eGiftCard Wallet");
-            tapOn("button: Get Free eGiftCard");
-            typeInto("entry", "wes@example.com");
-            answer("OK");
-            typeInto("entry", "E-wes");
-            answer("OK");
+            getAGiftCard("wes@example.com", "E-wes");
 
-            Assert.Contains("Failed to Get it.", phone.Screen.Text);
+            waitFor("Failed to Get it.");
             answer("Ok");
-            Assert.Equal("E-wes", call(() => fixture.posWcf.getListEGiftCard("wes@example.com")).Single().vID);
+            Assert.Equal("E-wes", storeServer.posWcf.getListEGiftCard("wes@example.com").Result.Single().vID);
         }
 
-        // Signs the customer in with the calls PageLoginIn makes, the account first registered as PageLoginIn registers it.
-        void signIn(string initLoginID)
+        // A pick-up order of one of each dish, priced by the velmeTia rules, sent with a card as the pay page sends it.
+        order placeOrder(string loginID, params string[] itemIDs)
         {
-            call(() => fixture.registerAsync(initLoginID, "pw"));
-            globalVariable.globleLoginUserInfo = call(() => fixture.posWcf.getWebLoginUser(initLoginID, "pw"));
-            globalVariable.setPreferencesUserInfo(globalVariable.globleLoginUserInfo);
-        }
-
-        // A pick-up order of one of each dish, priced by the velmeTia rules, paid with a card as PagePayment sends it.
-        order placeOrder(string initLoginID, params string[] initItemIDs)
-        {
-            order tempOrder = takeOrderFunction.buildNewOrder("a", "PickUp");
-            tempOrder.vTaxRate = takeOrderFunction.getRstTax(tempOrder.vOrderType);
-            tempOrder.vStoreID = fixture.store.vStoreID;
-            foreach (string tempItemID in initItemIDs)
+            order newOrder = takeOrderFunction.buildNewOrder("a", "PickUp");
+            newOrder.vTaxRate = takeOrderFunction.getRstTax(newOrder.vOrderType);
+            newOrder.vStoreID = storeServer.store.vStoreID;
+            foreach (string itemID in itemIDs)
             {
-                menuDish tempMenuDish = call(() => fixture.posWcf.getMenuDish(tempItemID));
-                orderDish tempDish = takeOrderFunction.buildNewOrderDish(tempMenuDish, 1, (defineVariable.ItemPrice)tempMenuDish.vDefaultSize, tempMenuDish.vDefaultSize, "", "", tempOrder, "appUser");
-                tempOrder.addDish(tempDish, tempDish.vOrderDishID);
+                menuDish dish = storeServer.posWcf.getMenuDish(itemID).Result;
+                orderDish newDish = takeOrderFunction.buildNewOrderDish(dish, 1, (defineVariable.ItemPrice)dish.vDefaultSize, dish.vDefaultSize, "", "", newOrder, "appUser");
+                newOrder.addDish(newDish, newDish.vOrderDishID);
             }
-            tempOrder.calculateOrder();
-            tempOrder.vCustomerInfo.vComment = "<Remark1></Remark1><cc>" + defineVariable.mySecurity.Encrypt("4111111111111111") + "</cc><cardType>Visa</cardType>";
-            order tempPaid = call(() => fixture.posWcf.payWebOrder(initLoginID, 1, tempOrder));
-            Assert.Equal("", tempPaid.vErrorMsg);
-            return tempPaid;
+            newOrder.calculateOrder();
+            newOrder.vCustomerInfo.vComment = "<Remark1></Remark1><cc>" + defineVariable.mySecurity.Encrypt("4111111111111111") + "</cc><cardType>Visa</cardType>";
+            order paid = storeServer.posWcf.payWebOrder(loginID, 1, newOrder).Result;
+            Assert.Equal("", paid.vErrorMsg);
+            return paid;
         }
 
-        // From the main page to the menu with the calls PageMain makes once a pick-up order is chosen.
-        void goToMenu()
+        // The store lists its menu in the layout with an order history button (PageChooseItem5) and asks for no pick-up spot; a pick-up
+        // order is started now and its menu shown.
+        void goToTheMenuOfHistory()
         {
-            PageMain tempPageMain = (PageMain)Platform.Current.ShownPage;
-            tempPageMain.startNewOrder("PickUp", globalVariable.currentStoreID);
-            run(tempPageMain.getOrderSetting());
-            run(globalVariable.gotoPageChooseItem());
-        }
-
-        // The store changes a setting in its seed file (unless an earlier test has). The server takes it in with the time of a new
-        // second, so the app finds the store's settings newer than its own.
-        void changeStoreSetting(string initOldSetting, string initNewSetting)
-        {
-            string tempSeed = File.ReadAllText(fixture.seedPath);
-            if (!tempSeed.Contains(initNewSetting))
+            changeStoreSetting(store =>
             {
-                Thread.Sleep(1100);
-                File.WriteAllText(fixture.seedPath, tempSeed.Replace(initOldSetting, initNewSetting));
-            }
+                store.vTypeListMenuLayout = 5;
+                store.vIsUsePickUpOption1 = false;
+            });
+            startOrder("Pick Up");
+            tap("tappable: Order Now");
+            waitFor("tappable: History");
         }
 
-        // The store server's calls run off the phone's main thread, whose looper waits while a test runs.
-        static T call<T>(Func<Task<T>> initCall)
+        // On the Reward tab, the code typed as the camera would read it, then scanned.
+        void scan(string code)
         {
-            return Task.Run(initCall).Result;
+            tap("Scan to Earn Point");
+            type("(Type the scanned code)", code);
+            tap("button: Scan");
         }
 
-        // Runs the app's call on the phone's main thread until it is done.
-        void run(Task initTask)
+        // In the eGiftCard wallet (the More tab's), the friend's e-mail and the card's number given for the card passed on.
+        void getAGiftCard(string ownerID, string giftCardID)
         {
-            phone.Settle();
-            Assert.True(initTask.IsCompleted);
-            initTask.Wait();
-        }
-
-        // On the scanner page: the code typed as the camera would read it, then scanned.
-        void scan(string initCode)
-        {
-            typeInto("Type the scanned code", initCode);
-            tapOn("button: Scan");
-        }
-
-        void tapOn(string initText)
-        {
-            phone.Screen.Tap(findOnScreen(initText));
-            phone.Settle();
-        }
-
-        void typeInto(string initText, string initValue)
-        {
-            phone.Screen.Type(findOnScreen(initText), initValue);
-            phone.Settle();
-        }
-
-        void answer(string initButton)
-        {
-            phone.Screen.Answer(initButton);
-            phone.Settle();
-        }
-
-        // The number of the first thing on the screen whose line holds the text.
-        int findOnScreen(string initText)
-        {
-            string tempScreen = phone.Screen.Text;
-            Match tempMatch = Regex.Match(tempScreen, "\\[(\\d+)\\] [^\\n]*" + Regex.Escape(initText));
-            Assert.True(tempMatch.Success, "No \"" + initText + "\" on the screen:" + Environment.NewLine + tempScreen);
-            return int.Parse(tempMatch.Groups[1].Value);
+            tap("row: eGiftCard Wallet");
+            tap("button: Get Free eGiftCard");
+            type("entry ()", ownerID);
+            answer("OK");
+            waitFor("Enter a eGiftCard #");
+            type("entry ()", giftCardID);
+            answer("OK");
         }
     }
 }
