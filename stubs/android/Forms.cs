@@ -2,6 +2,7 @@
 // whose main thread is Android.OS.Looper.MainLooper.
 using System;
 using System.IO;
+using System.IO.IsolatedStorage;
 using System.Net.Http;
 using System.Reflection;
 using System.Security.Cryptography;
@@ -95,8 +96,7 @@ namespace Xamarin.Forms
                 return response.IsSuccessStatusCode ? await response.Content.ReadAsStreamAsync().ConfigureAwait(false) : null;
             }
 
-            // The app's own storage, where Xamarin.Forms caches the images it loads from the web.
-            public IIsolatedStorageFile GetUserStoreForApplication() => new AppStorage(System.IO.IsolatedStorage.IsolatedStorageFile.GetUserStoreForAssembly());
+            public IIsolatedStorageFile GetUserStoreForApplication() => new ApplicationStorage(IsolatedStorageFile.GetUserStoreForAssembly());
 
             public void OpenUriAction(Uri uri) => Console.WriteLine("(open) " + uri);
 
@@ -129,11 +129,13 @@ namespace Xamarin.Forms
             }
         }
 
-        sealed class AppStorage : IIsolatedStorageFile
+        // The app's own storage (where UriImageSource keeps its image cache), on the machine's isolated storage as on Android (the
+        // assembly's store: a program run here has no application identity).
+        sealed class ApplicationStorage : IIsolatedStorageFile
         {
-            readonly System.IO.IsolatedStorage.IsolatedStorageFile storage;
+            readonly IsolatedStorageFile storage;
 
-            public AppStorage(System.IO.IsolatedStorage.IsolatedStorageFile initStorage)
+            public ApplicationStorage(IsolatedStorageFile initStorage)
             {
                 storage = initStorage;
             }
