@@ -80,7 +80,7 @@ namespace solvaRa.Droid.Tests
 
             waitFor("eGiftCard: 2     Coupon: 2");
             Assert.Contains("row: eGiftCard | " + posCommonApi.FormatCurrency(45) + " | " + posCommonApi.FormatCurrency(50) + " | Discount: -5.00", phone.Screen.Text);
-            Assert.Contains("+ | Egg Tart | Purchase Over " + posCommonApi.FormatCurrency(30) + "+", phone.Screen.Text);
+            Assert.Contains("+ | Purchase Over " + posCommonApi.FormatCurrency(30) + "+", phone.Screen.Text);
             Assert.Contains("row: Coupon | 10% | Coupon Code:SAVE10", phone.Screen.Text);
             Assert.DoesNotContain("OLD5", phone.Screen.Text);
         }

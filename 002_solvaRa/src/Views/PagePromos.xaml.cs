@@ -90,7 +90,7 @@ namespace solvaRa.Views
                 {
                     tempDisplay = new itemDisplay(item, 90, 90, "", 90, 90, false, null,"logo.png");
                     tempDisplay.vImage = "coupon.png";
-                    tempDisplay.vText = tempDisplay.vName[globalVariable.maskLang];
+                    tempDisplay.vText = tempDisplay.vText;
                     tempDisplay.vIsVisibleButton1 = true;
                     tempDisplay.vText1 = "Purchase Over " + posCommonApi.FormatCurrency(item.getfreeItemForOrderTotal()) + "+";
                     tempDisplay.vStrPrice = "Over " + Environment.NewLine + posCommonApi.FormatCurrency(item.getfreeItemForOrderTotal()) + "+";
