@@ -146,15 +146,15 @@ namespace AndroidHost
                         entry.SendCompleted();
                     }));
                     return;
+                case Editor editor:
+                    WriteItem(depth, "editor (" + editor.Placeholder + "): " + editor.Text + Disabled(editor), null, Enabled<string>(editor, value => editor.Text = value));
+                    return;
                 case SearchBar searchBar:
                     WriteItem(depth, "search (" + searchBar.Placeholder + "): " + searchBar.Text + Disabled(searchBar), null, Enabled<string>(searchBar, value =>
                     {
                         searchBar.Text = value;
-                        ((ISearchBarController)searchBar).OnSearchButtonPressed();
+                        searchBar.OnSearchButtonPressed();
                     }));
-                    return;
-                case Editor editor:
-                    WriteItem(depth, "editor (" + editor.Placeholder + "): " + editor.Text + Disabled(editor), null, Enabled<string>(editor, value => editor.Text = value));
                     return;
                 case Picker picker:
                     WriteItem(depth, "picker (" + picker.Title + "): " + picker.SelectedItem + " [" + string.Join(" | ", picker.Items) + "]" + Disabled(picker), null,
