@@ -157,7 +157,7 @@ Public Class heroWebApiServicesTests
         Assert.Equal("Dan Dan Noodles", tempHost.getMenuDish("d9", "s1").vDishName(0))
         Assert.Equal(5, tempHost.getRstMenuDish("s1").Count)
 
-        Dim tempSubDish As New menuSubDish With {.vItemID = "a9", .vFoodTypeID = "ft3", .vType = defineVariable.foodType.accessory, .vStoreID = "s1"}
+        Dim tempSubDish As New menuSubDish With {.vItemID = "a9", .vFoodTypeID = "ft3", .vType = defineVariable.subDishType.accessory, .vStoreID = "s1"}
         tempSubDish.vDishName.AddRange({"Egg Roll", "蛋卷"})
         Assert.True(tempHost.saveMenuSubDishWs(tempSubDish))
         Assert.Equal("Egg Roll", tempHost.getMenuSubDish("a9", "s1").vDishName(0))
