@@ -24,6 +24,8 @@ namespace solvaRa.Droid.Tests
             Preferences.Set("primaryWebUriEndPoint", storeServer.baseUrl);
             Preferences.Set("loginID", "");
             Preferences.Set("loginPassword", "");
+            // The store location chosen in an earlier test is not this run's: a new process starts with none.
+            Preferences.Set("currentStoreID", "");
             // The store takes web orders around the clock, so that a job does not hang on the hour it runs.
             storeServer.server.data.store.vWebOrderOpenTime = storeServer.server.data.listMultiStoreInfo[0].vWebOrderOpenTime = DateTime.MinValue;
             storeServer.server.data.store.vWebOrderCloseTime = storeServer.server.data.listMultiStoreInfo[0].vWebOrderCloseTime = DateTime.MinValue.AddDays(1).AddSeconds(-1);
@@ -37,6 +39,7 @@ namespace solvaRa.Droid.Tests
         {
             globalVariable.globleLoginUserInfo = new webLoginUser();
             globalVariable.currentOrder = new order();
+            globalVariable.currentStoreID = "";
         }
 
         // The store changes its settings; the app loads them when a page next asks the server whether they changed.
