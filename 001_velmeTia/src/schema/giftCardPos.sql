@@ -1,7 +1,7 @@
 -- giftCardPos: the tables and columns that dbService reads and writes.
 
 CREATE TABLE [giftCard] (
-    [ID] nvarchar,
+    [ID] nvarchar PRIMARY KEY,
     [purchaseAmount] float,
     [balance] float,
     [issueTime] datetime,
@@ -19,7 +19,7 @@ CREATE TABLE [giftCard] (
 );
 
 CREATE TABLE [giftCardTranPos] (
-    [ID] nvarchar,
+    [ID] nvarchar PRIMARY KEY,
     [giftCardID] nvarchar,
     [orderID] nvarchar,
     [purchaseAmount] float,

@@ -97,7 +97,7 @@ CREATE TABLE [order] (
     [orderID] nvarchar,
     [checkInTime] datetime,
     [printNumkitchen] int,
-    [kitchenDisplayStatus] int,
+    [kitchenDisplayStatus] int DEFAULT 0,
     [printerName] nvarchar,
     [lastUpdateTime] datetime,
     [storeID] nvarchar,
@@ -190,7 +190,7 @@ CREATE TABLE [order] (
 );
 
 CREATE TABLE [orderDish] (
-    [kitchenDisplayStatus] int,
+    [kitchenDisplayStatus] int DEFAULT 0,
     [orderID] nvarchar,
     [printerName] nvarchar,
     [ID] nvarchar,

@@ -300,7 +300,7 @@ CREATE TABLE [menuDishCombo] (
 );
 
 CREATE TABLE [tableGroup] (
-    [ID] nvarchar,
+    [ID] nvarchar PRIMARY KEY,
     [name1] nvarchar,
     [name2] nvarchar,
     [kitchenSetting] int,
@@ -311,7 +311,7 @@ CREATE TABLE [tableGroup] (
 );
 
 CREATE TABLE [tableLayout] (
-    [ID] nvarchar,
+    [ID] nvarchar PRIMARY KEY,
     [name] nvarchar,
     [section] nvarchar,
     [room] nvarchar,
@@ -332,7 +332,7 @@ CREATE TABLE [tableLayout] (
 );
 
 CREATE TABLE [tableSection] (
-    [sectionID] nvarchar,
+    [sectionID] nvarchar PRIMARY KEY,
     [name1] nvarchar,
     [name2] nvarchar,
     [imagePath] nvarchar,

@@ -1,8 +1,8 @@
 -- rewardPos: the tables and columns that dbService reads and writes.
 
 CREATE TABLE [reward] (
-    [ID] nvarchar,
-    [rewardID] nvarchar,
+    [ID] nvarchar PRIMARY KEY,
+    [rewardID] nvarchar UNIQUE,
     [password] nvarchar,
     [currentPoint] float,
     [previewPoint] float,
@@ -37,7 +37,7 @@ CREATE TABLE [reward] (
 );
 
 CREATE TABLE [rewardTran] (
-    [ID] nvarchar,
+    [ID] nvarchar PRIMARY KEY,
     [rewardID] nvarchar,
     [orderID] nvarchar,
     [remark] nvarchar,
@@ -52,7 +52,7 @@ CREATE TABLE [rewardTran] (
 );
 
 CREATE TABLE [rewardTranScanByCustomer] (
-    [ID] nvarchar,
+    [ID] nvarchar PRIMARY KEY,
     [rewardID] nvarchar,
     [orderID] nvarchar,
     [remark] nvarchar,

@@ -14,7 +14,7 @@ CREATE TABLE [orderCustomerInfo] (
     [firstName] nvarchar,
     [comment] nvarchar,
     [lastShowingUpDate] datetime,
-    [orderID] nvarchar,
+    [orderID] nvarchar PRIMARY KEY,
     [businessName] nvarchar,
     [amountYTD] float,
     [firstComingDate] datetime,
@@ -27,7 +27,7 @@ CREATE TABLE [orderCustomerInfo] (
 );
 
 CREATE TABLE [order] (
-    [orderID] nvarchar,
+    [orderID] nvarchar PRIMARY KEY,
     [storeID] nvarchar,
     [terminalNo] int,
     [customerID] nvarchar,
@@ -140,11 +140,11 @@ CREATE TABLE [order] (
     [isclearForTable] bit DEFAULT 0,
     [surcharge] float,
     [strSurcharge] nvarchar,
-    [kitchenDisplayStatus] int
+    [kitchenDisplayStatus] int DEFAULT 0
 );
 
 CREATE TABLE [orderDish] (
-    [orderDishID] nvarchar,
+    [orderDishID] nvarchar PRIMARY KEY,
     [orderID] nvarchar,
     [quantity] float,
     [itemID] nvarchar,
@@ -174,7 +174,7 @@ CREATE TABLE [orderDish] (
 );
 
 CREATE TABLE [orderSubDish] (
-    [orderSubDishID] nvarchar,
+    [orderSubDishID] nvarchar PRIMARY KEY,
     [orderDishID] nvarchar,
     [quantity] float,
     [itemID] nvarchar,

@@ -2,7 +2,7 @@
 
 CREATE TABLE [clientMessage] (
     [createdTime] datetime,
-    [ID] nvarchar,
+    [ID] nvarchar PRIMARY KEY,
     [orderID] nvarchar,
     [customerID] nvarchar,
     [loginID] nvarchar,
@@ -73,7 +73,7 @@ CREATE TABLE [customerInfo] (
 CREATE TABLE [tempWebOrder] (
     [webOrderInvoice] float,
     [typeOrder] int,
-    [ID] nvarchar,
+    [ID] nvarchar PRIMARY KEY,
     [orderID] nvarchar,
     [total] float,
     [checkInTime] datetime,
