@@ -192,6 +192,17 @@ namespace solvaRa.Tests
         }
 
         [Fact]
+        public async Task aClientMessageIsHeldOnlyWithTextFromAnAccount()
+        {
+            await fixture.registerAsync("liz@example.com", "pw");
+            Assert.True(await posWcf.saveClientMessageWs(new clientMessage { vLoginID = "liz@example.com", vTitle = "Curbside 3", vRequestMessage = "Blue car" }));
+            Assert.Equal("Blue car", fixture.server.data.listClientMessage.Single(x => x.vLoginID == "liz@example.com").vRequestMessage);
+
+            Assert.False(await posWcf.saveClientMessageWs(new clientMessage { vLoginID = "liz@example.com", vRequestMessage = "" }));
+            Assert.False(await posWcf.saveClientMessageWs(new clientMessage { vLoginID = "nobody@example.com", vRequestMessage = "Red car" }));
+        }
+
+        [Fact]
         public async Task anOrderIsPlacedAndShowsInTheHistory()
         {
             await fixture.registerAsync("eve@example.com", "pw");

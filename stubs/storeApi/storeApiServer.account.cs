@@ -1,5 +1,6 @@
 // Stands in for the store's web API server: customers' accounts (passwords kept as the app
-// encrypts them with mySecurity), their delivery addresses and their payment methods.
+// encrypts them with mySecurity), their delivery addresses, their payment methods and the
+// messages they send the store (from a signed-in account, with text).
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -88,6 +89,24 @@ namespace storeApi
             {
                 deliveryAddress tempAddress = readBody<deliveryAddress>(b);
                 return setDefault(data.listDeliveryAddress.Where(x => isOfCustomer(x.vCustomerID, tempAddress.vCustomerID)).ToList(), tempAddress.vID, x => x.vID, (x, y) => x.vIsUseDefault = y);
+            });
+
+            addRoute("POST", "saveClientMessageWs", 0, (a, b) =>
+            {
+                clientMessage tempMessage = readBody<clientMessage>(b);
+                if (string.IsNullOrWhiteSpace(tempMessage.vRequestMessage) || data.getWebLoginUser(tempMessage.vLoginID) == null)
+                {
+                    return false;
+                }
+                if (tempMessage.vID == "")
+                {
+                    tempMessage.vID = posCommonApi.buildNewID("c");
+                    tempMessage.vCreatedTime = DateTime.Now;
+                }
+                tempMessage.vLastUpdateTime = DateTime.Now;
+                data.listClientMessage.RemoveAll(x => x.vID == tempMessage.vID);
+                data.listClientMessage.Add(tempMessage);
+                return true;
             });
 
             addRoute("GET", "getListPaymentMethodWs", 1, (a, b) => data.listPaymentMethod.Where(x => isOfCustomer(x.vCustomerID, decodeArg(a[0]))).ToList());

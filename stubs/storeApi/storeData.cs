@@ -1,6 +1,7 @@
 // Stands in for the store's web API database: what the seed file holds (store settings, menu,
 // tables, coupons, gift cards for sale, known zip codes) and what the clients send while the
-// server runs (accounts, addresses, payment methods, orders, rewards, gift cards), kept in memory.
+// server runs (accounts, addresses, payment methods, client messages, orders, rewards, gift cards),
+// kept in memory.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -36,6 +37,7 @@ namespace storeApi
         [JsonIgnore] public List<webLoginUser> listWebLoginUser = new List<webLoginUser>();
         [JsonIgnore] public List<deliveryAddress> listDeliveryAddress = new List<deliveryAddress>();
         [JsonIgnore] public List<paymentMethod> listPaymentMethod = new List<paymentMethod>();
+        [JsonIgnore] public List<clientMessage> listClientMessage = new List<clientMessage>();
         [JsonIgnore] public List<order> listOrder = new List<order>();
         [JsonIgnore] public List<reward> listReward = new List<reward>();
         [JsonIgnore] public List<rewardTran> listRewardTran = new List<rewardTran>();

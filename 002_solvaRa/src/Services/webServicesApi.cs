@@ -297,6 +297,28 @@ namespace solvaRa.Services
             return tempItem;
         }
 
+        public async Task<bool> saveClientMessageWs(clientMessage initClientMessage)
+        {
+            var tempItem = false;
+            try
+            {
+                setCurrentSetting();
+
+                string tempUrl = String.Format("/api/store/saveClientMessageWs");
+                var tempContent = new StringContent(JsonConvert.SerializeObject(initClientMessage), System.Text.Encoding.UTF8, "application/json");
+                var tempResponseMessage = await client.PostAsync(new Uri(baseUrl + tempUrl), tempContent);
+
+                if (tempResponseMessage.IsSuccessStatusCode)
+                    tempItem = JsonConvert.DeserializeObject<bool>(await tempResponseMessage.Content.ReadAsStringAsync());
+
+            }
+            catch (Exception exp)
+            {
+                displayError(exp, errorType.wcf);
+            }
+            return tempItem;
+        }
+
         public async Task<webLoginUser> getWebLoginUser(string initUserID, string initPassword)
         {
             var tempItem = new webLoginUser();
