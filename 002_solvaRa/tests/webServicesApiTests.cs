@@ -264,6 +264,17 @@ namespace solvaRa.Tests
         }
 
         [Fact]
+        public async Task aScannedCodeWhoseBase64HoldsASlashAddsItsPoints()
+        {
+            await fixture.registerAsync("max@example.com", "pw");
+            Assert.Contains("/", posCommonApi.getWebApiParamEncodeString("https://store.example/r?data=scan001"));
+            Assert.True(fixture.getPosClient().addNewRewardTranScanByCustomerWs(new rewardTran { vID = "scan001", vPoint = 30, vInvoiceTime = DateTime.Now }));
+
+            Assert.StartsWith("Added 30", await posWcf.addRewardPointByScanQRCode("max@example.com", "https://store.example/r?data=scan001"));
+            Assert.Equal(30.0, await posWcf.getRewardCurrentPoint("max@example.com"));
+        }
+
+        [Fact]
         public async Task eGiftCardsAreBoughtSpentPassedOnAndRedeemedAtThePos()
         {
             await fixture.registerAsync("hal@example.com", "pw");

@@ -1,7 +1,8 @@
 // Stands in for the store's web API server (/api/store/...Ws), as webServicesApi (the ordering
 // app) and heroWebApiServices (the POS) call it: an HttpListener on 127.0.0.1 that checks the
-// signed Authorization header, decodes the route's arguments as posCommonApi encodes them and
-// answers with the velmeTia classes in JSON (Newtonsoft.Json), doing the work on storeData.
+// signed Authorization header, decodes the route's arguments as posCommonApi encodes them (the
+// last one is the rest of the path) and answers with the velmeTia classes in JSON
+// (Newtonsoft.Json), doing the work on storeData.
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -99,8 +100,16 @@ namespace storeApi
                 {
                     throw new storeApiRefusal(404, "Not Found");
                 }
-                string[] tempSegments = tempPath.Substring(tempIndex + "/api/store/".Length).Split('/').Select(Uri.UnescapeDataString).ToArray();
-                string tempRoute = tempSegments[0] + "/" + (tempSegments.Length - 1);
+                // A route's last argument is the rest of the path: a Base64 argument may hold '/'.
+                string tempRest = tempPath.Substring(tempIndex + "/api/store/".Length);
+                string tempName = tempRest.Split('/')[0];
+                int tempArgCount = tempRest.Count(x => x == '/');
+                while (tempArgCount > 1 && !routes.ContainsKey(tempName + "/" + tempArgCount))
+                {
+                    tempArgCount--;
+                }
+                string[] tempSegments = tempRest.Split(new[] { '/' }, tempArgCount + 1).Select(Uri.UnescapeDataString).ToArray();
+                string tempRoute = tempName + "/" + tempArgCount;
                 if (!routes.ContainsKey(tempRoute))
                 {
                     throw new storeApiRefusal(404, "Not Found");
