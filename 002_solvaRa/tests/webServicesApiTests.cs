@@ -192,6 +192,17 @@ namespace solvaRa.Tests
         }
 
         [Fact]
+        public async Task aClientMessageIsHeldOnlyWithTextFromAnAccount()
+        {
+            await fixture.registerAsync("liz@example.com", "pw");
+            Assert.True(await posWcf.saveClientMessageWs(new clientMessage { vLoginID = "liz@example.com", vTitle = "Curbside 3", vRequestMessage = "Blue car" }));
+            Assert.Equal("Blue car", fixture.server.data.listClientMessage.Single(x => x.vLoginID == "liz@example.com").vRequestMessage);
+
+            Assert.False(await posWcf.saveClientMessageWs(new clientMessage { vLoginID = "liz@example.com", vRequestMessage = "" }));
+            Assert.False(await posWcf.saveClientMessageWs(new clientMessage { vLoginID = "nobody@example.com", vRequestMessage = "Red car" }));
+        }
+
+        [Fact]
         public async Task anOrderIsPlacedAndShowsInTheHistory()
         {
             await fixture.registerAsync("eve@example.com", "pw");
@@ -250,6 +261,17 @@ namespace solvaRa.Tests
             DateTime tempCodeTime = DateTime.Now;
             Assert.True(await posWcf.updateRewardOneTimeCode("gus@example.com", "2468", tempCodeTime));
             Assert.Equal("gus@example.com", tempPos.getVerifyRewardOneTimeCode("gus@example.com", "2468", tempCodeTime).vRewardID);
+        }
+
+        [Fact]
+        public async Task aScannedCodeWhoseBase64HoldsASlashAddsItsPoints()
+        {
+            await fixture.registerAsync("max@example.com", "pw");
+            Assert.Contains("/", posCommonApi.getWebApiParamEncodeString("https://store.example/r?data=scan001"));
+            Assert.True(fixture.getPosClient().addNewRewardTranScanByCustomerWs(new rewardTran { vID = "scan001", vPoint = 30, vInvoiceTime = DateTime.Now }));
+
+            Assert.StartsWith("Added 30", await posWcf.addRewardPointByScanQRCode("max@example.com", "https://store.example/r?data=scan001"));
+            Assert.Equal(30.0, await posWcf.getRewardCurrentPoint("max@example.com"));
         }
 
         [Fact]
