@@ -147,6 +147,35 @@ Partial Public Class dbService
     End Function
 
     ''' <summary>
+    ''' SQL Server's functions that the SQL calls, registered with SQLite (Mono.Data.Sqlite finds
+    ''' them by their attribute): getdate(), charindex(find, text) (1-based, 0 when absent) and
+    ''' datediff(n|minute, start, end) (the minute boundaries crossed; the datepart comes as text).
+    ''' </summary>
+    <Mono.Data.Sqlite.SqliteFunction(Name:="getdate", Arguments:=0, FuncType:=Mono.Data.Sqlite.FunctionType.Scalar)>
+    Private Class sqliteGetDate
+        Inherits Mono.Data.Sqlite.SqliteFunction
+        Public Overrides Function Invoke(args() As Object) As Object
+            Return Date.Now
+        End Function
+    End Class
+
+    <Mono.Data.Sqlite.SqliteFunction(Name:="charindex", Arguments:=2, FuncType:=Mono.Data.Sqlite.FunctionType.Scalar)>
+    Private Class sqliteCharIndex
+        Inherits Mono.Data.Sqlite.SqliteFunction
+        Public Overrides Function Invoke(args() As Object) As Object
+            Return InStr(args(1).ToString, args(0).ToString)
+        End Function
+    End Class
+
+    <Mono.Data.Sqlite.SqliteFunction(Name:="datediff", Arguments:=3, FuncType:=Mono.Data.Sqlite.FunctionType.Scalar)>
+    Private Class sqliteDateDiff
+        Inherits Mono.Data.Sqlite.SqliteFunction
+        Public Overrides Function Invoke(args() As Object) As Object
+            Return CDate(args(2)).Ticks \ TimeSpan.TicksPerMinute - CDate(args(1)).Ticks \ TimeSpan.TicksPerMinute
+        End Function
+    End Class
+
+    ''' <summary>
     ''' Returns the name unchanged; no quoting is added.
     ''' </summary>
     Function getDBQualifyName(ByVal iniString As String) As String
@@ -170,7 +199,9 @@ Partial Public Class dbService
     ''' Adapts a command written with "?" placeholders and SQL Server syntax to the selected
     ''' provider. SqlClient gets named parameters. MySQL and SQLite get booleans as 0/1. Year-1
     ''' dates are adjusted. MySQL and SQLite also get TOP turned into LIMIT and isnull turned into
-    ''' ifnull; SQLite also loses the [database].[dbo]. prefix and WITH (NOLOCK).
+    ''' ifnull; SQLite also loses the [dbo]. schema and WITH (NOLOCK), reaches another database's
+    ''' table through the store folder's file attached under its name, and gets datediff's datepart
+    ''' as text.
     ''' </summary>
     Sub qualifyParameterDBCommand(ByRef initCmd As DbCommand)
         Dim nothingDateTime As Object
@@ -181,10 +212,34 @@ Partial Public Class dbService
         ' command runs with whatever changes were already made.
         Try
             If DBProvideName = "System.Data.SQLite" Then
-                ' SQLite names a table alone and takes no table hints: the "[restaurantPos].[dbo]."
-                ' or "[dbo]." prefix and "WITH (NOLOCK)" are dropped, so a table of another
-                ' database is not found there.
-                initCmd.CommandText = RegularExpressions.Regex.Replace(initCmd.CommandText, "(\[?\w+\]?\.)?\[?\bdbo\]?\.|with\s*\(\s*nolock\s*\)", "", RegularExpressions.RegexOptions.IgnoreCase)
+                ' SQLite takes no table hints and no schema "[dbo].": "WITH (NOLOCK)" is dropped, and
+                ' "[restaurantPos].[dbo].[menuDish]" becomes "[menuDish]" on a connection to
+                ' restaurantPos and "[restaurantPos].[menuDish]" on another, to which the store
+                ' folder's restaurantPos.db is attached under that name unless it already is.
+                Dim tempOwnDB As String = initCmd.Connection.DataSource
+                Dim tempOtherDBs As New List(Of String)
+                initCmd.CommandText = RegularExpressions.Regex.Replace(initCmd.CommandText, "(\[?(\w+)\]?\.)?\[?\bdbo\]?\.|with\s*\(\s*nolock\s*\)",
+                    Function(m)
+                        If Not m.Groups(2).Success OrElse m.Groups(2).Value.Equals(tempOwnDB, StringComparison.OrdinalIgnoreCase) Then Return ""
+                        tempOtherDBs.Add(m.Groups(2).Value)
+                        Return "[" & m.Groups(2).Value & "]."
+                    End Function, RegularExpressions.RegexOptions.IgnoreCase)
+                Dim tempAttachCmd As DbCommand = initCmd.Connection.CreateCommand()
+                tempAttachCmd.Transaction = initCmd.Transaction
+                For Each tempDB In tempOtherDBs.Distinct(StringComparer.OrdinalIgnoreCase)
+                    tempAttachCmd.CommandText = "SELECT count(*) FROM pragma_database_list WHERE name = ?"
+                    tempAttachCmd.Parameters.Clear()
+                    cmdParameterAdd("@name", DbType.String, tempDB, tempAttachCmd)
+                    If tempAttachCmd.ExecuteScalar() = 0 Then
+                        tempAttachCmd.CommandText = "ATTACH DATABASE ? AS ?"
+                        tempAttachCmd.Parameters.Clear()
+                        cmdParameterAdd("@file", DbType.String, heroHomeDir & tempDB & ".db", tempAttachCmd)
+                        cmdParameterAdd("@name", DbType.String, tempDB, tempAttachCmd)
+                        tempAttachCmd.ExecuteNonQuery()
+                    End If
+                Next
+                ' A datepart word such as datediff(n, ...) goes to the registered datediff as text.
+                initCmd.CommandText = RegularExpressions.Regex.Replace(initCmd.CommandText, "(datediff\s*\(\s*)(\w+)", "$1'$2'", RegularExpressions.RegexOptions.IgnoreCase)
             End If
             For i = 0 To initCmd.Parameters.Count - 1
                 ' This is an exact comparison, while the factory and template lookups use

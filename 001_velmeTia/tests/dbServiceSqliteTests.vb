@@ -265,10 +265,35 @@ Public Class dbServiceSqliteTests
         Assert.True(db.saveOrderDB(New order With {.vOrderID = "O5", .vCheckInTime = day.AddHours(12), .vOrderStatus = defineVariable.statusVoid, .vTotal = 8}))
         Assert.Equal(0, db.getTotalOrderSaleReport(day, day.AddDays(1)).vCount)
 
-        ' A call that also names another database's table fails on SQLite as a whole: deleteOrderDB
-        ' rolls back and the order stays.
-        Assert.False(db.deleteOrderDB("O5"))
-        Assert.Equal("O5", db.getOrderDB("O5").vOrderID)
+        ' A call that also names another database's table (the order log) does its work in one
+        ' transaction: deleteOrderDB removes the order.
+        Assert.True(db.deleteOrderDB("O5"))
+        Assert.Equal("", db.getOrderDB("O5", initDoNotUseSerialObject:=True).vOrderID)
+    End Sub
+
+    <Fact>
+    Public Sub dishSaleReportJoinsTheMenuAndTheOrdersOfTwoDatabases()
+        Dim day As Date = Date.Today.AddDays(-9)
+        Assert.True(db.saveDish(New menuDish With {.vItemID = "D7", .vFoodTypeID = "FT7", .vDishName = New List(Of String) From {"Dumpling", "Jiaozi"},
+                                                   .vDishPrice = Enumerable.Repeat(6.0, 11).ToList()}))
+        For i = 1 To 2
+            Dim anOrder As New order With {.vOrderID = "O7" & i, .vCheckInTime = day.AddHours(11 + i), .vOrderStatus = defineVariable.statusPaid}
+            anOrder.vDish.Add(New orderDish With {.vOrderDishID = "OD7" & i, .vOrderID = anOrder.vOrderID, .vItemID = "D7", .vQuantity = i, .vPrice = 6 * i})
+            Assert.True(db.saveOrderDB(anOrder))
+        Next
+        Dim sale As returnData = Assert.Single(db.getDishSale(day, day.AddDays(1)))
+        Assert.Equal("Dumpling", sale.vDishName1)
+        Assert.Equal(3.0, sale.vQuantity)
+        Assert.Equal(18.0, sale.vPrice)
+    End Sub
+
+    <Fact>
+    Public Sub cardNumbersClearedFromOrderCommentsThroughTheRegisteredCharindex()
+        Dim anOrder As New order With {.vOrderID = "O8", .vCheckInTime = Date.Today.AddDays(-12), .vOrderStatus = defineVariable.statusPaid}
+        anOrder.vCustomerInfo.vComment = "Door<cc>4111111111111111</cc><ccExpDate>0127</ccExpDate>"
+        Assert.True(db.saveOrderDB(anOrder))
+        Assert.True(db.emptyOrderTranCreditCardInfoDB(Date.Today.AddDays(-11)))
+        Assert.Equal("Door<cc></cc><ccExpDate></ccExpDate>", db.getOrderDB("O8", initDoNotUseSerialObject:=True).vCustomerInfo.vComment)
     End Sub
 
     <Fact>
