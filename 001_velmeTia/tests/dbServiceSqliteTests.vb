@@ -1,7 +1,7 @@
 Imports System.IO
 
 ''' <summary>
-''' A new store on SQLite: the ten databases made from the schema files in a fresh folder, shared
+''' A new store on SQLite: the eleven databases made from the schema files in a fresh folder, shared
 ''' by the tests of one class.
 ''' </summary>
 Public Class dbServiceSqliteStore
