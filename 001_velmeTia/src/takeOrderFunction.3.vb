@@ -302,8 +302,9 @@ Partial Public Class takeOrderFunction
             ' above.
             posCommonApi.updateAndAddFieldForXml(.vComment, "originalDisc", initStrDiscount, True)
 
+            ' P holds the amount for one unit; getItemDiscountPrice multiplies it by the line's quantity.
             If initStrDiscount.Contains("%") = False Then
-                Dim zDiscAmtPercentage As Double = myMathRound(initOrderDish.vQuantity * .vQuantity * Val(initStrDiscount), 2)
+                Dim zDiscAmtPercentage As Double = myMathRound(Val(initStrDiscount), 2)
                 .changeDiscountAmtPercentage(zDiscAmtPercentage)
             End If
         End With

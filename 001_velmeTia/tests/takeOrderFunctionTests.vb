@@ -51,4 +51,28 @@ Public Class takeOrderFunctionTests
         Assert.Equal(8.0, myOrder.vSubTotal, 2)
         Assert.Equal(0.64, myOrder.vTax, 2)
     End Sub
+
+    <Fact>
+    Public Sub aFixedItemDiscountTakesItsAmountOnceAUnit()
+        Dim myOrder As order = newPickUpOrder()
+        Dim myDish As orderDish = takeOrderFunction.buildNewOrderDish(newDish("A", {5}), 3, defineVariable.ItemPrice.small, defineVariable.ItemPrice.small, "", "", myOrder, "")
+        myDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(myDish, "0.50"))
+        myOrder.vDish.Add(myDish)
+
+        myOrder.calculateOrder()
+        Assert.Equal(-1.5, myDish.vSubDish(0).vPrice, 2)
+
+        ' The cart's quantity change to 4 (PageOrderDetail.changeQtSelectItem): the dish's price and its
+        ' sub-dishes scale with it, the discount's amount is kept.
+        Dim myOldQuantity As Double = myDish.vQuantity
+        myDish.vPrice = myDish.vPrice / myOldQuantity * 4
+        myDish.vQuantity = 4
+        For Each mySubDish As orderSubDish In myDish.vSubDish
+            mySubDish.vPrice = mySubDish.vPrice / mySubDish.vQuantity * (mySubDish.vQuantity / myOldQuantity * 4)
+            mySubDish.vQuantity = mySubDish.vQuantity / myOldQuantity * 4
+        Next
+        myOrder.calculateOrder()
+        Assert.Equal(-2.0, myDish.vSubDish(0).vPrice, 2)
+        Assert.Equal(18.0, myOrder.vSubTotal, 2)
+    End Sub
 End Class
