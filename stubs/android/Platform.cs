@@ -53,7 +53,10 @@ namespace Xamarin.Forms.Platform.Android
             {
                 EnableElement(e.Modal);
                 e.Modal.DescendantAdded += (modalSender, modalEvent) => EnableElement(modalEvent.Element);
+                // The page a modal page covers disappears, and appears again when the modal page is gone, as Android's platform has it.
+                platform.ShownPage.SendDisappearing();
             };
+            application.ModalPopped += (sender, e) => platform.ShownPage.SendAppearing();
             EnableElement(application.MainPage);
             if (application.MainPage is Shell shell)
             {
