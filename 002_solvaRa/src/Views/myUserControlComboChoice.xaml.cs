@@ -261,14 +261,14 @@ namespace solvaRa.Views
                             }
                             else
                             {//standard request
-                                temp = takeOrderFunction.getMenuSubItemPrice(temp2, (defineVariable.ItemPrice)tempSelectItemPrice, localCustomComboChoice.vLocalOrder.vOrderType, -1);
+                                temp = takeOrderFunction.getMenuSubItemPrice(temp2, (defineVariable.ItemPrice)localCustomComboChoice.vDishSize, localCustomComboChoice.vLocalOrder.vOrderType, -1);
                                 tempTotal = tempTotal + (localCustomComboChoice.vQty * temp);
                             }
                         }
                     }
                     else
                     {//subdish and others
-                        temp = takeOrderFunction.getMenuSubItemPrice(temp2, (defineVariable.ItemPrice)tempSelectItemPrice, localCustomComboChoice.vLocalOrder.vOrderType, -1);
+                        temp = takeOrderFunction.getMenuSubItemPrice(temp2, (defineVariable.ItemPrice)localCustomComboChoice.vDishSize, localCustomComboChoice.vLocalOrder.vOrderType, -1);
                         tempTotal = tempTotal + (localCustomComboChoice.vQty * temp);
                     }
                 }
