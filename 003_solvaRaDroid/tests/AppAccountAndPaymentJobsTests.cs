@@ -131,6 +131,9 @@ namespace solvaRa.Droid.Tests
             startOrderInTheCart("Delivery");
             tap("button: " + new deliveryAddress());
             tap("Add Another Address");
+            // The new address page covers the address book, which disappears as on Android: the cart looks for the default
+            // address, finds none yet and says so.
+            answer("Ok");
             type("(House Number)", "12");
             type("(Street Name)", "Oak St");
             type("(City)", "Springfield");
@@ -226,6 +229,7 @@ namespace solvaRa.Droid.Tests
             tap("plusQty.png");
             tap("button: " + new deliveryAddress());
             tap("Add Another Address");
+            answer("Ok");
             type("(House Number)", "5");
             type("(Street Name)", "Lake St");
             type("(City)", "Chatham");
