@@ -224,19 +224,19 @@ Partial Public Class dbService
                         tempOtherDBs.Add(m.Groups(2).Value)
                         Return "[" & m.Groups(2).Value & "]."
                     End Function, RegularExpressions.RegexOptions.IgnoreCase)
-                Dim tempAttachCmd As DbCommand = initCmd.Connection.CreateCommand()
-                tempAttachCmd.Transaction = initCmd.Transaction
                 For Each tempDB In tempOtherDBs.Distinct(StringComparer.OrdinalIgnoreCase)
-                    tempAttachCmd.CommandText = "SELECT count(*) FROM pragma_database_list WHERE name = ?"
-                    tempAttachCmd.Parameters.Clear()
-                    cmdParameterAdd("@name", DbType.String, tempDB, tempAttachCmd)
-                    If tempAttachCmd.ExecuteScalar() = 0 Then
-                        tempAttachCmd.CommandText = "ATTACH DATABASE ? AS ?"
-                        tempAttachCmd.Parameters.Clear()
-                        cmdParameterAdd("@file", DbType.String, heroHomeDir & tempDB & ".db", tempAttachCmd)
+                    Using tempAttachCmd As DbCommand = initCmd.Connection.CreateCommand()
+                        tempAttachCmd.Transaction = initCmd.Transaction
+                        tempAttachCmd.CommandText = "SELECT count(*) FROM pragma_database_list WHERE name = ?"
                         cmdParameterAdd("@name", DbType.String, tempDB, tempAttachCmd)
-                        tempAttachCmd.ExecuteNonQuery()
-                    End If
+                        If tempAttachCmd.ExecuteScalar() = 0 Then
+                            tempAttachCmd.CommandText = "ATTACH DATABASE ? AS ?"
+                            tempAttachCmd.Parameters.Clear()
+                            cmdParameterAdd("@file", DbType.String, heroHomeDir & tempDB & ".db", tempAttachCmd)
+                            cmdParameterAdd("@name", DbType.String, tempDB, tempAttachCmd)
+                            tempAttachCmd.ExecuteNonQuery()
+                        End If
+                    End Using
                 Next
                 ' A datepart word such as datediff(n, ...) goes to the registered datediff as text.
                 initCmd.CommandText = RegularExpressions.Regex.Replace(initCmd.CommandText, "(datediff\s*\(\s*)(\w+)", "$1'$2'", RegularExpressions.RegexOptions.IgnoreCase)
