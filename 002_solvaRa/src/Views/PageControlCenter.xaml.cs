@@ -354,7 +354,12 @@ namespace solvaRa.Views {
 
             NavigationPage.SetHasBackButton(scan, true);
 
+            int isResultHandled = 0;
             scan.OnScanResult += (result) => {
+                scan.IsScanning = false;
+                if (System.Threading.Interlocked.Exchange(ref isResultHandled, 1) == 1) {
+                    return;
+                }
                 Device.BeginInvokeOnMainThread(async () =>
                 {
 
