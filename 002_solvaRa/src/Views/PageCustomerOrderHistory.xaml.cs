@@ -466,8 +466,11 @@ namespace solvaRa.Views
         {
             countDish = 0;
             countSubDish = 0;
-            loadingProgressing.IsRunning = true;
-            loadingProgressing.IsVisible = true;
+            Device.BeginInvokeOnMainThread(() =>
+            {
+                loadingProgressing.IsRunning = true;
+                loadingProgressing.IsVisible = true;
+            });
             listOfOrder = await globalVariable.posWcf.getWebOrderHistoryListOfOrderID(globalVariable.globleLoginUserInfo.vLoginID, DateTime.Now, defineVariable.restaurant.vStoreID);
             Device.BeginInvokeOnMainThread(async () =>
             {
@@ -670,7 +673,7 @@ namespace solvaRa.Views
                 {
                     localMenuSubDish = await globalVariable.posWcf.getMenuSubDish(loopOrderDish.vRequestItemID, initOrder.vStoreID);
 
-                    if (localMenuDish.vItemID == "" || localMenuDish.getPopUpSelectSizeWithRequestName() == "")
+                    if (localMenuSubDish.vItemID == "" || localMenuDish.getPopUpSelectSizeWithRequestName() == "")
                     {
                         loopOrderDish.vOrderDishID = "";
                         loopOrderDish.vStatus = "Not Found";
