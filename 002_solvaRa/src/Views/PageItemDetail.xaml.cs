@@ -205,12 +205,20 @@ namespace solvaRa.Views
                         localOrderDish.addSubDish(localSubDish, "");
                     }
 
+                    List<orderDish> tempDishBeforeOption = new List<orderDish>(localOrder.vDish);
                     addAllOptionToOrder(ref localOrder, ref localOrderDish, localMenuDish, (int)localCurrentQty, localSize, listAllSelectChoiceItem);
 
                     // Special Request : Validate the item by menu dish mini required amount.
                     if (localOrderDish.getMiniRequireAmountForItem() > 0 && !localOrderDish.isValidForMiniRequireAmountForItem(localOrderDish.getMiniRequireAmountForItem()))
                     {
                         localOrder.vDish.Remove(localOrderDish);
+                        for (int i = localOrder.vDish.Count - 1; i >= 0; i--)
+                        {
+                            if (!tempDishBeforeOption.Contains(localOrder.vDish[i]))
+                            {
+                                localOrder.vDish.RemoveAt(i);
+                            }
+                        }
                         string message = "The item required minimum amount: " + string.Format("{0:C}", localOrderDish.getMiniRequireAmountForItem());
                         // Show errorMessage
                         await DisplayAlert("Minimum Amount", message, "Ok");
@@ -222,8 +230,10 @@ namespace solvaRa.Views
                 }
                 enableButton(true);
             }
-            catch (Exception)
+            catch (Exception e)
             {
+                enableButton(true);
+                await DisplayAlert("Add To Cart Error", e.ToString(), "Ok");
             }
         }
 
@@ -275,6 +285,7 @@ namespace solvaRa.Views
             itemDisplay localItemDisplay = new itemDisplay();
             customComboChoice localCustomUserChoiceOption = new customComboChoice();
 
+            enableButton(false);
             listButtonLayout.Clear();
             stackLayoutAllOption.Children.Clear();
 
@@ -339,7 +350,7 @@ namespace solvaRa.Views
                 localCustomUserChoiceOption.vDescription = tempMenuFooType.getDescription();
                 localCustomUserChoiceOption.vMenuDish = localMenuDish;
                 localCustomUserChoiceOption.vObj = tempMenuFooType;
-                localCustomUserChoiceOption.vComboList = await globalVariable.posWcf.getRequestItemByFoodTypeForWeb(localMenuDish.vRequestFT);
+                localCustomUserChoiceOption.vComboList = await globalVariable.posWcf.getRequestItemByFoodTypeForWeb(auto_ftRequest);
                 localCustomUserChoiceOption.vIsRequireSelection = true;
                 localCustomUserChoiceOption.vIsMultiSelection = false;
                 localCustomUserChoiceOption.vDishSize = localSize;
@@ -411,7 +422,7 @@ namespace solvaRa.Views
                     menuFoodType tempMenuFooType = takeOrderFunction.getMenuDishFoodTypeByID(item);
                     localItemDisplay = new itemDisplay();
                     localCustomUserChoiceOption = new customComboChoice();
-                    localItemDisplay.vLocalOrder = localOrder;
+                    localCustomUserChoiceOption.vLocalOrder = localOrder;
 
                     localCustomUserChoiceOption.vName[(int)Language.name1] = tempMenuFooType.vFoodTypeName[(int)Language.name1];
                     localCustomUserChoiceOption.vName[(int)Language.name2] = tempMenuFooType.vFoodTypeName[(int)Language.name2];
@@ -509,6 +520,7 @@ namespace solvaRa.Views
                 stackLayoutAllOption.Children.Add(tempMyUserControlComboChoice);
                 listMyUserControlCombo.Add(tempMyUserControlComboChoice);
             }
+            enableButton(true);
         }
 
         public bool showFormAsync(ref order initOrder, menuDish initMenuDish, int initDishSize = 5)
