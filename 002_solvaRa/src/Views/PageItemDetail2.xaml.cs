@@ -54,6 +54,7 @@ namespace solvaRa.Views
         public ObservableCollection<itemDisplay> localListSizeObservableCollection = new ObservableCollection<itemDisplay>();
 
         bool localIsUseAutoBySize = false;
+        Task localLoadAllOptionTask = Task.CompletedTask;
         Color localSelectionColor;
         Color localUnSelectionColor;
         
@@ -128,18 +129,31 @@ namespace solvaRa.Views
             if (requestIsAutoSubDishBySize || accessoryIsAutoSubDishBySize)
             {
                 localIsUseAutoBySize = true;
-                loadAllOption();
+                localLoadAllOptionTask = reloadAllOptionAfter(localLoadAllOptionTask);
             }
             else
             {
                 if (localIsUseAutoBySize)
                 {
-                    loadAllOption();
+                    localLoadAllOptionTask = reloadAllOptionAfter(localLoadAllOptionTask);
                 }
                 
             }
         }
 
+
+        private async Task reloadAllOptionAfter(Task initPreviousTask)
+        {
+            await initPreviousTask;
+            try
+            {
+                await loadAllOption();
+            }
+            catch (Exception e)
+            {
+                await DisplayAlert("Load Option Error", e.ToString(), "Ok");
+            }
+        }
 
         private void ImgBtnMinus_itemClick(object sender, EventArgs e)
         {
@@ -213,6 +227,7 @@ namespace solvaRa.Views
                         localOrderDish.vIsDisplaySelect = false;
                         localOrderDish.addSubDish(localOrderSubDishMemo, "", false);
                     }
+                    List<orderDish> tempDishBeforeOption = new List<orderDish>(localOrder.vDish);
                     addAllOptionToOrder(ref localOrder, ref localOrderDish, localMenuDish, (int)localCurrentQty, localSize, listAllSelectChoiceItem);
 
                     if (localOrderDish.getMiniRequireAmountForItem() > 0)
@@ -220,6 +235,13 @@ namespace solvaRa.Views
                         if (!localOrderDish.isValidForMiniRequireAmountForItem(localOrderDish.getMiniRequireAmountForItem()))
                         {
                             localOrder.vDish.Remove(localOrderDish);
+                            for (int i = localOrder.vDish.Count - 1; i >= 0; i--)
+                            {
+                                if (!tempDishBeforeOption.Contains(localOrder.vDish[i]))
+                                {
+                                    localOrder.vDish.RemoveAt(i);
+                                }
+                            }
                             string msg = "The item required minimum amount: " + string.Format("{0:C}", localOrderDish.getMiniRequireAmountForItem());
                             await DisplayAlert("Minimum Amount", msg, "Ok");
                             enableButton(true);
@@ -233,7 +255,8 @@ namespace solvaRa.Views
             }
             catch (Exception e)
             {
-
+                enableButton(true);
+                await DisplayAlert("Add To Cart Error", e.ToString(), "Ok");
             }
         }
 
@@ -428,7 +451,7 @@ namespace solvaRa.Views
                     localItemDisplay.vSelectionColor = localSelectionColor;
                     localItemDisplay.vUnSelectionColor = localUnSelectionColor;
                     localCustomComboChoice2 = new customComboChoice();
-                    localItemDisplay.vLocalOrder = localOrder;
+                    localCustomComboChoice2.vLocalOrder = localOrder;
                     localCustomComboChoice2.vName[0] = menuFoodType.vFoodTypeName[0];
                     localCustomComboChoice2.vName[1] = menuFoodType.vFoodTypeName[1];
                     localCustomComboChoice2.vDescription = menuFoodType.getDescription();
