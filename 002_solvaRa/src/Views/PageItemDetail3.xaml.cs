@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Linq;
+using System.Threading;
 using System.Threading.Tasks;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
@@ -50,6 +51,7 @@ namespace solvaRa.Views
         public Color localUnSelectionColor = Color.LightGray;
         bool localIsUseAutoBySize = false;
         bool localDoNotShowSizeIcon = false;
+        SemaphoreSlim localLoadOptionLock = new SemaphoreSlim(1, 1);
         public PageItemDetail3()
         {
             globalVariable.setPageSetting(this);
@@ -117,15 +119,34 @@ namespace solvaRa.Views
             if (localCheck1 || localCheck2)
             {
                 localIsUseAutoBySize = true;
-                loadAllOption();
+                reloadAllOption();
             }
             else
             {
                 if (localIsUseAutoBySize)
                 {
-                    loadAllOption();
+                    reloadAllOption();
                 }
             }
+        }
+
+        private async void reloadAllOption()
+        {
+            enableButton(false);
+            await localLoadOptionLock.WaitAsync();
+            try
+            {
+                await loadAllOption();
+            }
+            catch (Exception ex)
+            {
+                await DisplayAlert("Load Option Error", ex.Message, "Ok");
+            }
+            finally
+            {
+                localLoadOptionLock.Release();
+            }
+            enableButton(true);
         }
 
         void ImgBtnMinus_itemClick(object sender, EventArgs e)
@@ -195,12 +216,20 @@ namespace solvaRa.Views
                             newOrderDish.addSubDish(memoOrderSubDish, "", false);
                         }
 
+                        List<orderDish> tempDishBeforeOption = new List<orderDish>(localOrder.vDish);
                         addAllOptionToOrder(ref localOrder, ref newOrderDish, localMenuDish, (int)localCurrentQty, localSize, listAllSelectChoiceItem);
 
                         // add minimum required at menu item level
                         if (newOrderDish.getMiniRequireAmountForItem() > 0 && !newOrderDish.isValidForMiniRequireAmountForItem(newOrderDish.getMiniRequireAmountForItem()))
                         {
                             localOrder.vDish.Remove(newOrderDish);
+                            for (int i = localOrder.vDish.Count - 1; i >= 0; i--)
+                            {
+                                if (!tempDishBeforeOption.Contains(localOrder.vDish[i]))
+                                {
+                                    localOrder.vDish.RemoveAt(i);
+                                }
+                            }
                             string tempMsg = "The item required minimum amount: " + string.Format("{0:C}", newOrderDish.getMiniRequireAmountForItem());
                             await DisplayAlert("Minimum Amount", tempMsg, "Ok");
                             enableButton(true);
@@ -214,7 +243,8 @@ namespace solvaRa.Views
                 }
                 catch (Exception ex)
                 {
-
+                    enableButton(true);
+                    await DisplayAlert("Add To Cart Error", ex.Message, "Ok");
                 }
             }
         }
@@ -396,7 +426,7 @@ namespace solvaRa.Views
                     tempItemDisplay.vSelectionColor = localSelectionColor;
                     tempItemDisplay.vUnSelectionColor = localUnSelectionColor;
                     customComboChoice tempCustomComboChoice = new customComboChoice();
-                    tempItemDisplay.vLocalOrder = localOrder;
+                    tempCustomComboChoice.vLocalOrder = localOrder;
                     tempCustomComboChoice.vName[(int)defineVariable.Language.name1] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.name1];
                     tempCustomComboChoice.vName[(int)defineVariable.Language.name2] = tempMenuFoodType.vFoodTypeName[(int)defineVariable.Language.name2];
                     tempCustomComboChoice.vDescription = tempMenuFoodType.getDescription();
@@ -919,6 +949,7 @@ namespace solvaRa.Views
             posCommonApi.updateAndAddFieldForXml(ref tempComment, "DishName1", tempOrderSubDish.vItemID);
             posCommonApi.updateAndAddFieldForXml(ref tempComment, "DishName2", tempOrderSubDish.vItemID);
             posCommonApi.updateAndAddFieldForXml(ref tempComment, "*wo*", "1");
+            tempOrderSubDish.vComment = tempComment;
             tempOrderSubDish.vItemID = takeOrderFunction.getItemIDQualifyID(tempOrderSubDish.vItemID);
             return tempOrderSubDish;
         }//orderSubDish buildNewSubDishMemo(orderDish initOrderDish,string initItemID, double initQuantity, double initPrice, int initType,string initPrefixComment, int initCookingStyleAction = -1)
