@@ -72,7 +72,7 @@ namespace solvaRa.Views
         {
             bool rs = false;
             if (txtRegisterEmail.Text == null || txtRegisterPassword.Text == null || txtRegisterConfirm.Text == null ||
-                txtFirstName.Text == null || txtLastName.Text == null || txtPhoneNo == null)
+                txtFirstName.Text == null || txtLastName.Text == null || txtPhoneNo.Text == null)
             {
                 lblRegisterNewAccount.Text = "Please enter all fields";
                 rs = false;
