@@ -818,9 +818,17 @@ namespace solvaRa.Views
             await Navigation.PushModalAsync(scan);
 
             //after done scanning...
+            bool tempIsScanHandled = false;
             scan.OnScanResult += (result) =>
                 Device.BeginInvokeOnMainThread(async () =>
                 {
+                    if (tempIsScanHandled)
+                    {
+                        return;
+                    }
+                    tempIsScanHandled = true;
+                    scan.IsScanning = false;
+
                     await Navigation.PopModalAsync();
 
                     string tempText = result.Text;
