@@ -313,6 +313,7 @@ namespace solvaRa.Views
         private async void BtnNote_Clicked(object sender, EventArgs e)
         {
             string remark = await this.DisplayPromptAsync("Order Note", "Please input a note", "Ok", "Cancel", "Input Note", -1, null, globalVariable.currentOrder.vCustomerInfo.getRemark1());
+            if (remark == null) return;
             globalVariable.currentOrder.vCustomerInfo.setRemark1(remark);
             displayNote();
         }
