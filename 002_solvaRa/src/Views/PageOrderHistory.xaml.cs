@@ -54,6 +54,7 @@ namespace solvaRa.Views
             try
             {
                 loadingProgressing.IsRunning = true;
+                listItemDisplay.Clear();
                 Task.Run(async () =>
                 {
                     await loadOrderHistoryData();
@@ -79,7 +80,8 @@ namespace solvaRa.Views
                 _itemDisplay.vLeftText ="#" + _items.vWebOrderInvoiceNo.ToString()+" - "+ posCommonApi.FormatDateTime(_items.vCheckInTime, posCommonApi.DateFormat.GeneralDate);
                 _itemDisplay.vCenterText = _items.vOrderStatus;
                 _itemDisplay.vRightText = posCommonApi.FormatCurrency(_items.vTotal);
-                listItemDisplay.Add(_itemDisplay);
+                itemDisplay _add = _itemDisplay;
+                Device.BeginInvokeOnMainThread(() => listItemDisplay.Add(_add));
             }
             return true;
         }
