@@ -231,8 +231,11 @@ namespace solvaRa.Views
             };
             overlay.Children.Add(abort);
             NavigationPage.SetHasBackButton(scan, true);
+            int scanHandled = 0;
             scan.OnScanResult += (result) =>
             {
+                if (System.Threading.Interlocked.Exchange(ref scanHandled, 1) == 1) return;
+                scan.IsScanning = false;
                 Device.BeginInvokeOnMainThread(async () =>
                 {
                     await Navigation.PopModalAsync();
