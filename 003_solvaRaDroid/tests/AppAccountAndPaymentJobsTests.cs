@@ -251,6 +251,13 @@ namespace solvaRa.Droid.Tests
         {
             signIn("gus@example.com");
             tap("row: Profile");
+            tap("Change Password");
+            type("(Current Password)", "secret1");
+            type("(New Password)", "secret2");
+            type("(Confirm Password)", "secret3");
+            tap("button: Update Password");
+            waitFor("New Password is not matched");
+            tap("Cancel Update Password");
             tap("Delete Account");
             type("entry ()", "wrong");
             waitFor("Wrong Password");

@@ -168,10 +168,11 @@ namespace solvaRa.Views
                 return false;
             }
             globalVariable.globleLoginUserInfo.vOldPassword = mySecurity.Encrypt(this.txtOldPassword.Text);
-            globalVariable.globleLoginUserInfo.vPassword = mySecurity.Encrypt(this.txtNewPassword.Text);
+            string tempPreviousPassword = globalVariable.globleLoginUserInfo.vPassword;
 
             if (this.txtNewPassword.Text == this.txtConfirmPassword.Text)
             {
+                globalVariable.globleLoginUserInfo.vPassword = mySecurity.Encrypt(this.txtNewPassword.Text);
                 webLoginUser temp = await globalVariable.posWcf.updateWebUserPasswordtWs(globalVariable.globleLoginUserInfo);
                 if (temp.vLoginID != "")
                 {
@@ -184,6 +185,7 @@ namespace solvaRa.Views
                 }
                 else
                 {
+                    globalVariable.globleLoginUserInfo.vPassword = tempPreviousPassword;
                     lblChangePasswordStatus.Text = temp.vErrorMsg;
                 }
             }
