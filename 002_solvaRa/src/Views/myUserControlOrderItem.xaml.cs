@@ -21,6 +21,8 @@ namespace solvaRa.Views
 
         public static ObservableCollection<itemDisplay> listOrderSubItemDisplay = new ObservableCollection<itemDisplay>();
 
+        private ObservableCollection<itemDisplay> ctrlSubItemDisplay = new ObservableCollection<itemDisplay>();
+
 
         public static orderDish localOrderDish;
         static bool isStartCategory = false;
@@ -33,7 +35,7 @@ namespace solvaRa.Views
         {
             InitializeComponent();
 
-            lvSubOrderItem.ItemsSource = listOrderSubItemDisplay;
+            lvSubOrderItem.ItemsSource = ctrlSubItemDisplay;
         }
 
 
@@ -54,6 +56,9 @@ namespace solvaRa.Views
 
             localOrderDish = (orderDish)newValue;
             displayItemTodgOrderItem(false);
+            ctrl.ctrlSubItemDisplay.Clear();
+            foreach (var item in listOrderSubItemDisplay)
+                ctrl.ctrlSubItemDisplay.Add(item);
 
         }
 
