@@ -161,7 +161,7 @@ namespace solvaRa
             }
 
             string errorString = "";
-            if (errorException.InnerException != null)
+            if (errorException?.InnerException != null)
             {
                 errorString = errorException.ToString();
             }
