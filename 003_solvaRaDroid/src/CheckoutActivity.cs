@@ -85,7 +85,7 @@ namespace solvaRa.Droid
 
         public void OnComplete(Task task)
         {
-            if (task.IsSuccessful)
+            if (task.IsSuccessful && task.Result is Java.Lang.Boolean ready && ready.BooleanValue())
             {
                 setGooglePayAvailable(true);
             }

@@ -23,6 +23,9 @@ namespace Android.Gms.Tasks
         // Why the task failed; null when it succeeded.
         internal Statuses Failure { get; }
 
+        // What the task gave; these tasks all fail, so none.
+        public Java.Lang.Object Result => null;
+
         public Task AddOnCompleteListener(Activity activity, IOnCompleteListener listener)
         {
             Looper.MainLooper.Post(() => listener.OnComplete(this));

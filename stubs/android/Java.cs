@@ -1,4 +1,4 @@
-// Stands in for the Java bindings (Mono.Android): Java.Lang's object, boxed int and @Override, and Java.Util.Arrays.
+// Stands in for the Java bindings (Mono.Android): Java.Lang's object, boxed int and boolean, @Override, and Java.Util.Arrays.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -20,6 +20,18 @@ namespace Java.Lang
         }
 
         public int IntValue() => value;
+    }
+
+    public sealed class Boolean : Object
+    {
+        readonly bool value;
+
+        public Boolean(bool initValue)
+        {
+            value = initValue;
+        }
+
+        public bool BooleanValue() => value;
     }
 
     [AttributeUsage(AttributeTargets.Method)]
