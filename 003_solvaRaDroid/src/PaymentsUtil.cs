@@ -1,4 +1,5 @@
 using System.Linq;
+using System.Globalization;
 using Android.App;
 using Android.Gms.Common;
 using Android.Gms.Wallet;
@@ -69,7 +70,7 @@ namespace solvaRa.Droid
 
         public static string priceToString(double initRequestPrice)
         {
-            return string.Format("{0:0.00}", initRequestPrice);
+            return string.Format(CultureInfo.InvariantCulture, "{0:0.00}", initRequestPrice);
         }
 
         public static PaymentDataRequest createPaymentDataRequestDirect(TransactionInfo transactionInfo)

@@ -1,3 +1,4 @@
+using System.Globalization;
 using solvaRa.Tests;
 using solvaRa.Views;
 using velmeTia;
@@ -63,6 +64,21 @@ namespace solvaRa.Droid.Tests
             Assert.Null(Platform.Current.Dialog);
             Assert.True(page.IsEnabled);
             Assert.False(globalVariable.globleIsDisableBackButton);
+        }
+
+        [Fact]
+        public void AGooglePayPriceIsWrittenWithAPointWhereTheLanguageWritesAComma()
+        {
+            CultureInfo culture = CultureInfo.CurrentCulture;
+            CultureInfo.CurrentCulture = new CultureInfo("de-DE");
+            try
+            {
+                Assert.Equal("12.50", PaymentsUtil.priceToString(12.5));
+            }
+            finally
+            {
+                CultureInfo.CurrentCulture = culture;
+            }
         }
     }
 }
