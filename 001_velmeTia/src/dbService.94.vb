@@ -34,7 +34,7 @@ Partial Public Class dbService
         command.Connection = connection
         command.CommandType = System.Data.CommandType.Text
         command.CommandText = sql + sql1 + sql2
-        Dim connectionState__1 As ConnectionState = connection.State
+        Dim previousConnectionState As ConnectionState = connection.State
         Try
 
             If connection.State = ConnectionState.Closed Then
@@ -51,7 +51,7 @@ Partial Public Class dbService
         Catch ex As Exception
             Me.displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
-            If connectionState__1 = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 connection.Close()
             End If
         End Try
@@ -81,7 +81,7 @@ Partial Public Class dbService
         Me.cmdParameterAdd("@xmlNote", DbType.String, initPrinterInfo.vXmlNote, command)
         Me.cmdParameterAdd("@deviceName", DbType.String, initPrinterInfo.vDeviceName, command)
         command.CommandText = myQuery.ToString
-        Dim connectionState__1 As ConnectionState = connection.State
+        Dim previousConnectionState As ConnectionState = connection.State
         Try
             If connection.State = ConnectionState.Closed Then
                 connection.Open()
@@ -95,7 +95,7 @@ Partial Public Class dbService
             updateMultiPrinterByDeviceName = False
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
-            If connectionState__1 = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 connection.Close()
             End If
         End Try
@@ -135,7 +135,7 @@ Partial Public Class dbService
             Me.cmdParameterAdd("@isCloseOut2", DbType.Boolean, True, command)
         End If
         command.CommandText = myQuery.ToString
-        Dim connectionState__1 As ConnectionState = connection.State
+        Dim previousConnectionState As ConnectionState = connection.State
         Try
             If connection.State = ConnectionState.Closed Then
                 connection.Open()
@@ -149,7 +149,7 @@ Partial Public Class dbService
             setOrderCloseOut = False
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
-            If connectionState__1 = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 connection.Close()
             End If
         End Try
@@ -169,7 +169,7 @@ Partial Public Class dbService
         Me.cmdParameterAdd("@streetNumberAndStreetName", DbType.String, initCustomerInfo.vStreetNumber & " " & initCustomerInfo.vStreetName, command)
         Me.cmdParameterAdd("@apartmentNo", DbType.String, initCustomerInfo.vAptNo, command)
         Dim mPhoneReader As DbDataReader
-        Dim connectionState__1 As ConnectionState = connection.State
+        Dim previousConnectionState As ConnectionState = connection.State
         Try
             If connection.State = ConnectionState.Closed Then
                 connection.Open()
@@ -185,7 +185,7 @@ Partial Public Class dbService
             isCustomerAddressBlock = -2
             displayError(ex, defineVariable.errorType.sql, False, "", True)
         Finally
-            If connectionState__1 = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 connection.Close()
             End If
 
@@ -208,7 +208,7 @@ Partial Public Class dbService
                               " WHERE customerID = ? "
         Me.cmdParameterAdd("@isBlockList", DbType.Boolean, initIsBlockList, command)
         Me.cmdParameterAdd("@customerID", DbType.String, initCustomerID, command)
-        Dim connectionState__1 As ConnectionState = connection.State
+        Dim previousConnectionState As ConnectionState = connection.State
         Try
             If connection.State = ConnectionState.Closed Then
                 connection.Open()
@@ -224,7 +224,7 @@ Partial Public Class dbService
 
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
-            If connectionState__1 = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 connection.Close()
             End If
         End Try
@@ -322,7 +322,7 @@ Partial Public Class dbService
         sql.Append(" ) as x ")
 
         command.CommandText = sql.ToString
-        Dim connectionState__1 As ConnectionState = connection.State
+        Dim previousConnectionState As ConnectionState = connection.State
         Try
             If connection.State = ConnectionState.Closed Then
                 connection.Open()
@@ -341,7 +341,7 @@ Partial Public Class dbService
             bData = New returnData
             displayError(ex, defineVariable.errorType.sql, initIsShowMsg, "", initIsShowMsg)
         Finally
-            If connectionState__1 = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 connection.Close()
             End If
         End Try
@@ -359,7 +359,7 @@ Partial Public Class dbService
         command.Connection = connection
         command.CommandType = System.Data.CommandType.Text
         command.CommandTimeout = 0
-        Dim connectionState__1 As ConnectionState = connection.State
+        Dim previousConnectionState As ConnectionState = connection.State
         If connection.State = ConnectionState.Closed Then
             connection.Open()
         End If
@@ -380,7 +380,7 @@ Partial Public Class dbService
             trans.Rollback()
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
-            If connectionState__1 = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 connection.Close()
             End If
         End Try
@@ -444,7 +444,7 @@ Partial Public Class dbService
             sql.Append(" order by terminalNo,actionTime ASC")
         End If
         command.CommandText = sql.ToString
-        Dim connectionState__1 As ConnectionState = connection.State
+        Dim previousConnectionState As ConnectionState = connection.State
         Try
             If connection.State = ConnectionState.Closed Then
                 connection.Open()
@@ -475,7 +475,7 @@ Partial Public Class dbService
             returnDataList = New List(Of returnData)
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
-            If connectionState__1 = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 connection.Close()
             End If
         End Try
@@ -504,7 +504,7 @@ Partial Public Class dbService
         End If
         sql.Append(" order by actionTime ASC ")
         command.CommandText = sql.ToString
-        Dim connectionState__1 As ConnectionState = connection.State
+        Dim previousConnectionState As ConnectionState = connection.State
         Try
             If connection.State = ConnectionState.Closed Then
                 connection.Open()
@@ -525,7 +525,7 @@ Partial Public Class dbService
             returnDataList = New List(Of returnData)
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
-            If connectionState__1 = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 connection.Close()
             End If
         End Try
@@ -553,7 +553,7 @@ Partial Public Class dbService
         End If
 
         command.CommandText = sql.ToString
-        Dim connectionState__1 As ConnectionState = connection.State
+        Dim previousConnectionState As ConnectionState = connection.State
         Try
 
             If connection.State = ConnectionState.Closed Then
@@ -567,7 +567,7 @@ Partial Public Class dbService
         Catch ex As Exception
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
-            If connectionState__1 = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 connection.Close()
             End If
         End Try
