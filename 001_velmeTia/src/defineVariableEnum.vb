@@ -327,7 +327,6 @@ Partial Public Class defineVariable
         sashimi = 9
         chef = 10
         customized = 11
-        pp5 = 5
         ' Cooking-style prices sit at the index of their cooking-style action.
         Regular = 1
         MisCharge = 4

@@ -218,12 +218,12 @@ Partial Public Class takeOrderFunction
                     If vMenuSubDish.vItemID <> "" Then
                         If vMenuSubDish.vType = 1 Then
                             ' When the dish has a pop-up size-with-request name, the request's
-                            ' default size is used, with pp5 when the default is -1. vItemSize is
+                            ' default size is used, with normal (5) when the default is -1. vItemSize is
                             ' not reset per item, so this size carries over to every item
                             ' processed after it.
                             If initMenuDish.getPopUpSelectSizeWithRequestName().Trim <> "" Then
                                 If vMenuSubDish.vDefaultSize = -1 Then
-                                    vItemSize = defineVariable.ItemPrice.pp5
+                                    vItemSize = defineVariable.ItemPrice.normal
                                 Else
                                     vItemSize = vMenuSubDish.vDefaultSize
                                 End If
@@ -253,10 +253,10 @@ Partial Public Class takeOrderFunction
                     End If
                 ElseIf TypeOf vAllDish(j) Is menuDish Then
                     vMenuDish = vAllDish(j)
-                    ' vItemPrice holds the size here. When the size is -1 it becomes pp5 before
+                    ' vItemPrice holds the size here. When the size is -1 it becomes normal (5) before
                     ' the cast to ItemPrice.
                     vItemPrice = vItemSize
-                    If vItemPrice = -1 Then vItemPrice = defineVariable.ItemPrice.pp5
+                    If vItemPrice = -1 Then vItemPrice = defineVariable.ItemPrice.normal
                     vNewOrderDish = buildNewOrderDish(vMenuDish, vSubTotal, CType(vItemPrice, defineVariable.ItemPrice), vItemPrice, "", "", initOrder, defineVariable.currentUser.vID, False)
                     If vNewOrderDish.isSubDish Then
                         ' A new sub dish is linked in its comment XML to a top-level dish. When
@@ -304,7 +304,7 @@ Partial Public Class takeOrderFunction
     End Function
     ''' <summary>
     ''' Builds a free-form order dish whose id and names carry the "*:" prefix. Its size is always
-    ''' pp5.
+    ''' normal (5).
     ''' </summary>
     Public Shared Function buildCustomizeOrderDish(ByVal initOrder As order, ByVal initItemID As String, ByVal initQuantity As Double, ByVal initPrice As Double, ByVal initType As Integer, ByVal initPrefixComment As String, ByVal initPrintToWhere As Integer, ByVal initDishName1 As String, ByVal initDishName2 As String, ByVal initUserID As String) As orderDish
         Dim vNewOrderDish As New orderDish
@@ -325,7 +325,7 @@ Partial Public Class takeOrderFunction
             .vModifyBy = ""
             .vAddBy = initUserID
             .vDeletedBy = ""
-            .vSize = defineVariable.ItemPrice.pp5
+            .vSize = defineVariable.ItemPrice.normal
             .vPrintToWhere = initPrintToWhere
             .vIsDisplaySelect = True
             .vIsCurrentSelect = True
