@@ -2871,7 +2871,7 @@ Public Class order
         vIsCouponByPercent = False
         vCoupon = 0
         vCouponRate = 0
-        setCouponType(4)
+        setCouponType(typeCoupon.manualCoupon)
         calculateOrder()
         setReedemPointForReward(0)
     End Sub

@@ -794,8 +794,8 @@ Partial Public Class takeOrderFunction
                 initOrder.vCouponRate = 0
             End If
 
-            ' Type 17 is the value getTypeCouponName names "First Order".
-            initOrder.setCouponType(17)
+            ' getTypeCouponName names this type "First Order".
+            initOrder.setCouponType(typeCoupon.firstOrderCouponForNewUser)
             initOrder.calculateOrder()
         End If
 
