@@ -1830,7 +1830,7 @@ Public Class order
                     ' one line per dish is removed per call.
                     If tmpLp.vType = 1 Then
                         If takeOrderFunction.isDiscountItem(tmpLp.vItemID) = True Then
-                            If takeOrderFunction.getDiscountType(tmpLp.vComment) = 2 Then
+                            If takeOrderFunction.getDiscountType(tmpLp.vComment) = typeDiscount.preferredAccountDisc Then
                                 tmpDishSubDishDisc = tmpLp
                             End If
                         End If
@@ -1858,7 +1858,7 @@ Public Class order
                         newDiscAmount = tmpSelDish.vPrice
                     End If
                     '28062023
-                    tmpSelDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(tmpSelDish, CStr(newDiscAmount), "", CStr(2), "", False, ""))
+                    tmpSelDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(tmpSelDish, CStr(newDiscAmount), "", CStr(typeDiscount.preferredAccountDisc), "", False, ""))
                 End If
             End If
         End If
@@ -1890,7 +1890,7 @@ Public Class order
                 For Each tmpLp As orderSubDish In selDish.vSubDish
                     If tmpLp.vType = 1 Then
                         If takeOrderFunction.isDiscountItem(tmpLp.vItemID) = True Then
-                            If takeOrderFunction.getDiscountType(tmpLp.vComment) = 7 Then
+                            If takeOrderFunction.getDiscountType(tmpLp.vComment) = typeDiscount.preferredAccountDiscAppe Then
                                 tmpDishSubDishDisc = tmpLp
                             End If
                         End If
@@ -1914,7 +1914,7 @@ Public Class order
                         newDiscAmount = tmpSelDish.vPrice
                     End If
                     '28062023
-                    tmpSelDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(tmpSelDish, CStr(newDiscAmount), "", CStr(7), "", False, ""))
+                    tmpSelDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(tmpSelDish, CStr(newDiscAmount), "", CStr(typeDiscount.preferredAccountDiscAppe), "", False, ""))
                 End If
             End If
         End If
