@@ -9,8 +9,6 @@ namespace storeApi
 {
     public partial class storeApiServer
     {
-        private const int redeemRewardCouponType = 3;
-
         private void addOrderRoutes()
         {
             addRoute("POST", "saveWebOrderWs", 1, (a, b) => saveWebOrder(readBody<order>(b)));
@@ -45,7 +43,7 @@ namespace storeApi
                 initOrder.vCoupon = posCommonApi.Val(posCommonApi.getSingleTagXml(tempSetting, "initRedeemCouponAmt"));
                 initOrder.vCouponRate = 0;
                 initOrder.vIsCouponByPercent = false;
-                initOrder.setCouponType(redeemRewardCouponType);
+                initOrder.setCouponType((int)defineVariable.typeCoupon.rewardReedemCoupon);
                 initOrder.setReedemPointForReward(tempPointUse);
                 initOrder.calculateOrder();
             }
