@@ -243,7 +243,7 @@ namespace storeApi
 
         // A SQL condition sent by the POS (e.g. "[storeID] = 'x' and balance > 0") is applied to the
         // records as rows whose columns are named after their properties without the "v".
-        private static List<T> getWhereClause<T>(IEnumerable<T> initList, string initClause)
+        private static List<T> getListByWhereClause<T>(IEnumerable<T> initList, string initClause)
         {
             List<T> tempList = initList.ToList();
             if (initClause == "")

@@ -38,7 +38,7 @@ namespace storeApi
 
             addRoute("GET", "isGiftCardExistWs", 1, (a, b) => data.getGiftCard(decodeArg(a[0])) != null);
             addRoute("GET", "getGiftcardWs", 1, (a, b) => data.getGiftCard(decodeArg(a[0])) ?? new giftCard());
-            addRoute("GET", "getAllGiftcardWs", 2, (a, b) => getWhereClause(data.listGiftCard.Where(x => isOfStore(x.vStoreID, decodeArg(a[0]))), decodeArg(a[1])));
+            addRoute("GET", "getAllGiftcardWs", 2, (a, b) => getListByWhereClause(data.listGiftCard.Where(x => isOfStore(x.vStoreID, decodeArg(a[0]))), decodeArg(a[1])));
             addRoute("GET", "getAllGiftcardWs", 3, (a, b) => data.listGiftCard.Where(x => x.vIssueTime >= decodeDateArg(a[0]) && x.vIssueTime <= decodeDateArg(a[1])
                 && isOfStore(x.vStoreID, decodeArg(a[2]))).ToList());
             addRoute("GET", "getGiftcardTranHistoryWs", 1, (a, b) => data.listGiftCardTran.Where(x => x.vGiftCardID == decodeArg(a[0])).OrderBy(x => x.vInvoiceTime).ToList());
@@ -70,7 +70,7 @@ namespace storeApi
                 return true;
             });
 
-            addRoute("GET", "getSumGiftCardSellAmountByPaymentSummaryWs", 7, (a, b) => getWhereClause(getGiftCardTranInPeriod(a), decodeArg(a[5]))
+            addRoute("GET", "getSumGiftCardSellAmountByPaymentSummaryWs", 7, (a, b) => getListByWhereClause(getGiftCardTranInPeriod(a), decodeArg(a[5]))
                 .Where(x => isTranAction(x, "Issue", "Redim", "Return") && (decodeArg(a[6]) == "" || x.vPaymentType == decodeArg(a[6])))
                 .GroupBy(x => x.vPaymentType).Select(x => new returnData
                 {
@@ -79,11 +79,11 @@ namespace storeApi
                     vPurchaseAmount = x.Sum(y => (y.vTranAction == "Return" ? -1 : 1) * (y.vPurchaseAmount - y.vDiscountAmount)),
                     vDiscount = x.Sum(y => (y.vTranAction == "Return" ? -1 : 1) * y.vDiscountAmount)
                 }).ToList());
-            addRoute("GET", "getSumGiftCardTransactionTypeSummaryWs", 7, (a, b) => getGiftCardTranTotal(getWhereClause(getGiftCardTranInPeriod(a), decodeArg(a[6]))
+            addRoute("GET", "getSumGiftCardTransactionTypeSummaryWs", 7, (a, b) => getGiftCardTranTotal(getListByWhereClause(getGiftCardTranInPeriod(a), decodeArg(a[6]))
                 .Where(x => decodeArg(a[5]) == "" || x.vTranAction == decodeArg(a[5]))));
-            addRoute("GET", "getSumGiftCardTransactionAddValueSummaryWs", 6, (a, b) => getGiftCardTranTotal(getWhereClause(getGiftCardTranInPeriod(a), decodeArg(a[5]))
+            addRoute("GET", "getSumGiftCardTransactionAddValueSummaryWs", 6, (a, b) => getGiftCardTranTotal(getListByWhereClause(getGiftCardTranInPeriod(a), decodeArg(a[5]))
                 .Where(x => isTranAction(x, "Add", "Issue", "Redim"))));
-            addRoute("GET", "getSumGiftCardTransactionRedeemOrMinusValueSummaryWs", 6, (a, b) => getGiftCardTranTotal(getWhereClause(getGiftCardTranInPeriod(a), decodeArg(a[5]))
+            addRoute("GET", "getSumGiftCardTransactionRedeemOrMinusValueSummaryWs", 6, (a, b) => getGiftCardTranTotal(getListByWhereClause(getGiftCardTranInPeriod(a), decodeArg(a[5]))
                 .Where(x => isTranAction(x, "Return", "Sale"))));
         }
 

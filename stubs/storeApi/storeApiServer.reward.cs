@@ -23,7 +23,7 @@ namespace storeApi
                 .OrderBy(x => x.vInvoiceTime).ToList());
             addRoute("GET", "getRewardCardTranSummaryTotalWs", 5, (a, b) => getInPeriod(data.listRewardTran, a, x => x.vInvoiceTime, x => x.vTerminal, x => x.vOperatorByID, x => x.vStoreID)
                 .GroupBy(x => x.vTranAction).Select(x => new rewardTran { vTranAction = x.Key, vPoint = x.Sum(y => y.vPoint), vCount = x.Count() }).ToList());
-            addRoute("GET", "getAllRewardWs", 1, (a, b) => getWhereClause(data.listReward, decodeArg(a[0])));
+            addRoute("GET", "getAllRewardWs", 1, (a, b) => getListByWhereClause(data.listReward, decodeArg(a[0])));
             addRoute("GET", "getAllRewardWs", 3, (a, b) => data.listReward.Where(x => x.vIssueTime >= decodeDateArg(a[0]) && x.vIssueTime <= decodeDateArg(a[1])
                 && (decodeArg(a[2]) == "" || x.vStoreID == decodeArg(a[2]))).ToList());
 
