@@ -182,7 +182,7 @@ namespace solvaRa.Views {
             lvOrderDetailDisplay.HorizontalOptions = LayoutOptions.FillAndExpand;
             lvOrderDetailDisplay.SeparatorVisibility = SeparatorVisibility.None;
 
-            var orderDetailTemplateLoader = new lk { root = this };
+            var orderDetailTemplateLoader = new OrderDetailTemplateLoader { root = this };
             var dataTemplate = new DataTemplate(orderDetailTemplateLoader.LoadDataTemplate);
             orderDetailTemplateLoader.parentValues = new object[] { dataTemplate, lvOrderDetailDisplay, frame, stackLayoutOrderDetail, gridOrderDetail, gridBody, gridPage, stackLayout, this };
             lvOrderDetailDisplay.ItemTemplate = dataTemplate;
@@ -210,7 +210,7 @@ namespace solvaRa.Views {
             Grid.SetColumn(lvOrderTotalDisplay, 0);
             lvOrderTotalDisplay.HorizontalOptions = LayoutOptions.FillAndExpand;
 
-            var orderTotalTemplateLoader = new ll { root = this };
+            var orderTotalTemplateLoader = new OrderTotalTemplateLoader { root = this };
             var dataTemplate1 = new DataTemplate(orderTotalTemplateLoader.LoadDataTemplate);
             orderTotalTemplateLoader.parentValues = new object[] { dataTemplate1, lvOrderTotalDisplay, frame1, stackLayoutOrderTotal, gridOrderTotal, gridBody, gridPage, stackLayout, this };
             lvOrderTotalDisplay.ItemTemplate = dataTemplate1;

@@ -5,7 +5,7 @@ namespace solvaRa.Views
 {
 	public partial class PageOrderDetail : ContentPage
 	{
-		private sealed partial class lk
+		private sealed partial class OrderDetailTemplateLoader
 		{
 			internal PageOrderDetail root;
 			internal object[] parentValues;

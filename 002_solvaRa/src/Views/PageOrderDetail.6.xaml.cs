@@ -5,19 +5,19 @@ namespace solvaRa.Views
 {
     public partial class PageOrderDetail : ContentPage
     {
-        // Loads the order total list's rows (lvOrderTotalDisplay), as lk loads the order lines'.
-        private sealed class ll
+        // Loads the order total list's rows (lvOrderTotalDisplay), as OrderDetailTemplateLoader loads the order lines'.
+        private sealed class OrderTotalTemplateLoader
         {
             internal PageOrderDetail root;
             internal object[] parentValues;
 
             internal object LoadDataTemplate()
             {
-                return CreateOrderLineTemplate().CreateContent();
+                return CreateOrderTotalTemplate().CreateContent();
             }
         }
 
-        private static DataTemplate CreateOrderLineTemplate()
+        private static DataTemplate CreateOrderTotalTemplate()
         {
             return new DataTemplate(() =>
             {
@@ -28,15 +28,15 @@ namespace solvaRa.Views
                 grid.ColumnDefinitions.Add(new ColumnDefinition { Width = new GridLength(2, GridUnitType.Star) });
                 grid.RowDefinitions.Add(new RowDefinition { Height = GridLength.Auto });
 
-                grid.Children.Add(CreateOrderLineLabel("vStrQty"), 0, 0);
-                grid.Children.Add(CreateOrderLineLabel("vText"), 1, 0);
-                grid.Children.Add(CreateOrderLineLabel("vStrPrice"), 2, 0);
+                grid.Children.Add(CreateOrderTotalLabel("vStrQty"), 0, 0);
+                grid.Children.Add(CreateOrderTotalLabel("vText"), 1, 0);
+                grid.Children.Add(CreateOrderTotalLabel("vStrPrice"), 2, 0);
 
                 return new ViewCell { View = grid };
             });
         }
 
-        private static Label CreateOrderLineLabel(string textPath)
+        private static Label CreateOrderTotalLabel(string textPath)
         {
             var label = new Label { HorizontalOptions = LayoutOptions.End };
             label.SetBinding(Label.TextProperty, textPath);
