@@ -165,7 +165,7 @@ namespace solvaRa.Droid
             {
 
                 string[] PERMISSIONS = { Android.Manifest.Permission.PostNotifications };
-            if ((int)Build.VERSION.SdkInt >= 33)
+            if (Build.VERSION.SdkInt >= BuildVersionCodes.Tiramisu)
             {
                 if (CheckSelfPermission(Android.Manifest.Permission.PostNotifications) != Permission.Granted)
                 {
