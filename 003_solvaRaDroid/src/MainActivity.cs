@@ -41,11 +41,11 @@ namespace solvaRa.Droid
             Xamarin.Forms.Forms.SetFlags("CollectionView_Experimental");
             Xamarin.Essentials.Platform.Init(this, savedInstanceState);
             Forms.Init(this, savedInstanceState);
-            var mapRenderer = new Xamarin.Forms.GoogleMaps.Android.PlatformConfig
+            var platformConfig = new Xamarin.Forms.GoogleMaps.Android.PlatformConfig
             {
                 BitmapDescriptorFactory = new CachingNativeBitmapDescriptorFactory()
             };
-            Xamarin.FormsGoogleMaps.Init(this, savedInstanceState, mapRenderer);
+            Xamarin.FormsGoogleMaps.Init(this, savedInstanceState, platformConfig);
        
             try
             {
