@@ -78,8 +78,8 @@ namespace solvaRa.Droid
      PaymentMethodTokenizationParameters.NewBuilder()
            .SetPaymentMethodTokenizationType(WalletConstants.PaymentMethodTokenizationTypeDirect)
              .AddParameter("publicKey", Constants.DIRECT_TOKENIZATION_PUBLIC_KEY);
-            PaymentMethodTokenizationParameters no = paramsBuilder.Build();
-            return createPaymentDataRequest(transactionInfo, no);
+            PaymentMethodTokenizationParameters parameters = paramsBuilder.Build();
+            return createPaymentDataRequest(transactionInfo, parameters);
 
         }
         public static IsReadyToPayRequest getIsReadyToPayRequest()
