@@ -183,7 +183,7 @@ namespace solvaRa.Tests
             paymentMethod tempAmex = new paymentMethod { vID = "p2", vCustomerID = "dan@example.com", vMaskAccount = "XXXX0005", vCardType = "Amex" };
             Assert.True(await posWcf.savePaymentMethodAsTokenWs(tempVisa));
             Assert.True(await posWcf.savePaymentMethodWs(tempAmex));
-            Assert.True(await posWcf.setPaymentMethodDefaultAddress(tempAmex));
+            Assert.True(await posWcf.setPaymentMethodDefaultPayment(tempAmex));
             Assert.Equal("p2", (await posWcf.getDefaultPaymentMethod("dan@example.com")).vID);
 
             Assert.True(await posWcf.deletePaymentMethod("p2", "dan@example.com"));

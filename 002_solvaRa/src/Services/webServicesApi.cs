@@ -436,7 +436,7 @@ namespace solvaRa.Services
             return tempList;
         }
 
-        public async Task<bool> setPaymentMethodDefaultAddress(paymentMethod initPaymentMethod)
+        public async Task<bool> setPaymentMethodDefaultPayment(paymentMethod initPaymentMethod)
         {
             var tempItem = false;
             try

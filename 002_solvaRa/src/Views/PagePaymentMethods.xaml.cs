@@ -51,7 +51,7 @@ namespace solvaRa.Views
                 }
                 else
                 {
-                    if (await setDefaultPaymentMethodAddress(tempItemDisplay.vObjItem as paymentMethod) == false)
+                    if (await setDefaultPaymentMethod(tempItemDisplay.vObjItem as paymentMethod) == false)
                     {
                         await DisplayAlert("Update Fail", $"Fail to set Default Payment", "Ok");
                     }
@@ -179,9 +179,9 @@ namespace solvaRa.Views
             loadData();
         }
 
-        private async Task<bool> setDefaultPaymentMethodAddress(paymentMethod initPaymentMethod)
+        private async Task<bool> setDefaultPaymentMethod(paymentMethod initPaymentMethod)
         {
-            return await globalVariable.posWcf.setPaymentMethodDefaultAddress(initPaymentMethod);
+            return await globalVariable.posWcf.setPaymentMethodDefaultPayment(initPaymentMethod);
         }
 
         private void loadData()
