@@ -1346,7 +1346,7 @@ namespace solvaRa.Services
 
         public async Task<order> getWebOrderPaymentStatus(string initOrderID, string initCustomerID, string initWebTimeZone)
         {
-            var tempList = new order();
+            var tempItem = new order();
 
             try
             {
@@ -1356,14 +1356,14 @@ namespace solvaRa.Services
                 var tempResponseMessage = await client.GetAsync(new Uri(baseUrl + tempUrl));
 
                 if (tempResponseMessage.IsSuccessStatusCode)
-                    tempList = JsonConvert.DeserializeObject<order>(await tempResponseMessage.Content.ReadAsStringAsync());
+                    tempItem = JsonConvert.DeserializeObject<order>(await tempResponseMessage.Content.ReadAsStringAsync());
 
             }
             catch (Exception exp)
             {
                 displayError(exp, errorType.wcf);
             }
-            return tempList;
+            return tempItem;
         }
 
     }
