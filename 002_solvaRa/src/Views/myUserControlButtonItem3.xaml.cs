@@ -32,9 +32,9 @@ namespace solvaRa.Views
 			InitializeComponent();
             btnQuantity.Clicked += BtnQuantity_Clicked;
 
-            var wq = new TapGestureRecognizer();
+            var tapGestureRecognizer = new TapGestureRecognizer();
 
-            wq.Tapped += (s, e) => {
+            tapGestureRecognizer.Tapped += (s, e) => {
                 try
                 {
                     thisControlClick();
@@ -45,7 +45,7 @@ namespace solvaRa.Views
                 }
             };
 
-            this.GestureRecognizers.Add(wq);
+            this.GestureRecognizers.Add(tapGestureRecognizer);
 		}
 
         private void BtnQuantity_Clicked(object sender, EventArgs e)
