@@ -51,9 +51,9 @@ namespace solvaRa.Views
         {
             localCustomComboChoice.vSelectListItem.Clear();
 
-            foreach (Grid gg in sLAllOption.Children)
+            foreach (Grid gridRow in sLAllOption.Children)
             {
-                foreach (myUserControlButtonItem3 x in gg.Children)
+                foreach (myUserControlButtonItem3 x in gridRow.Children)
                 {
                     if (x.getSelectItem() != null)
                     {
@@ -133,7 +133,7 @@ namespace solvaRa.Views
             clearItemSelection();
             sLAllOption.Children.Clear();
             int i = 0;
-            Grid gg = new Grid();
+            Grid gridRow = new Grid();
             foreach (object y in localCustomComboChoice.vComboList)
             {
                 myUserControlButtonItem3 x = new myUserControlButtonItem3();
@@ -142,7 +142,7 @@ namespace solvaRa.Views
                 x.HorizontalOptions = LayoutOptions.FillAndExpand;
                 if (i == 0)
                 {
-                    gg = new Grid
+                    gridRow = new Grid
                     {
                         VerticalOptions = LayoutOptions.FillAndExpand,
                         ColumnDefinitions =
@@ -156,23 +156,23 @@ namespace solvaRa.Views
                 i++;
                 if (i == 1)
                 {
-                    gg.Children.Add(x, 0, 0);
+                    gridRow.Children.Add(x, 0, 0);
                 }
                 else if (i == 2)
                 {
-                    gg.Children.Add(x, 1, 0);
+                    gridRow.Children.Add(x, 1, 0);
                 }
                 else if (i == 3)
                 {
-                    gg.Children.Add(x, 2, 0);
-                    sLAllOption.Children.Add(gg);
+                    gridRow.Children.Add(x, 2, 0);
+                    sLAllOption.Children.Add(gridRow);
                     i = 0;
                 }
             }
 
             if (i != 0)
             {
-                sLAllOption.Children.Add(gg);
+                sLAllOption.Children.Add(gridRow);
             }
         }
 
@@ -180,9 +180,9 @@ namespace solvaRa.Views
         {
             if (sender.ToString() == "1")
             {
-                foreach (Grid gg in sLAllOption.Children)
+                foreach (Grid gridRow in sLAllOption.Children)
                 {
-                    foreach (myUserControlButtonItem3 x in gg.Children)
+                    foreach (myUserControlButtonItem3 x in gridRow.Children)
                     {
                         x.addRemoveQty(-1);
                     }
