@@ -48,11 +48,11 @@ namespace solvaRa.Views
             enableButton(false);
 
             Page tempPage = new PageSelectItem();
-            passDataBindingContext temppb = new passDataBindingContext();
-            temppb.title = lblTitle.Text;
-            temppb.itemDisplayObj = localButtonLayout;
-            temppb.myUserControlComboChoiceObj = this;
-            tempPage.BindingContext = temppb;
+            passDataBindingContext tempPassDataBindingContext = new passDataBindingContext();
+            tempPassDataBindingContext.title = lblTitle.Text;
+            tempPassDataBindingContext.itemDisplayObj = localButtonLayout;
+            tempPassDataBindingContext.myUserControlComboChoiceObj = this;
+            tempPage.BindingContext = tempPassDataBindingContext;
             tempPage.Disappearing += (sender2, e2) =>
             {
                 localListSelectItem = ((passDataBindingContext)tempPage.BindingContext).ListSelectItem;
