@@ -170,7 +170,7 @@ namespace solvaRa.Views
             else
             {
 
-                Placemark part1 = new Placemark()
+                Placemark placemark = new Placemark()
                 {
                     CountryName = "United States",
                     AdminArea = defineVariable.restaurant.vState,
@@ -184,7 +184,7 @@ namespace solvaRa.Views
                     Name = defineVariable.restaurant.vTitle
                 };
 
-                await Map.OpenAsync(part1, options);
+                await Map.OpenAsync(placemark, options);
 
             }
         }
