@@ -57,8 +57,8 @@ namespace solvaRa.Views
         {
             imgBtnNext.IsEnabled = false;
           
-            DateTime pvtDate = await globalVariable.posWcf.getServerTime(defineVariable.restaurant.vWebOrderTimeZone);
-            globalVariable.currentOrder.vAutoSendTime = pvtDate;
+            DateTime tempServerTime = await globalVariable.posWcf.getServerTime(defineVariable.restaurant.vWebOrderTimeZone);
+            globalVariable.currentOrder.vAutoSendTime = tempServerTime;
             globalVariable.currentOrder.setIsUseSelectTimeForWebOrder(false);
             if (globalVariable.globleLoginUserInfo.vLoginID == "") 
                 await requestLogin();
