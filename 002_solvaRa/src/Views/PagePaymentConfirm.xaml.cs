@@ -613,7 +613,7 @@ namespace solvaRa.Views
                             if (arg[2] != "")
                             {
                                 string tempMsg = "";
-                                if(arg[2] == "405")
+                                if(arg[2] == ((int)globleVariableApplication.errorCode.ERROR_CODE_MERCHANT_ACCOUNT_ERROR).ToString())
                                 {
                                     tempMsg = "ERROR_CODE_MERCHANT_ACCOUNT_ERROR (405)";
                                 }
