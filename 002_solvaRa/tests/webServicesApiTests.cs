@@ -253,7 +253,7 @@ namespace solvaRa.Tests
             order tempOrder = fixture.buildOrder(20, "Visa");
             string tempSetting = "<initPointUse>50</initPointUse><initRedeemCouponAmt>0.5</initRedeemCouponAmt><initCustomerID>gus@example.com</initCustomerID>";
             tempOrder.vXmlNote += "<tempParameterSetting>" + tempSetting + "</tempParameterSetting>";
-            tempOrder = await posWcf.saveWebOrder(2, tempOrder);
+            tempOrder = await posWcf.saveWebOrder((int)typeSaveWebOrder.pass2_redeemReward, tempOrder);
             Assert.Equal(0.5, tempOrder.vCoupon);
             await posWcf.payWebOrder("gus@example.com", 1, tempOrder);
             Assert.Equal(62.5 - 50 + tempOrder.vSubTotal, (await posWcf.getRewardCardHistory("gus@example.com")).Sum(x => x.vTranAction == "Sale" ? -x.vPoint : x.vPoint));
