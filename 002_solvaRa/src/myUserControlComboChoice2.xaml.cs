@@ -167,7 +167,7 @@ namespace solvaRa
                     menuSubDish tempMenuSubDish = (menuSubDish)tempMenuSubItemAvailable;
 
                     int tempDefaultAmount = 5;
-                    if (tempMenuSubDish.vType == 1)
+                    if (tempMenuSubDish.vType == (int)defineVariable.subDishType.request)
                     {
                         if (localCustomComboChoice.vIsPopUpSelectSizeWithRequest)
                         {
@@ -180,7 +180,7 @@ namespace solvaRa
                                 localCustomComboChoice.vMenuDish, tempMenuSubDish, tempDefaultAmount);
                             result = result + (localCustomComboChoice.vQty * tempTotalPrice);
                         }
-                        else if (tempMenuSubDish.getTypeRequest() == 2 || tempMenuSubDish.getTypeRequest() == 1)
+                        else if (tempMenuSubDish.getTypeRequest() == (int)defineVariable.typeRequest.mergeDishUseSubDishPrice || tempMenuSubDish.getTypeRequest() == (int)defineVariable.typeRequest.mergeDish)
                         {
                             tempTotalPrice = takeOrderFunction.getMenuDishAndRequestWithPrice(localCustomComboChoice.vLocalOrder,
                                 localCustomComboChoice.vMenuDish, tempMenuSubDish, tempDefaultAmount);

@@ -238,7 +238,7 @@ namespace solvaRa.Views
                     menuSubDish temp2 = (menuSubDish)temp1;
                     int tempSelectItemPrice = 5;
 
-                    if (temp2.vType == 1)
+                    if (temp2.vType == (int)defineVariable.subDishType.request)
                     {//size
                         if (localCustomComboChoice.vIsPopUpSelectSizeWithRequest)
                         {
@@ -254,7 +254,7 @@ namespace solvaRa.Views
                         }
                         else
                         {
-                            if (temp2.getTypeRequest() == 2 || temp2.getTypeRequest() == 1)
+                            if (temp2.getTypeRequest() == (int)defineVariable.typeRequest.mergeDishUseSubDishPrice || temp2.getTypeRequest() == (int)defineVariable.typeRequest.mergeDish)
                             {//dish request or pre suffix request
                                 temp = takeOrderFunction.getMenuDishAndRequestWithPrice(localCustomComboChoice.vLocalOrder, localCustomComboChoice.vMenuDish, temp2, tempSelectItemPrice);
                                 tempTotal = tempTotal + (localCustomComboChoice.vQty * temp);

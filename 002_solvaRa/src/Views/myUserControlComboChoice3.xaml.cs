@@ -209,7 +209,7 @@ namespace solvaRa.Views
                     {
                         menuSubDish localSubDish = (menuSubDish)localObj;
                         int localIsSize = (int)ItemPrice.notSetSize;
-                        if (localSubDish.vType == 1) //1:fix size, default size isDefault
+                        if (localSubDish.vType == (int)subDishType.request) //1:fix size, default size isDefault
                         {
                             if (localCustomComboChoice.vIsPopUpSelectSizeWithRequest == true)
                             {
