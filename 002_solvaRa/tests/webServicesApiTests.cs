@@ -87,7 +87,7 @@ namespace solvaRa.Tests
         {
             Assert.NotEqual("", fixture.store.vXmlSetting);
             Assert.False(fixture.store.vDoNotUsePickupForWebOrder);
-            Assert.Contains(await posWcf.getAllMisc(3), x => x.vID == "PickUpP" && x.vName[0] == "Pick Up");
+            Assert.Contains(await posWcf.getAllMisc((int)defineVariable.typeMisc.printingAndSystemName), x => x.vID == "PickUpP" && x.vName[0] == "Pick Up");
             Assert.False(await posWcf.getIsRequireGetNewStoreSettingWs((await posWcf.getOnlineStoreInfo("")).vLastUpdateTime));
             Assert.True(await posWcf.isOnlineStoreAppOpenNow(fixture.store.vWebOrderOpenTime, fixture.store.vWebOrderCloseTime, false, fixture.store.vWebOrderTimeZone, false, new DateTime(2026, 1, 1, 12, 0, 0)));
             Assert.False(await posWcf.isOnlineStoreAppOpenNow(fixture.store.vWebOrderOpenTime, fixture.store.vWebOrderCloseTime, false, fixture.store.vWebOrderTimeZone, false, new DateTime(2026, 1, 1, 23, 0, 0)));
