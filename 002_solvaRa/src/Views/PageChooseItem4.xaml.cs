@@ -169,7 +169,7 @@ namespace solvaRa.Views
             {
                 try
                 {
-                    string foodTypeID = (string)lastClickFoodTypeList[lastClickFoodTypeList.Count - 2];
+                    string foodTypeID = lastClickFoodTypeList[lastClickFoodTypeList.Count - 2];
                     await displayDishFoodType(foodTypeID);
                     lastClickFoodTypeList.RemoveRange(lastClickFoodTypeList.Count - 2, 2);
                 }
@@ -213,7 +213,7 @@ namespace solvaRa.Views
             {
                 if (item.vIsWebOrder)
                 {
-                    itemDisplay temp = new itemDisplay((object)item, uiSizeForMenuFoodTypeItem.Width, uiSizeForMenuFoodTypeItem.Height,
+                    itemDisplay temp = new itemDisplay(item, uiSizeForMenuFoodTypeItem.Width, uiSizeForMenuFoodTypeItem.Height,
                         "", 90, 90, defineVariable.restaurant.vClientMobileMenuItemDonotUsebackGroundColor, Color.Transparent, "logo.png");
 
                     temp.vUrlImage = localBaseUri + "/images/foodtype/" + temp.vImage;
@@ -650,7 +650,7 @@ namespace solvaRa.Views
                 itemDisplay tempLocalTempDish = null;
                 if (item != null)
                 {
-                    tempLocalTempDish = new itemDisplay((object)item, 90, 90, "", 90, 90, false, null, "logo.png");
+                    tempLocalTempDish = new itemDisplay(item, 90, 90, "", 90, 90, false, null, "logo.png");
                     tempLocalTempDish.vText1 = "w purchase of " + posCommonApi.FormatCurrency(item.getfreeItemForOrderTotal()) + "+";
                     localTempListFreeItemDisplay.Add(tempLocalTempDish);
                 }
