@@ -47,11 +47,11 @@ namespace solvaRa
 
         public void getIntoSelectItem()
         {
-            ((List<object>)localCustomComboChoice.vSelectListItem).Clear();
+            localCustomComboChoice.vSelectListItem.Clear();
             foreach (myUserControlButtonItem tempMyUserControlButtonItem in sLAllOption.Children)
             {
                 if (tempMyUserControlButtonItem.getSelectItem() != null)
-                    ((List<object>)localCustomComboChoice.vSelectListItem).Add(tempMyUserControlButtonItem.getSelectItem());
+                    localCustomComboChoice.vSelectListItem.Add(tempMyUserControlButtonItem.getSelectItem());
 
             }
         }
@@ -116,7 +116,7 @@ namespace solvaRa
         {
             clearItemSelection();
             sLAllOption.Children.Clear();
-            foreach (object tempMenuSubItemAvailable in (List<object>)localCustomComboChoice.vComboList)
+            foreach (object tempMenuSubItemAvailable in localCustomComboChoice.vComboList)
             {
                 myUserControlButtonItem tempMyUserControlButtonItem = new myUserControlButtonItem();
 

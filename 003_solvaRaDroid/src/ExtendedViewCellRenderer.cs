@@ -32,7 +32,7 @@ namespace solvaRa.Droid
                 if (_selected)
                 {
                     var extendedViewCell = sender as ExtendedViewCell;
-                    _cellCore.SetBackgroundColor(((Color)extendedViewCell.SelectedBackgroundColor.ToAndroid()));
+                    _cellCore.SetBackgroundColor(extendedViewCell.SelectedBackgroundColor.ToAndroid());
                 }
                 else
                 {

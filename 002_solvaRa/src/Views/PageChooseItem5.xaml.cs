@@ -301,7 +301,7 @@ namespace solvaRa.Views
             menuDish menu = new menuDish();
             menuSubDish subDish = new menuSubDish();
 
-            Object localObject = (Object)initObject;
+            Object localObject = initObject;
             
             if (!localID.Contains("<ftPageDown>") && !localID.Contains("<cookingStyleAction>") && !localID.Contains("<with>"))
             {

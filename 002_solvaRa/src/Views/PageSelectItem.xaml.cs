@@ -105,7 +105,7 @@ namespace solvaRa.Views
             double localSumResult = 0;
             listItemDisplay.Clear();
 
-            foreach (var item in (List<object>)(localComboChoice.vComboList))
+            foreach (var item in localComboChoice.vComboList)
             {
                 if (item is velmeTia.menuFoodType)
                 {

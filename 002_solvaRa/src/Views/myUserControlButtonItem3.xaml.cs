@@ -206,7 +206,7 @@ namespace solvaRa.Views
 
         private void BtnQtyMinus_Clicked(object sender, EventArgs e)
         {
-            addRemoveQty((double)(-1));
+            addRemoveQty(-1);
         }
 
         public void clearAll()
