@@ -451,7 +451,6 @@ namespace solvaRa.Views
                 itemDisplay tempItemDisplay = (itemDisplay)gvCategory.SelectedItem;
                 await takeItemAction(tempItemDisplay.vObjItem);
             }
-            var currentSelection = e.CurrentSelection;
         }
 
 

@@ -159,7 +159,6 @@ namespace solvaRa.Views
                 }
                 catch (Exception e2)
                 {
-                    string msg = e2.Message;
                     await Navigation.PopAsync();
                 }
                 imgBtnGoBack.IsEnabled = true;
@@ -184,7 +183,6 @@ namespace solvaRa.Views
                 var tempItemDisplay = (itemDisplay)(gvCategory).SelectedItem;
                 await takeItemAction(tempItemDisplay.vObjItem);
             }
-            var temp = e.CurrentSelection;
         }
 
         void loadFoodType()

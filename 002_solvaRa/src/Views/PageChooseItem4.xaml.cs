@@ -175,7 +175,6 @@ namespace solvaRa.Views
                 }
                 catch (Exception e)
                 {
-                    var temp = e;
                     await Navigation.PopAsync();
                 }
                 imgBtnGoBack.IsEnabled = true;
@@ -201,7 +200,6 @@ namespace solvaRa.Views
                 itemDisplay localTemp = (itemDisplay)gvCategory.SelectedItem;
                 await takeItemAction(localTemp.vObjItem);
             }
-            var temp = e.CurrentSelection;
 
         }
 
