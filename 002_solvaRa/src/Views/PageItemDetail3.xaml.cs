@@ -112,9 +112,9 @@ namespace solvaRa.Views
 
         void displayAutoSubDishBySize()
         {
-            bool localCheck1 = takeOrderFunction.isAutoSubDishBySize(localMenuDish.vXmlDish, localSize, (int)defineVariable.subDishType.request);
-            bool localCheck2 = takeOrderFunction.isAutoSubDishBySize(localMenuDish.vXmlDish, localSize, (int)defineVariable.subDishType.accessory);
-            if (localCheck1 || localCheck2)
+            bool localIsRequestAutoBySize = takeOrderFunction.isAutoSubDishBySize(localMenuDish.vXmlDish, localSize, (int)defineVariable.subDishType.request);
+            bool localIsAccessoryAutoBySize = takeOrderFunction.isAutoSubDishBySize(localMenuDish.vXmlDish, localSize, (int)defineVariable.subDishType.accessory);
+            if (localIsRequestAutoBySize || localIsAccessoryAutoBySize)
             {
                 localIsUseAutoBySize = true;
                 loadAllOption();
