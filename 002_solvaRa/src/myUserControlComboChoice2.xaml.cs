@@ -47,11 +47,11 @@ namespace solvaRa
 
         public void getIntoSelectItem()
         {
-            ((List<object>)localCustomComboChoice.vSelectListItem).Clear();
+            localCustomComboChoice.vSelectListItem.Clear();
             foreach (myUserControlButtonItem tempMyUserControlButtonItem in sLAllOption.Children)
             {
                 if (tempMyUserControlButtonItem.getSelectItem() != null)
-                    ((List<object>)localCustomComboChoice.vSelectListItem).Add(tempMyUserControlButtonItem.getSelectItem());
+                    localCustomComboChoice.vSelectListItem.Add(tempMyUserControlButtonItem.getSelectItem());
 
             }
         }
@@ -116,7 +116,7 @@ namespace solvaRa
         {
             clearItemSelection();
             sLAllOption.Children.Clear();
-            foreach (object tempMenuSubItemAvailable in (List<object>)localCustomComboChoice.vComboList)
+            foreach (object tempMenuSubItemAvailable in localCustomComboChoice.vComboList)
             {
                 myUserControlButtonItem tempMyUserControlButtonItem = new myUserControlButtonItem();
 
@@ -167,7 +167,7 @@ namespace solvaRa
                     menuSubDish tempMenuSubDish = (menuSubDish)tempMenuSubItemAvailable;
 
                     int tempDefaultAmount = 5;
-                    if (tempMenuSubDish.vType == 1)
+                    if (tempMenuSubDish.vType == (int)defineVariable.subDishType.request)
                     {
                         if (localCustomComboChoice.vIsPopUpSelectSizeWithRequest)
                         {
@@ -180,7 +180,7 @@ namespace solvaRa
                                 localCustomComboChoice.vMenuDish, tempMenuSubDish, tempDefaultAmount);
                             result = result + (localCustomComboChoice.vQty * tempTotalPrice);
                         }
-                        else if (tempMenuSubDish.getTypeRequest() == 2 || tempMenuSubDish.getTypeRequest() == 1)
+                        else if (tempMenuSubDish.getTypeRequest() == (int)defineVariable.typeRequest.mergeDishUseSubDishPrice || tempMenuSubDish.getTypeRequest() == (int)defineVariable.typeRequest.mergeDish)
                         {
                             tempTotalPrice = takeOrderFunction.getMenuDishAndRequestWithPrice(localCustomComboChoice.vLocalOrder,
                                 localCustomComboChoice.vMenuDish, tempMenuSubDish, tempDefaultAmount);

@@ -87,7 +87,7 @@ namespace solvaRa.Tests
         {
             Assert.NotEqual("", fixture.store.vXmlSetting);
             Assert.False(fixture.store.vDoNotUsePickupForWebOrder);
-            Assert.Contains(await posWcf.getAllMisc(3), x => x.vID == "PickUpP" && x.vName[0] == "Pick Up");
+            Assert.Contains(await posWcf.getAllMisc((int)defineVariable.typeMisc.printingAndSystemName), x => x.vID == "PickUpP" && x.vName[0] == "Pick Up");
             Assert.False(await posWcf.getIsRequireGetNewStoreSettingWs((await posWcf.getOnlineStoreInfo("")).vLastUpdateTime));
             Assert.True(await posWcf.isOnlineStoreAppOpenNow(fixture.store.vWebOrderOpenTime, fixture.store.vWebOrderCloseTime, false, fixture.store.vWebOrderTimeZone, false, new DateTime(2026, 1, 1, 12, 0, 0)));
             Assert.False(await posWcf.isOnlineStoreAppOpenNow(fixture.store.vWebOrderOpenTime, fixture.store.vWebOrderCloseTime, false, fixture.store.vWebOrderTimeZone, false, new DateTime(2026, 1, 1, 23, 0, 0)));
@@ -183,7 +183,7 @@ namespace solvaRa.Tests
             paymentMethod tempAmex = new paymentMethod { vID = "p2", vCustomerID = "dan@example.com", vMaskAccount = "XXXX0005", vCardType = "Amex" };
             Assert.True(await posWcf.savePaymentMethodAsTokenWs(tempVisa));
             Assert.True(await posWcf.savePaymentMethodWs(tempAmex));
-            Assert.True(await posWcf.setPaymentMethodDefaultAddress(tempAmex));
+            Assert.True(await posWcf.setPaymentMethodDefaultPayment(tempAmex));
             Assert.Equal("p2", (await posWcf.getDefaultPaymentMethod("dan@example.com")).vID);
 
             Assert.True(await posWcf.deletePaymentMethod("p2", "dan@example.com"));
@@ -253,7 +253,7 @@ namespace solvaRa.Tests
             order tempOrder = fixture.buildOrder(20, "Visa");
             string tempSetting = "<initPointUse>50</initPointUse><initRedeemCouponAmt>0.5</initRedeemCouponAmt><initCustomerID>gus@example.com</initCustomerID>";
             tempOrder.vXmlNote += "<tempParameterSetting>" + tempSetting + "</tempParameterSetting>";
-            tempOrder = await posWcf.saveWebOrder(2, tempOrder);
+            tempOrder = await posWcf.saveWebOrder((int)typeSaveWebOrder.pass2_redeemReward, tempOrder);
             Assert.Equal(0.5, tempOrder.vCoupon);
             await posWcf.payWebOrder("gus@example.com", 1, tempOrder);
             Assert.Equal(62.5 - 50 + tempOrder.vSubTotal, (await posWcf.getRewardCardHistory("gus@example.com")).Sum(x => x.vTranAction == "Sale" ? -x.vPoint : x.vPoint));
