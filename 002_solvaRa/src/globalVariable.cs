@@ -52,7 +52,6 @@ namespace solvaRa
         }
         public static Color FromName(string ColName)
         {
-            Color c = Color.Transparent;
             return (Color)new ColorTypeConverter().ConvertFromInvariantString(ColName);
         }
         public static Color getTableStatusColor(string initOrderStatus, int initHostStatus = 0)
@@ -553,7 +552,7 @@ namespace solvaRa
             List<misc> tempMiscList = new List<misc>();
             if (tempMiscList.Count == 0)
             {
-                loadRstMenu.loadPrintingAndSystemName(await posWcf.getAllMisc(3));
+                loadRstMenu.loadPrintingAndSystemName(await posWcf.getAllMisc((int)defineVariable.typeMisc.printingAndSystemName));
             }
 
         }

@@ -249,7 +249,7 @@ namespace solvaRa.Views
             if (localMenuDish.vDishPrice.Count > 0)
             {
                 double tempQty = posCommonApi.Val(txtQty.Text);
-                if (tempQty > (double)restaurant.vSelfOrderOrderQuantityLimitPerItem)
+                if (tempQty > restaurant.vSelfOrderOrderQuantityLimitPerItem)
                 {
                     setCurrentQty(restaurant.vSelfOrderOrderQuantityLimitPerItem);
                     DisplayAlert("Limit Quanity", "The system does not allow order more than " + restaurant.vSelfOrderOrderQuantityLimitPerItem.ToString() + " quantity within the order.", "Ok");
