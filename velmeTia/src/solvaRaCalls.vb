@@ -1,4 +1,4 @@
-' What the ordering app (002_solvaRa) calls in the library and the library did not hold, written from those calls.
+' What the ordering app (solvaRa) calls in the library and the library did not hold, written from those calls.
 Partial Public Class defineVariable
 
     ''' <summary>
