@@ -212,13 +212,7 @@ namespace solvaRa.Views
                     if (localOrderDish.getMiniRequireAmountForItem() > 0 && !localOrderDish.isValidForMiniRequireAmountForItem(localOrderDish.getMiniRequireAmountForItem()))
                     {
                         localOrder.vDish.Remove(localOrderDish);
-                        for (int i = localOrder.vDish.Count - 1; i >= 0; i--)
-                        {
-                            if (!tempDishBeforeOption.Contains(localOrder.vDish[i]))
-                            {
-                                localOrder.vDish.RemoveAt(i);
-                            }
-                        }
+                        localOrder.vDish.RemoveAll(x => !tempDishBeforeOption.Contains(x));
                         string message = "The item required minimum amount: " + string.Format("{0:C}", localOrderDish.getMiniRequireAmountForItem());
                         // Show errorMessage
                         await DisplayAlert("Minimum Amount", message, "Ok");

@@ -235,13 +235,7 @@ namespace solvaRa.Views
                         if (!localOrderDish.isValidForMiniRequireAmountForItem(localOrderDish.getMiniRequireAmountForItem()))
                         {
                             localOrder.vDish.Remove(localOrderDish);
-                            for (int i = localOrder.vDish.Count - 1; i >= 0; i--)
-                            {
-                                if (!tempDishBeforeOption.Contains(localOrder.vDish[i]))
-                                {
-                                    localOrder.vDish.RemoveAt(i);
-                                }
-                            }
+                            localOrder.vDish.RemoveAll(x => !tempDishBeforeOption.Contains(x));
                             string msg = "The item required minimum amount: " + string.Format("{0:C}", localOrderDish.getMiniRequireAmountForItem());
                             await DisplayAlert("Minimum Amount", msg, "Ok");
                             enableButton(true);

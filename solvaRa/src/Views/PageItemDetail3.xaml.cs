@@ -223,13 +223,7 @@ namespace solvaRa.Views
                         if (newOrderDish.getMiniRequireAmountForItem() > 0 && !newOrderDish.isValidForMiniRequireAmountForItem(newOrderDish.getMiniRequireAmountForItem()))
                         {
                             localOrder.vDish.Remove(newOrderDish);
-                            for (int i = localOrder.vDish.Count - 1; i >= 0; i--)
-                            {
-                                if (!tempDishBeforeOption.Contains(localOrder.vDish[i]))
-                                {
-                                    localOrder.vDish.RemoveAt(i);
-                                }
-                            }
+                            localOrder.vDish.RemoveAll(x => !tempDishBeforeOption.Contains(x));
                             string tempMsg = "The item required minimum amount: " + string.Format("{0:C}", newOrderDish.getMiniRequireAmountForItem());
                             await DisplayAlert("Minimum Amount", tempMsg, "Ok");
                             enableButton(true);
