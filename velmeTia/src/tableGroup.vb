@@ -146,7 +146,7 @@ Public Class tableGroup
             ' is assigned back to a String, so it passes through text before myMathRound. If the
             ' read returns Nothing, Contains throws and 0 is returned.
             If tempString.Contains("%") Then tempString = Val(getPercentageOff(tempString)) / 100
-            myResult = myMathRound(tempString, 2)
+            myResult = myMathRound(tempString * 100, 2) / 100
         Catch ex As Exception
 
         End Try
@@ -193,7 +193,7 @@ Public Class tableGroup
             Dim tempString As String
             tempString = getSingleTagXml(xmlPrinterSetting, "autoTipRate")
             If tempString.Contains("%") Then tempString = Val(getPercentageOff(tempString)) / 100
-            myResult = myMathRound(tempString, 2)
+            myResult = myMathRound(tempString * 100, 2) / 100
         Catch ex As Exception
 
         End Try
