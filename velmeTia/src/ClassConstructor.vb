@@ -252,15 +252,15 @@ Public Class mySortMenuPosition
         If TypeOf x Is menuFoodType And TypeOf y Is menuFoodType Then
             Dim lngX As menuFoodType = CType(x, menuFoodType)
             Dim lngY As menuFoodType = CType(y, menuFoodType)
-            lngResult = (lngX.vPosition < lngY.vPosition)
+            lngResult = If(lngX.vPosition < lngY.vPosition, -1, If(lngX.vPosition > lngY.vPosition, 1, 0))
         ElseIf TypeOf x Is menuDish And TypeOf y Is menuDish Then
             Dim lngX As menuDish = CType(x, menuDish)
             Dim lngY As menuDish = CType(y, menuDish)
-            lngResult = (lngX.vPosition < lngY.vPosition)
+            lngResult = If(lngX.vPosition < lngY.vPosition, -1, If(lngX.vPosition > lngY.vPosition, 1, 0))
         ElseIf TypeOf x Is menuSubDish And TypeOf y Is menuSubDish Then
             Dim lngX As menuSubDish = CType(x, menuSubDish)
             Dim lngY As menuSubDish = CType(y, menuSubDish)
-            lngResult = (lngX.vPosition < lngY.vPosition)
+            lngResult = If(lngX.vPosition < lngY.vPosition, -1, If(lngX.vPosition > lngY.vPosition, 1, 0))
 
         End If
         Return lngResult
@@ -276,7 +276,7 @@ Public Class mySortMenuFoodTypePosition
     Public Function Compare(x As menuFoodType, y As menuFoodType) As Integer Implements IComparer(Of menuFoodType).Compare
         Dim myCompare As menuFoodType = x
         Dim myCompareTo As menuFoodType = y
-        Return (myCompare.vPosition < myCompareTo.vPosition)
+        Return If(myCompare.vPosition < myCompareTo.vPosition, -1, If(myCompare.vPosition > myCompareTo.vPosition, 1, 0))
     End Function
 End Class
 Public Class multiStoreInfo
