@@ -44,7 +44,9 @@ Public Class ESCPOSPrint
         lineReader = Xml.XmlReader.Create(myReader)
         'Append default ESCPOS value to the begining
         ESCPOStrseLines.AppendLine(getESCPOSInititalPrinter())
-        lineReader.ReadStartElement("Lines")
+        If Not lineReader.IsStartElement("Lines") Then
+            lineReader.ReadStartElement("Lines")
+        End If
         Do While lineReader.Read()
             ' Only Line start elements build rows. Whitespace, text and end tags read by the loop
             ' are skipped.
