@@ -458,7 +458,7 @@ Public Module PosLinkTerminal
             If response.TorInformation.ReversalAuthCode Is Nothing = False Then
                 result.TorInformation.ReversalAuthCode = response.TorInformation.ReversalAuthCode
             End If
-            If response.TorInformation.OrigTransType = -1 Then
+            If response.TorInformation.OrigTransType <> -1 Then
                 result.TorInformation.OrigTransType = response.TorInformation.OrigTransType.ToString
             End If
             If response.TorInformation.OrigTransDateTime Is Nothing = False Then
@@ -885,7 +885,7 @@ Public Module PosLinkTerminal
             If response.TorInformation.ReversalAuthCode Is Nothing = False Then
                 result.TorInformation.ReversalAuthCode = response.TorInformation.ReversalAuthCode
             End If
-            If response.TorInformation.OrigTransType = -1 Then
+            If response.TorInformation.OrigTransType <> -1 Then
                 result.TorInformation.OrigTransType = response.TorInformation.OrigTransType
             End If
             If response.TorInformation.OrigTransDateTime Is Nothing = False Then
@@ -1335,7 +1335,7 @@ Public Module PosLinkTerminal
             If response.TorInformation.ReversalAuthCode Is Nothing = False Then
                 result.TorInformation.ReversalAuthCode = response.TorInformation.ReversalAuthCode
             End If
-            If response.TorInformation.OrigTransType = -1 Then
+            If response.TorInformation.OrigTransType <> -1 Then
                 result.TorInformation.OrigTransType = response.TorInformation.OrigTransType
             End If
             If response.TorInformation.OrigTransDateTime Is Nothing = False Then
@@ -2278,10 +2278,10 @@ partialAmount:
                         End Try
                     Else
                         If posLinkCreditVoid(newCardTran, takeOrderFunction.getEmployeeName(initUserID, nameAction.firstAndInitalLastName), False, initTerminalInfo, initAddOrderLog) = True Then
-                            initAddOrderLog(initUserID, "Credit Void", initOrder.vOrderID, "CC Seq #" & newCardTran.vCreditSeq & "=Not Enough Found", True, CInt(newCardTran.vTempIsOffline))
+                            initAddOrderLog(initUserID, "Credit Void", initOrder.vOrderID, "CC Seq #" & newCardTran.vCreditSeq & "=Not Enough Found", True, initTerminalInfo.vTerminalNo)
                             errFinalDisplayStr = errFinalDisplayStr & "The transaction was voided" & vbCrLf & "because the card doesn't have enough amount." & vbCrLf & "The card only has amount:" & FormatCurrency(newCardTran.vAmountTotal) & vbCrLf & "Please Split the check and pay with two payments type."
                         Else
-                            initAddOrderLog(initUserID, "Credit Void-Fail", initOrder.vOrderID, "CC Seq #" & newCardTran.vCreditSeq & "=Partial amount does not support and aslo void the current credit card transaction fail", True, CInt(newCardTran.vTempIsOffline))
+                            initAddOrderLog(initUserID, "Credit Void-Fail", initOrder.vOrderID, "CC Seq #" & newCardTran.vCreditSeq & "=Partial amount does not support and aslo void the current credit card transaction fail", True, initTerminalInfo.vTerminalNo)
                         End If
 
 
@@ -2534,9 +2534,7 @@ done:
         Try
             Dim result As ExecutionResult = New ExecutionResult()
             Dim _Terminal As Terminal = getPosLinkTerminal(initTerminalInfo)
-            Dim manageReq = New Manage.GetVariableReq()
-
-            result = _Terminal.Manage.GetVariable(manageReq, manageRsp)
+            result = _Terminal.Manage.GetVariable(initManageRequest, manageRsp)
             initExecutionResult = result
         Catch ex As Exception
 
@@ -3010,7 +3008,7 @@ final:
                         ' When the terminal returns no auth code, the answer is accepted only if
                         ' its ECR reference equals the transaction's invoice number.
                         If posLinkTransactionR.HostInformation.AuthCode.Trim = "" Then 'tip transaction didn't send the authcode back
-                            If .vOrderInvoiceNo = myMathRound(Val(posLinkTransactionR.traceInformation.EcrRefNum), 6) Then
+                            If .vOrderInvoiceNo = myMathRound(getValidInvoiceNoFromECRRefNum(posLinkTransactionR.traceInformation.EcrRefNum, initTerminalInfo), 6) Then
                                 isDoNotCheckAuthCode = True
                             Else
                                 errDisplayStr = errDisplayStr & "Not Match Order Invoice No" & vbCrLf & "Original Order Invoice No:" & initCreditCardTran.vOrderInvoiceNo & " V.S Return ECR RefNum:" & posLinkTransactionR.traceInformation.EcrRefNum
@@ -3497,7 +3495,7 @@ done:
 
     End Function
     Function getPoslinkLinkTransactionType(ByVal initTranType As Integer) As String
-        Return posLinkTransType(0, initTranType).ToString.ToUpper
+        Return posLinkTransType(initTranType, 0).ToString.ToUpper
     End Function
     ''' <summary>
     ''' Returns -1 when no connection has been created yet. Otherwise it reports on the connection
