@@ -65,7 +65,7 @@ Partial Public Class takeOrderFunction
         newOrder.vRewardID = initOrder.vRewardID
 
         newOrder.vMiniDeliveryMoney = 0
-        newOrder.vDeliveryChargeFee = newOrder.vDeliveryChargeFee
+        newOrder.vDeliveryChargeFee = initOrder.vDeliveryChargeFee
 
 
         newOrder.vSubTotal = myMathRound((initOrder.vTotal - initOrder.vTip - initOrder.vTax + initOrder.vCoupon + initOrder.vVipDiscount + initOrder.vDiscount - initOrder.vDeliveryFee) * partitalOrderPercent, 2)
