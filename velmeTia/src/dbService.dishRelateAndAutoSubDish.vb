@@ -181,6 +181,8 @@ Partial Public Class dbService
                 sqlWhere.Append("SELECT * FROM [restaurantPos].[dbo].[menuSubDish] ")
                 sqlWhere.Append(" where subDishType = ? ")
                 cmdParameterAdd("@subDishType", DbType.Int32, initSubDishType, cmd)
+            Else
+                Return result_
             End If
 
         End If
