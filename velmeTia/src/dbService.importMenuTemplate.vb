@@ -177,6 +177,7 @@ Partial Public Class dbService
 
 
         Catch ex As Exception
+            vErrRowlist = vErrRowlist & ex.Message & vbCrLf
         Finally
             ' The connection is closed only if it was closed before this method opened it.
             If vCnnState = ConnectionState.Closed Then
@@ -267,7 +268,7 @@ Partial Public Class dbService
                     If Not isFoodTypeExist(menuFt.vFoodTypeID, False) Then
                         If Not addNewFoodType(menuFt, False) Then
                             vErrCnt = vErrCnt + 1
-                            vFtName2 = vFtName2 & menuFt.vFoodTypeID & "|" & menuFt.vFoodTypeName(0) & "|" & menuFt.vFoodTypeName(1)
+                            vFtName2 = vFtName2 & menuFt.vFoodTypeID & "|" & menuFt.vFoodTypeName(0) & "|" & menuFt.vFoodTypeName(1) & vbCrLf
                         Else
                             vSuccesCnt = vSuccesCnt + 1
 
@@ -279,6 +280,7 @@ Partial Public Class dbService
 
 
         Catch ex As Exception
+            vFtName2 = vFtName2 & ex.Message & vbCrLf
         Finally
             If vCnnState = ConnectionState.Closed Then
                 Xlscnn.Close()
@@ -453,6 +455,7 @@ Partial Public Class dbService
             Xlsreader.Close()
 
         Catch ex As Exception
+            vErrRowlist = vErrRowlist & ex.Message & vbCrLf
         Finally
             If vCnnState = ConnectionState.Closed Then
                 Xlscnn.Close()
