@@ -143,7 +143,7 @@ Partial Public Class dbService
                                 .vPhoneNoExtension = tmpNewCustomer.Substring(10, tmpNewCustomer.Length - 10).Trim
                             End If
                             Try
-                                .vPhoneNoExtension = ""
+                                .vPhoneNoExtension = If(.vPhoneNoExtension, "")
                             Catch ex As Exception
 
                             End Try
