@@ -119,8 +119,8 @@ Partial Public Class dbService
             Exit Function
         End Try
 
-        ' Both the history insert and the stock change run in this transaction. An exception rolls
-        ' back both.
+        ' Both the history insert and the stock change run in this transaction. An exception, or a
+        ' step that affects no row, rolls back both.
         Dim dbTran As DbTransaction = DBConn.BeginTransaction
         Try
             DBCmd.Transaction = dbTran
@@ -179,7 +179,11 @@ Partial Public Class dbService
                 isAddFail = True
             End If
             'end
-            dbTran.Commit()
+            If isAddFail = True Then
+                dbTran.Rollback()
+            Else
+                dbTran.Commit()
+            End If
         Catch ex As Exception
             isAddFail = True
             dbTran.Rollback()
