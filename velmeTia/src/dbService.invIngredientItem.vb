@@ -362,7 +362,8 @@ Partial Public Class dbService
 #End Region
 
 
-        htmlString.Append(" SELECT [lastRestInvoiceTime] FROM [restaurantPos].[dbo].[storeInfo] Where ID = '1'")
+        htmlString.Append(" SELECT [lastRestInvoiceTime] FROM [restaurantPos].[dbo].[storeInfo] Where ID = ?")
+        cmdParameterAdd("@ID", DbType.String, restaurant.vID, command)
 
         command.CommandText = htmlString.ToString
         Dim oldConnectionState As ConnectionState = connection.State
