@@ -29,7 +29,7 @@ Partial Public Class dbService
         ' Remember the state before opening, so the Finally closes the connection only if this
         ' method was the one that opened it.
         Dim previousConnectionState = DbConnection.State
-        Dim DBReader As DbDataReader
+        Dim DBReader As DbDataReader = Nothing
         Try
             ' The connection is opened only if closed, and the Finally uses the same check to
             ' decide whether to close it.
@@ -504,8 +504,10 @@ Partial Public Class dbService
 
         Finally
 
-            ' Runs on success and failure alike. DBReader.Close is reached only on the success
-            ' path.
+            ' Runs on success and failure alike. The reader is closed and the command disposed
+            ' on both paths.
+            If DBReader IsNot Nothing Then DBReader.Close()
+            dbCommand.Dispose()
             If previousConnectionState = ConnectionState.Closed Then DbConnection.Close()
         End Try
 
