@@ -260,8 +260,8 @@ Partial Public Class dbService
                 vTmp.vName = _datareader("name").ToString
                 vTmp.vSection = _datareader("section").ToString
 
-                vTmp.vPositionLeft = valDB(_datareader("positionTop"), 0)
-                vTmp.vPositionTop = valDB(_datareader("positionLeft"), 0)
+                vTmp.vPositionTop = valDB(_datareader("positionTop"), 0)
+                vTmp.vPositionLeft = valDB(_datareader("positionLeft"), 0)
                 vTmp.vNumSeats = valDB(_datareader("numSeat"), 0)
                 vTmp.vOrderType = _datareader("orderType").ToString
                 ' The template does not supply size, font, shape or type, so every imported table
@@ -286,6 +286,7 @@ Partial Public Class dbService
             _datareader.Close()
 
         Catch ex As Exception
+            displayError(ex, errorType.sql, True)
         Finally
             If _olddbcnstate = ConnectionState.Closed Then
                 _con.Close()
@@ -366,6 +367,7 @@ Partial Public Class dbService
             _datareader.Close()
 
         Catch ex As Exception
+            displayError(ex, errorType.sql, True)
         Finally
             If _olddbcnstate = ConnectionState.Closed Then
                 _con.Close()
@@ -502,12 +504,15 @@ Partial Public Class dbService
                         End If
                     End If
                 Catch ex As Exception
-
+                    iTotalLine += 1
+                    iErrLine += 1
+                    sErr &= "Gift Card ID:" & vGiftCard.vID & " " & ex.Message & vbCrLf
                 End Try
             Loop
             _datareader.Close()
 
         Catch ex As Exception
+            displayError(ex, errorType.sql, True)
         Finally
             If _olddbcnstate = ConnectionState.Closed Then
                 _con.Close()
