@@ -107,7 +107,10 @@ Partial Public Class dbService
                     End With
 
                 Catch ex As Exception
-
+                    totalRecord += 1
+                    totalErrorRecord += 1
+                    errorString &= selectedIngredient.vID & "|" & ex.Message & vbNewLine
+                    selectedIngredient.vID = ""
                 End Try
 
                 If selectedIngredient.vID <> "" Then
@@ -136,7 +139,7 @@ Partial Public Class dbService
 
 
         Catch ex As Exception
-
+            errorString &= "Import Error: " & ex.Message & vbNewLine
         Finally
             If orgState = ConnectionState.Closed Then conWarehouse.Close()
         End Try
@@ -305,7 +308,8 @@ Partial Public Class dbService
                     End If
 
                 Catch ex As Exception
-
+                    totalErrorRecord += 1
+                    errorString &= "Reward Card ID" & selectedReward.vRewardID & " was Read Error | " & ex.Message & vbNewLine
                 End Try
 
 
@@ -314,7 +318,7 @@ Partial Public Class dbService
 
 
         Catch ex As Exception
-
+            errorString &= "Import Error: " & ex.Message & vbNewLine
         Finally
             If orgState = ConnectionState.Closed Then conWarehouse.Close()
         End Try
