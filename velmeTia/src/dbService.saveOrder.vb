@@ -12,6 +12,8 @@ Partial Public Class dbService
         ' changed along the way: cancelled items that were never saved may be dropped from its
         ' deleted lists, its saved flags may be set, and vSerializeOrder may be rewritten.
         Dim isError As Boolean = False
+        Dim tmpNewlyFlaggedDish As New List(Of orderDish)
+        Dim tmpNewlyFlaggedSubDish As New List(Of orderSubDish)
 
         ' An empty string, which is also the default, means trnConString is used. This resolved
         ' value is also what the existence checks and saveOrderCustomer receive.
@@ -80,14 +82,16 @@ Partial Public Class dbService
                     End Try
 
                     ' Every remaining dish, modifier and deleted item is marked as saved before
-                    ' anything is written, so the serialized snapshot records them as saved. These
-                    ' flags are not reset if the transaction below rolls back. They are set only
+                    ' anything is written, so the serialized snapshot records them as saved. Flags
+                    ' turned on here are turned off again if the transaction below rolls back. They are set only
                     ' on this path: with serialization turned off, this method never changes
                     ' vIsSavedInDB. A failure in these loops jumps to the outer Catch, which skips
                     ' serialization and leaves vSerializeOrder as it was.
                     For Each tmpDish In initOrder.vDish
+                        If tmpDish.vIsSavedInDB = False Then tmpNewlyFlaggedDish.Add(tmpDish)
                         tmpDish.vIsSavedInDB = True
                         For Each tmpSubDish In tmpDish.vSubDish
+                            If tmpSubDish.vIsSavedInDB = False Then tmpNewlyFlaggedSubDish.Add(tmpSubDish)
                             tmpSubDish.vIsSavedInDB = True
                         Next
                     Next
@@ -95,9 +99,11 @@ Partial Public Class dbService
                     ' filter above. These are exactly the ones written as deleted rows later in
                     ' the transaction.
                     For Each tmpDeletedDish In initOrder.vDeletedDish
+                        If tmpDeletedDish.vIsSavedInDB = False Then tmpNewlyFlaggedDish.Add(tmpDeletedDish)
                         tmpDeletedDish.vIsSavedInDB = True
                     Next
                     For Each tmpDeletedSubDish In initOrder.vDeletedSubDish
+                        If tmpDeletedSubDish.vIsSavedInDB = False Then tmpNewlyFlaggedSubDish.Add(tmpDeletedSubDish)
                         tmpDeletedSubDish.vIsSavedInDB = True
                     Next
                     'Serialize order
@@ -1128,9 +1134,15 @@ Partial Public Class dbService
             ' Any exception in the transaction ends up here, including one raised by an existence
             ' check.
             isError = True
-            ' This undoes every row written in this call. Changes already made to initOrder in
-            ' memory stay in place: pruned lists, saved flags and the new snapshot.
+            ' This undoes every row written in this call. Saved flags turned on by this call are
+            ' turned off again; pruned lists and the new snapshot stay in place.
             sqlTransaction.Rollback()
+            For Each tmpFlaggedDish In tmpNewlyFlaggedDish
+                tmpFlaggedDish.vIsSavedInDB = False
+            Next
+            For Each tmpFlaggedSubDish In tmpNewlyFlaggedSubDish
+                tmpFlaggedSubDish.vIsSavedInDB = False
+            Next
             displayError(ex, errorType.sql, True, "", True)
         Finally
             ' The connection is closed on both success and failure, but only when it was closed
