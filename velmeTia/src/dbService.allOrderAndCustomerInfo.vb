@@ -172,8 +172,8 @@ Partial Public Class dbService
         ' These actions filter on orderType. Void and Paid filter on orderStatus, and OpenOrder
         ' excludes statuses. Any other action adds no type or status condition.
         If initAction = "Delivery" Or initAction = "PickUp" Or initAction = "Stay" Or initAction = "ToGo" Or initAction = "DineIn" Or initAction = "Bar" Then
-            cmdStr &= " and [orderType]  = ?"
-            cmdStr &= " or orderStatus is null "
+            cmdStr &= " and ([orderType]  = ?"
+            cmdStr &= " or orderStatus is null) "
             cmdParameterAdd("@orderType", DbType.String, initAction, vCommand)
         ElseIf initAction = "Void" Then
             cmdStr &= " and [orderStatus]  = ?"
@@ -184,7 +184,7 @@ Partial Public Class dbService
         ElseIf initAction = "OpenOrder" Then
             ' The two status placeholders are filled "Paid" then "Void" below. That order must
             ' match this text.
-            cmdStr &= " and ([orderStatus]  <> ? or orderStatus is null)  and [orderStatus] <> ?"
+            cmdStr &= " and (([orderStatus]  <> ? and [orderStatus] <> ?) or orderStatus is null)"
             ' The order-type exclusions apply only to OpenOrder. Their parameters are added right
             ' after the status ones so the positions line up.
             If initExludeOrderType <> "" Then
