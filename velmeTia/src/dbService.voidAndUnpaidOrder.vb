@@ -404,7 +404,7 @@ Partial Public Class dbService
                 ' With search text, only the joined street number, street name and apartment
                 ' number are matched, anywhere in the string; the fields of initCusInfo are
                 ' ignored.
-                sql.Append(" Where [streetNumber] + ' ' + [streetName] + ' ' + [apartmentNo]  like ? ")
+                sql.Append(" Where isnull([streetNumber],'') + ' ' + isnull([streetName],'') + ' ' + isnull([apartmentNo],'')  like ? ")
                 cmdParameterAdd("@address", DbType.String, "%" + initSearchText + "%", cmd)
             Else
                 sql.Append(" Where [firstName] like ? and [lastName] like ? and [streetNumber] like ? and")
