@@ -288,8 +288,8 @@ Partial Public Class dbService
             sbStrSql.Append(" ,[invoiceTime],[remark],[tranAction]")
             sbStrSql.Append(" ,[operatorByName],[operatorByID],[terminal]")
             sbStrSql.Append(" ,[storeID],[ip],[paymentType],[GiftInvoiceNo]")
-            sbStrSql.Append(" ,[orderInvoiceNo],[type],[lastUpdateTime],[discountAmount],[finalReceivedAmount],[changeAmount],[paidAmount])")
-            sbStrSql.Append("  VALUES ( ?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?)")
+            sbStrSql.Append(" ,[orderInvoiceNo],[type],[lastUpdateTime],[tipAmount],[discountAmount],[finalReceivedAmount],[changeAmount],[paidAmount])")
+            sbStrSql.Append("  VALUES ( ?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?)")
             cmd.CommandText = sbStrSql.ToString
             With initGiftCardTran
                 cmdParameterAdd("@ID6", DbType.String, .vID, cmd)
@@ -309,6 +309,7 @@ Partial Public Class dbService
                 cmdParameterAdd("@orderInvoiceNo", DbType.Double, .vOrderInvoiceNo, cmd)
                 cmdParameterAdd("@type", DbType.Int32, .vType, cmd)
                 cmdParameterAdd("@lastUpdateTime", DbType.DateTime, Date.Now, cmd)
+                cmdParameterAdd("@tipAmount", DbType.Double, .vTipAmount, cmd)
                 cmdParameterAdd("@discountAmount", DbType.Double, .vDiscountAmount, cmd)
                 cmdParameterAdd("@finalReceivedAmount", DbType.Double, .vFinalReceivedAmount, cmd)
                 cmdParameterAdd("@changeAmount", DbType.Double, .vChangeAmount, cmd)
