@@ -264,7 +264,7 @@ Partial Public Class dbService
         objCommand = objConnection.CreateCommand()
         objCommand.Connection = objConnection
         objCommand.CommandType = CommandType.Text
-        objCommand.CommandText = "SELECT max([itemID]) as itemID FROM [customerPos].[dbo].[itemDeduct] where type = ?"
+        objCommand.CommandText = "SELECT [itemID] FROM [customerPos].[dbo].[itemDeduct] where type = ?"
         cmdParameterAdd("@type", DbType.Int32, initType, objCommand)
 
         Dim objsqlReader As Common.DbDataReader
@@ -279,7 +279,7 @@ Partial Public Class dbService
             objsqlReader = objCommand.ExecuteReader(CommandBehavior.Default)
             While objsqlReader.Read
 
-                currentRecord = posCommonApi.Val(objsqlReader("itemID").ToString)
+                currentRecord = Math.Max(currentRecord, CDbl(posCommonApi.Val(objsqlReader("itemID").ToString)))
             End While
             objsqlReader.Close()
         Catch ex As Exception
