@@ -190,7 +190,7 @@ Partial Public Class dbService
 
     Public Function getSumGiftCardTransactionTypeSummary(ByVal initStartTime As Date, ByVal initStopTime As Date, Optional ByVal initTerminalNo As Integer = -1, Optional ByVal initEmployeeID As String = "", Optional ByVal initStoreID As String = "", Optional ByVal initTranActionType As String = "", Optional ByVal initSqlClause As String = "") As returnData
         If restaurant.vTypeGiftCardHostService = 1 Then
-            Return globleRewardHostServices.getSumGiftCardTransactionTypeSummaryWs(initStartTime, initStopTime, initTerminalNo, initEmployeeID, initStoreID, initTranActionType, "")
+            Return globleRewardHostServices.getSumGiftCardTransactionTypeSummaryWs(initStartTime, initStopTime, initTerminalNo, initEmployeeID, initStoreID, initTranActionType, initSqlClause)
         Else
             Dim DBconn As System.Data.Common.DbConnection = DBfactory.CreateConnection
             DBconn.ConnectionString = gftConString
