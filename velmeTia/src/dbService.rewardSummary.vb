@@ -496,7 +496,7 @@ Partial Public Class dbService
                     tblData.vRemark = oData.Item("remark").ToString
                     tblData.vTerminal = oData.Item("terminal")
                     tblData.vIp = oData.Item("ip").ToString
-                    tblData.vStatus = "status".ToString
+                    tblData.vStatus = oData.Item("status").ToString
                     tblData.vLastBalance = oData.Item("lastBalance")
 
                     tblDatas.Add(tblData)
