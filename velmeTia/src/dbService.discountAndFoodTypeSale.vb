@@ -115,7 +115,11 @@ Partial Public Class dbService
             trnStrBuild.Append("SELECT sum(tranOrderSubDish.price) as itemDiscount ,count(*) as countA From [transactionPos].[dbo].[order] as fullOrder")
             trnStrBuild.Append(" left join [transactionPos].[dbo].[orderDish] as tranOrderDish on tranOrderDish.orderID = fullOrder.OrderID")
             trnStrBuild.Append(" left join [transactionPos].[dbo].[orderSubDish] as tranOrderSubDish on tranOrderSubDish.orderDishID = tranOrderDish.OrderDishID")
-            trnStrBuild.Append(" where [checkInTime] BETWEEN ? AND ?")
+            If isInvoiceTime Then
+                trnStrBuild.Append(" where [invoiceOrderTime] BETWEEN ? AND ?")
+            Else
+                trnStrBuild.Append(" where [checkInTime] BETWEEN ? AND ?")
+            End If
             ' Only sub-dish rows whose itemID contains the <Disc>Disc</Disc> marker are treated as
             ' item discounts.
             trnStrBuild.Append(" and tranOrderSubDish.itemID like '%<Disc>Disc</Disc>%' ")
@@ -131,6 +135,9 @@ Partial Public Class dbService
             End If
             If initEmployeeID <> "" Then
                 trnStrBuild.Append(" and [initialOrderBy] = ?")
+            End If
+            If initStoreID <> "" Then
+                trnStrBuild.Append(" and [storeID] = ?")
             End If
 
             trnCommand.CommandText = trnStrBuild.ToString
@@ -159,6 +166,9 @@ Partial Public Class dbService
             End If
             If initEmployeeID <> "" Then
                 cmdParameterAdd("@initialOrderBy15", DbType.String, initEmployeeID, trnCommand)
+            End If
+            If initStoreID <> "" Then
+                cmdParameterAdd("@storeID16", DbType.String, initStoreID, trnCommand)
             End If
 
             trnCommand.CommandText = trnStrBuild.ToString
