@@ -464,16 +464,17 @@ Partial Public Class dbService
         ' own once marked.
         vSb.Append(" where actionTime between ? and ? and type = ? and  ( terminalNo = ? or terminalNo = ? ) ")
         ' updateErrorLogSystemMessage appends "N," to action once terminal N has seen a row. For
-        ' terminal 7 the pattern is "%7,%", so a row whose action contains "7," is skipped for
-        ' terminal 7.
-        vSb.Append(" and action not like ? ")
+        ' terminal 7 the patterns are "%[^0-9]7,%" and "7,%", so a row whose action contains "7,"
+        ' not preceded by a digit is skipped for terminal 7.
+        vSb.Append(" and action not like ? and action not like ? ")
         cmd.CommandText = vSb.ToString
         cmdParameterAdd("@actionTime", DbType.DateTime, initStartTime, cmd)
         cmdParameterAdd("@actionTime1", DbType.DateTime, initStopTime, cmd)
         cmdParameterAdd("@type", DbType.Int32, 2, cmd)
         cmdParameterAdd("@terminalNo", DbType.Int32, initTerminalNo, cmd)
         cmdParameterAdd("@terminalNo2", DbType.Int32, -1, cmd)
-        cmdParameterAdd("@action", DbType.String, "%" & initTerminalNo & ",%", cmd)
+        cmdParameterAdd("@action", DbType.String, "%[^0-9]" & initTerminalNo & ",%", cmd)
+        cmdParameterAdd("@action2", DbType.String, initTerminalNo & ",%", cmd)
         Dim initState As ConnectionState = cn.State
         Try
             If cn.State = ConnectionState.Closed Then cn.Open()
@@ -526,13 +527,13 @@ Partial Public Class dbService
             If cn.State = ConnectionState.Closed Then cn.Open()
             qualifyParameterDBCommand(cmd)
             cmd.ExecuteNonQuery()
+            Return True
         Catch ex As Exception
         Finally
             If initState = ConnectionState.Closed Then cn.Close()
         End Try
-        ' Returning Nothing from a Boolean function yields False, so the result never reports
-        ' whether the update succeeded.
-        Return Nothing
+        ' Reached only when the update failed.
+        Return False
     End Function
 
     ''' <summary>
