@@ -145,7 +145,11 @@ Over:
             ' menuDish lives in restaurantPos. A dish with no menu row gives NULL name1, which
             ' ToString turns into "".
             sqlStr.Append(" left join [restaurantPos].[dbo].[menuDish] as menuDish on menuDish.dishID = tranOrderDish.itemID")
-            sqlStr.Append(" where [checkInTime] BETWEEN ? AND ?")
+            If isInvoiceTime Then
+                sqlStr.Append(" where [invoiceOrderTime] BETWEEN ? AND ?")
+            Else
+                sqlStr.Append(" where [checkInTime] BETWEEN ? AND ?")
+            End If
             ' Discount sub-items are recognised only by this marker inside itemID.
             sqlStr.Append(" and tranOrderSubDish.itemID like '%<Disc>Disc</Disc>%' ")
             sqlStr.Append(" and tranOrderDish.status <> ?")
