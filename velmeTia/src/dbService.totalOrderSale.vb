@@ -346,8 +346,8 @@ Partial Public Class dbService
             Loop
             tmpReader.Close()
         Catch ex As Exception
-            tmpData.vErrorIndex = -1
             tmpData = New returnData
+            tmpData.vErrorIndex = -1
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
             If prevConState = ConnectionState.Closed Then
