@@ -190,6 +190,7 @@ Partial Public Class dbService
             ' Exceptions here are discarded without being shown.
             qualifyParameterDBCommand(cmd)
             cmd.ExecuteNonQuery()
+            updateAutoBumpOrderKitchenScreenStatus = True
         Catch ex As Exception
 
         Finally
