@@ -107,12 +107,12 @@ Partial Public Class dbService
                     .vCompanyName = DBReader("companyName").ToString
                     .vVipID = DBReader("vipID").ToString
                     .vRewardID = DBReader("rewardID").ToString
-                    ' If this assignment throws, vBirthday keeps what it held before: the previous
-                    ' row's birthday, or the initial value on the first row. The export still
-                    ' continues.
+                    ' If this assignment throws, vBirthday is reset to its type's default value, as
+                    ' on a new object. The export still continues.
                     Try
                         .vBirthday = DBReader("birthday")
                     Catch ex As Exception
+                        .vBirthday = Nothing
                     End Try
 
                     ' A NULL column reads as an empty string through ToString, so both NULL and
