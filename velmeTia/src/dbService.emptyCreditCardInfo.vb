@@ -149,7 +149,7 @@ Partial Public Class dbService
             sqlStr.Append("UPDATE [transactionPos].[dbo].[orderCustomerInfo] ")
             ' 11 is the length of '<ccExpDate>'. With 'a<ccExpDate>0125</ccExpDate>', the start is
             ' 2+11=13 and the length is 17-2-11=4, so '0125' is removed and both tags are kept.
-            sqlStr.Append("  SET [comment] = replace([comment],  substring(comment,CHARINDEX('<ccExpDate>', comment)+11, CHARINDEX('</ccExpDate>', comment) -CHARINDEX('<ccExpDate>', comment)-11),'')")
+            sqlStr.Append("  SET [comment] = stuff([comment], CHARINDEX('<ccExpDate>', comment)+11, CHARINDEX('</ccExpDate>', comment) -CHARINDEX('<ccExpDate>', comment)-11,'')")
             sqlStr.Append(" where  CHARINDEX('</ccExpDate>', comment) -CHARINDEX('<ccExpDate>', comment)-11> 0")
             sqlStr.Append(" and orderID in (SELECT [orderID] FROM [transactionPos].[dbo].[order] where [checkInTime]  < ? ")
             cmdParameterAdd("@checkInTime1", DbType.DateTime, initBeforeStopTime, sqlCmd)
@@ -217,7 +217,7 @@ Partial Public Class dbService
             sqlCmd.Parameters.Clear()
             sqlStr = New StringBuilder
             sqlStr.Append("UPDATE [webOrderPos].[dbo].[orderCustomerInfo] ")
-            sqlStr.Append("  SET [comment] = replace([comment],  substring(comment,CHARINDEX('<ccExpDate>', comment)+11, CHARINDEX('</ccExpDate>', comment) -CHARINDEX('<ccExpDate>', comment)-11),'')")
+            sqlStr.Append("  SET [comment] = stuff([comment], CHARINDEX('<ccExpDate>', comment)+11, CHARINDEX('</ccExpDate>', comment) -CHARINDEX('<ccExpDate>', comment)-11,'')")
             sqlStr.Append(" where  CHARINDEX('</ccExpDate>', comment) -CHARINDEX('<ccExpDate>', comment)-11> 0")
             sqlStr.Append(" and orderID in (SELECT [orderID] FROM [webOrderPos].[dbo].[order] where [checkInTime]  < ?)")
             cmdParameterAdd("@checkInTime1", DbType.DateTime, initBeforeStopTime, sqlCmd)
@@ -267,9 +267,9 @@ Partial Public Class dbService
             sqlStr.Append("UPDATE [customerPos].[dbo].[customerInfo]")
             sqlStr.Append(" SET [comment] = replace([comment], substring(comment,CHARINDEX('<cc>', comment)+4, CHARINDEX('</cc>', comment) -CHARINDEX('<cc>', comment)-4),'')")
             sqlStr.Append(" where CHARINDEX('</cc>', comment) -CHARINDEX('<cc>', comment)-4> 0")
-            ' Unlike the order tables, this matches firstComingDate with equality against the
-            ' given date, not with '<'.
-            sqlStr.Append(" and firstComingDate = ? ")
+            ' Unlike the order tables, this matches firstComingDate with '<=' against the
+            ' given date, so a date equal to it is included.
+            sqlStr.Append(" and firstComingDate <= ? ")
             cmdParameterAdd("@firstComingDate", DbType.DateTime, initBeforeStopTime, sqlCmd)
             sqlCmd.CommandText = sqlStr.ToString
             qualifyParameterDBCommand(sqlCmd)
@@ -278,9 +278,9 @@ Partial Public Class dbService
             sqlCmd.Parameters.Clear()
             sqlStr = New StringBuilder
             sqlStr.Append("UPDATE [customerPos].[dbo].[customerInfo]")
-            sqlStr.Append("  SET [comment] = replace([comment],  substring(comment,CHARINDEX('<ccExpDate>', comment)+11, CHARINDEX('</ccExpDate>', comment) -CHARINDEX('<ccExpDate>', comment)-11),'')")
+            sqlStr.Append("  SET [comment] = stuff([comment], CHARINDEX('<ccExpDate>', comment)+11, CHARINDEX('</ccExpDate>', comment) -CHARINDEX('<ccExpDate>', comment)-11,'')")
             sqlStr.Append(" where  CHARINDEX('</ccExpDate>', comment) -CHARINDEX('<ccExpDate>', comment)-11> 0")
-            sqlStr.Append(" and firstComingDate = ? ")
+            sqlStr.Append(" and firstComingDate <= ? ")
             cmdParameterAdd("@firstComingDate1", DbType.DateTime, initBeforeStopTime, sqlCmd)
             sqlCmd.CommandText = sqlStr.ToString
             qualifyParameterDBCommand(sqlCmd)
@@ -338,7 +338,7 @@ Partial Public Class dbService
             sqlCmd.Parameters.Clear()
             sqlStr = New StringBuilder
             sqlStr.Append("UPDATE [webOrderPos].[dbo].[customerInfo]")
-            sqlStr.Append("  SET [comment] = replace([comment],  substring(comment,CHARINDEX('<ccExpDate>', comment)+11, CHARINDEX('</ccExpDate>', comment) -CHARINDEX('<ccExpDate>', comment)-11),'')")
+            sqlStr.Append("  SET [comment] = stuff([comment], CHARINDEX('<ccExpDate>', comment)+11, CHARINDEX('</ccExpDate>', comment) -CHARINDEX('<ccExpDate>', comment)-11,'')")
             sqlStr.Append(" where  CHARINDEX('</ccExpDate>', comment) -CHARINDEX('<ccExpDate>', comment)-11> 0")
 
             sqlCmd.CommandText = sqlStr.ToString

@@ -148,8 +148,9 @@ Partial Public Class dbService
 
     ''' <summary>
     ''' SQL Server's functions that the SQL calls, registered with SQLite (Mono.Data.Sqlite finds
-    ''' them by their attribute): getdate(), charindex(find, text) (1-based, 0 when absent) and
-    ''' datediff(n|minute, start, end) (the minute boundaries crossed; the datepart comes as text).
+    ''' them by their attribute): getdate(), charindex(find, text) (1-based, 0 when absent),
+    ''' datediff(n|minute, start, end) (the minute boundaries crossed; the datepart comes as text) and
+    ''' stuff(text, start, length, new) (the length characters from start, 1-based, replaced by new).
     ''' </summary>
     <Mono.Data.Sqlite.SqliteFunction(Name:="getdate", Arguments:=0, FuncType:=Mono.Data.Sqlite.FunctionType.Scalar)>
     Private Class sqliteGetDate
@@ -172,6 +173,14 @@ Partial Public Class dbService
         Inherits Mono.Data.Sqlite.SqliteFunction
         Public Overrides Function Invoke(args() As Object) As Object
             Return CDate(args(2)).Ticks \ TimeSpan.TicksPerMinute - CDate(args(1)).Ticks \ TimeSpan.TicksPerMinute
+        End Function
+    End Class
+
+    <Mono.Data.Sqlite.SqliteFunction(Name:="stuff", Arguments:=4, FuncType:=Mono.Data.Sqlite.FunctionType.Scalar)>
+    Private Class sqliteStuff
+        Inherits Mono.Data.Sqlite.SqliteFunction
+        Public Overrides Function Invoke(args() As Object) As Object
+            Return args(0).ToString.Remove(args(1) - 1, args(2)).Insert(args(1) - 1, args(3).ToString)
         End Function
     End Class
 
