@@ -454,6 +454,7 @@ Partial Public Class dbService
         If (clearSerialOrderDB(dateBeforeOneMonth, False)) Then
             ' This records the local clock, not the server time used for the cutoff.
             defineVariable.lastClearOrderSerializeTime = Date.Now
+            deleteEmptySerializeOrderAtStartup = True
         End If
     End Function
     ''' <summary>
