@@ -323,6 +323,8 @@ Partial Public Class dbService
             Return True
 
         Catch ex As Exception
+            displayError(ex, defineVariable.errorType.sql, initIsShowMsg, "", True)
+            Return False
         Finally
             If oraDBState = ConnectionState.Closed Then connection.Close()
         End Try
@@ -729,7 +731,7 @@ Partial Public Class dbService
             ' The ID comes from the caller; unlike the temporary report, none is generated here.
             Call cmdParameterAdd("@ID", DbType.String, .vID, command)
             Call cmdParameterAdd("@htmlReport", DbType.String, .vHtmlReport, command)
-            Call cmdParameterAdd("@createdTime", DbType.String, .vCreatedTime, command)
+            Call cmdParameterAdd("@createdTime", DbType.DateTime, .vCreatedTime, command)
             Call cmdParameterAdd("@storeID", DbType.String, .vStoreID, command)
             Call cmdParameterAdd("@lastUpdateTime", DbType.DateTime, .vLastUpdateTime, command)
             Call cmdParameterAdd("@sychroTime", DbType.DateTime, .vSychroTime, command)
