@@ -75,7 +75,7 @@ Partial Public Class dbService
         oDBCmd.CommandType = CommandType.Text
         oDBCmd.Connection = oDBConnect
         If initTimeout <> -1 Then
-            oDBCmd.CommandTimeout = 0
+            oDBCmd.CommandTimeout = initTimeout
         End If
 
         oDBCmd.CommandText = initSqlStatement
