@@ -43,11 +43,11 @@ Partial Public Class dbService
         result.vOrderBy = reader("orderBy").ToString
         result.vPaymentID = reader("paymentID").ToString
         result.vPoNum = valDB(reader("poNum"), 0)
-        ' These dates have no inner Try, unlike in getPOItem. A null date throws here, and the
-        ' outer Catch then returns an empty PO.
-        result.vDeliveryDate = CDate(reader("deliveryDate"))
-        result.vOrderDate = CDate(reader("orderDate"))
-        result.vExpectDate = CDate(reader("expectDate"))
+        ' These dates have no inner Try, unlike in getPOItem. A null date is skipped and the
+        ' field keeps its default value.
+        If Not IsDBNull(reader("deliveryDate")) Then result.vDeliveryDate = CDate(reader("deliveryDate"))
+        If Not IsDBNull(reader("orderDate")) Then result.vOrderDate = CDate(reader("orderDate"))
+        If Not IsDBNull(reader("expectDate")) Then result.vExpectDate = CDate(reader("expectDate"))
         result.vStatus = reader("status").ToString
         result.vTotalCost = valDB(reader("totalCost"), 0)
         result.vCreditBottle = valDB(reader("creditBottle"), 0)
@@ -341,6 +341,8 @@ Partial Public Class dbService
           .vUnitCost = valDB(reader("unitCost"), 0)
           .vRebate = valDB(reader("rebate"), 0)
           .vUnitPrice = valDB(reader("unitPrice"), 0)
+          .vOriginalUnitPrice = valDB(reader("originalUnitPrice"), 0)
+          .vCreditBottle = valDB(reader("creditBottle"), 0)
           .vNumOfCase = valDB(reader("numOfCase"), 0)
           .vCaseCost = valDB(reader("caseCost"), 0)
           .vBarCode = reader("barCode").ToString
