@@ -286,12 +286,12 @@ Partial Public Class dbService
         vCommand.Connection = vConnection
         vCommand.CommandType = CommandType.Text
         vCurrentState = vConnection.State
-        If vConnection.State = ConnectionState.Closed Then
-            vConnection.Open()
-        End If
-        vtransaction = vConnection.BeginTransaction
-        vCommand.Transaction = vtransaction
         Try
+            If vConnection.State = ConnectionState.Closed Then
+                vConnection.Open()
+            End If
+            vtransaction = vConnection.BeginTransaction
+            vCommand.Transaction = vtransaction
             vsqlStr.Append("UPDATE [giftCardPos].[dbo].[giftCard] SET [ID] = ? WHERE ID = ?")
             vCommand.CommandText = vsqlStr.ToString
             Call cmdParameterAdd("@ID", DbType.String, initNewGiftCardID, vCommand)
@@ -323,7 +323,7 @@ Partial Public Class dbService
         Catch ex As Exception
             ' Any error in either update rolls back both, and the method returns False.
             vTempBoolean = True
-            vtransaction.Rollback()
+            If vtransaction IsNot Nothing Then vtransaction.Rollback()
             Call displayError(ex, defineVariable.errorType.sql, True)
         Finally
             If vCurrentState = ConnectionState.Closed Then
@@ -595,7 +595,7 @@ Partial Public Class dbService
         ' The birthday's month and day are joined with the server's current year, e.g. 1985-03-14
         ' becomes 3/14 of this year. Matches come only where the range falls in that year, and a
         ' range crossing year end only matches its current-year part.
-        vSQLStr.Append(" Cast(Cast(Month(birthday) as Varchar(2))+ '/' +  CAST(DAY(birthday) AS VARCHAR(2)) +  '/' +  CAST(year(getdate()) AS VARCHAR(4)) AS DateTime) ")
+        vSQLStr.Append(" DATEADD(year, year(getdate()) - year(birthday), DATEADD(day, DATEDIFF(day, 0, birthday), 0)) ")
         vSQLStr.Append(" between  ? and ? ")
         ' This sorts by full birth date, year included, so older customers come first rather than
         ' the soonest upcoming birthday.
@@ -637,7 +637,7 @@ Partial Public Class dbService
 
             vDDR.Close()
         Catch ex As Exception
-            vTempItem = New customerInfo
+            vTemplist = New List(Of customerInfo)
             Call displayError(ex, defineVariable.errorType.sql, False)
         Finally
             If vCurrentState = ConnectionState.Closed Then
