@@ -80,7 +80,7 @@ Optional ByVal initSqlClause As String = "") As extraTip
 
     Public Function OpenDataSourceForAccess(ByVal initConnectionString As String, ByVal initCommandText As String) As String
 
-        OpenDataSourceForAccess = " opendatasource('" & initConnectionString & ")"
+        OpenDataSourceForAccess = " opendatasource('" & initConnectionString & "', '" & initCommandText & "')"
     End Function
 
     Public Function copyTwoTableBetweenTwoSqlServer(ByVal initCurrentSqlConStringForOpenRowset As String, ByVal initCurrentDataBaseAnTableName As String,
