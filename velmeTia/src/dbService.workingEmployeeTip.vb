@@ -155,7 +155,7 @@ Partial Public Class dbService
             ' with either rate above 0. Example: lunch rates 0.05, 0.03 and 0 give TotalTipRate 8
             ' and countA 3, so the average is 8 / 3.
             sqlStr.AppendLine(" SELECT count (*) as countA,sum(lunchTipRate*100) as TotalTipRate FROM [employeePos].[dbo].[employeeInfo]")
-        ElseIf initTimeSession = defineVariable.timeSession.dinner Then
+        Else
             sqlStr.AppendLine(" SELECT count (*) as countA,sum(dinnerTipRate*100) as TotalTipRate FROM [employeePos].[dbo].[employeeInfo]")
         End If
 
