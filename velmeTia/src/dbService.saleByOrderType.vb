@@ -82,18 +82,17 @@ Partial Public Class dbService
             qualifyParameterDBCommand(cmTrn)
 
             drTrn = cmTrn.ExecuteReader(CommandBehavior.Default)
-            ' Rows are grouped by orderType and each row replaces aReturnData. Passing
+            ' Rows are grouped by orderType and each row is added into aReturnData. Passing
             ' initOrderType limits the result to one group. When nothing matches, an empty
             ' returnData is returned.
             While drTrn.Read
-                aReturnData = New returnData
-                aReturnData.vCount = drTrn("numOfOrder")
-                aReturnData.vTotal = drTrn("totalAmount")
+                aReturnData.vCount += drTrn("numOfOrder")
+                aReturnData.vTotal += drTrn("totalAmount")
                 aReturnData.vNameID = drTrn("orderType")
-                aReturnData.vTax = drTrn("tax")
-                aReturnData.vTip = drTrn("tip")
-                aReturnData.vMiscCharge = drTrn("miscCharge")
-                aReturnData.vDeliveryFee = drTrn("deliveryFee")
+                aReturnData.vTax += drTrn("tax")
+                aReturnData.vTip += drTrn("tip")
+                aReturnData.vMiscCharge += drTrn("miscCharge")
+                aReturnData.vDeliveryFee += drTrn("deliveryFee")
             End While
             drTrn.Close()
 
