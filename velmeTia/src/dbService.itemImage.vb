@@ -281,6 +281,7 @@ Partial Public Class dbService
                 result = True
             End If
         Catch ex As Exception
+            If initIsShowMsg Then displayError(ex, defineVariable.errorType.sql, True, "", True)
             Exit Try
         Finally
             If status = ConnectionState.Closed Then DBcon.Close()
