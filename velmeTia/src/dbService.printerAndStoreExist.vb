@@ -60,8 +60,8 @@ Partial Public Class dbService
             End If
 
         Catch ex As Exception
-            Return False
             displayError(ex, errorType.sql)
+            Return False
         Finally
             If tmpConState = ConnectionState.Closed Then
                 con.Close()
