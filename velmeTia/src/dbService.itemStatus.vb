@@ -20,6 +20,10 @@ Partial Public Class dbService
         strSQL.Append("SELECT  * FROM [employeeLog] where actionTime between ? and ?")
         cmdParameterAdd("@actionTime", DbType.DateTime, initStartTime, DBCmd)
         cmdParameterAdd("@actionTime1", DbType.DateTime, initStopTime, DBCmd)
+        If initTerminalNo <> -1 Then
+            strSQL.Append(" and [terminalNo] = ?")
+            cmdParameterAdd("@terminalNo", DbType.Int32, initTerminalNo, DBCmd)
+        End If
         If initEmployeeID <> "" Then
             strSQL.Append(" and [employeeID] = ?")
             cmdParameterAdd("@employeeID", DbType.String, initEmployeeID, DBCmd)
@@ -94,6 +98,10 @@ Partial Public Class dbService
         strSQL.Append("SELECT  * FROM [employeeLog] where actionTime between ? and ?")
         cmdParameterAdd("@actionTime", DbType.DateTime, initStartTime, DBCmd)
         cmdParameterAdd("@actionTime1", DbType.DateTime, initStopTime, DBCmd)
+        If initTerminalNo <> -1 Then
+            strSQL.Append(" and [terminalNo] = ?")
+            cmdParameterAdd("@terminalNo", DbType.Int32, initTerminalNo, DBCmd)
+        End If
         If initEmployeeID <> "" Then
             strSQL.Append(" and [employeeID] = ?")
             cmdParameterAdd("@employeeID", DbType.String, initEmployeeID, DBCmd)
@@ -454,6 +462,7 @@ Partial Public Class dbService
         Catch ex As Exception
             returnData = False
             displayError(ex, defineVariable.errorType.sql, True, "", True)
+        Finally
             If tmpConState = ConnectionState.Closed Then
                 DBCon.Close()
             End If
