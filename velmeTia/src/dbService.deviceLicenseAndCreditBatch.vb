@@ -512,7 +512,6 @@ Partial Public Class dbService
             sql.AppendLine(" WHERE ID = ?")
 
             With initBatchCredit
-                cmdParameterAdd("@ID", DbType.String, .vID, trnDBCommand)
                 cmdParameterAdd("@batchTime", DbType.DateTime, .vBatchTime, trnDBCommand)
                 cmdParameterAdd("@totalBatchAmount", DbType.Double, .vTotalBatchAmount, trnDBCommand)
                 cmdParameterAdd("@xmlSerialization", DbType.String, .vXmlSerialization, trnDBCommand)
@@ -524,6 +523,7 @@ Partial Public Class dbService
                 cmdParameterAdd("@lastUpdateTime", DbType.DateTime, .vLastUpdateTime, trnDBCommand)
                 cmdParameterAdd("@xmlSetting", DbType.String, .vXmlSetting, trnDBCommand)
                 cmdParameterAdd("@terminalNo", DbType.Int32, .vTerminalNo, trnDBCommand)
+                cmdParameterAdd("@ID", DbType.String, .vID, trnDBCommand)
             End With
 
             .CommandText = sql.ToString
