@@ -150,6 +150,7 @@ Partial Public Class dbService
             dr.Close()
         Catch ex As Exception
             result1 = -1
+            displayError(ex, errorType.sql, True, "", True)
         Finally
             If (mState = ConnectionState.Closed) Then
                 con.Close()
