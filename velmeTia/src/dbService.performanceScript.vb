@@ -339,7 +339,7 @@ Partial Public Class dbService
         sSqlStatement.AppendLine(" 	signOutTime")
         sSqlStatement.AppendLine(" 	) WITH( STATISTICS_NORECOMPUTE = OFF, IGNORE_DUP_KEY = OFF, ALLOW_ROW_LOCKS = ON, ALLOW_PAGE_LOCKS = ON) ON [PRIMARY]")
         sSqlStatement.AppendLine(" GO")
-        sSqlStatement.AppendLine(" ALTER TABLE timeCard SET (LOCK_ESCALATION = TABLE)")
+        sSqlStatement.AppendLine(" ALTER TABLE employeePos.dbo.timeCard SET (LOCK_ESCALATION = TABLE)")
         sSqlStatement.AppendLine(" GO")
         sSqlStatement.AppendLine(" ")
 
