@@ -625,6 +625,7 @@ Partial Public Class dbService
             dbCmd.CommandText = sql.ToString
             qualifyParameterDBCommand(dbCmd)
             dbCmd.ExecuteNonQuery()
+            clearOrderAdLogDB = True
         Catch ex As Exception
             displayError(ex, errorType.sql, initShowErrorMsg, "", True)
         Finally
