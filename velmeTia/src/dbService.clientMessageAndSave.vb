@@ -285,13 +285,10 @@ Partial Public Class dbService
         Try
             If tmpConnection.State = ConnectionState.Closed Then tmpConnection.Open()
             qualifyParameterDBCommand(tmpCommand)
-            ' Returns True only when exactly one row is removed. Purging zero rows or several old
-            ' messages both return False, and an error is swallowed and also returns False.
-            If tmpCommand.ExecuteNonQuery() = 1 Then
-                Return True
-            Else
-                Return False
-            End If
+            ' Returns True when the delete runs, whatever the number of rows removed. An error is
+            ' swallowed and returns False.
+            tmpCommand.ExecuteNonQuery()
+            Return True
         Catch ex As Exception
             Return False
         Finally
@@ -451,7 +448,7 @@ Partial Public Class dbService
                 tmp.vLastQuantity = 0
             End If
         Next
-        Call saveOrderForKitchenDB(initOrder, initListOrderDish, initPrinterName)
+        Return saveOrderForKitchenDB(initOrder, initListOrderDish, initPrinterName)
     End Function
     Public Function saveCity(iniCity As city) As Boolean
         If isExistInCitydb(iniCity.vID) Then
