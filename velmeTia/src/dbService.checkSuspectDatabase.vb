@@ -92,6 +92,7 @@ Partial Public Class dbService
             displayError(New Exception, defineVariable.errorType.application, True, displayMessage, True)
             initErrorMsg &= "Check Suspect Database:" & displayMessage
         End If
+        Return displayMessage <> ""
 
     End Function
 #End Region
