@@ -257,7 +257,7 @@ Partial Public Class dbService
                         mOrderSubDish.vSize = dtrDataReaderForSubDish.Item("size")
                         mOrderSubDish.vPriceChange = dtrDataReaderForSubDish.Item("priceChange")
                         mOrderSubDish.vDeletedStatus = dtrDataReaderForSubDish.Item("deletedStatus")
-                        mOrderSubDish.vItemType = valDB(dtrDataReader.Item("itemType"), 0)
+                        mOrderSubDish.vItemType = valDB(dtrDataReaderForSubDish.Item("itemType"), 0)
                         mOrderDish.vSubDish.Add(mOrderSubDish)
                     End While
                     dtrDataReaderForSubDish.Close()
@@ -376,7 +376,7 @@ Partial Public Class dbService
                         mOrderSubDish.vSize = dtrDataReaderForSubDish.Item("size")
                         mOrderSubDish.vPriceChange = dtrDataReaderForSubDish.Item("priceChange")
                         mOrderSubDish.vDeletedStatus = dtrDataReaderForSubDish.Item("deletedStatus")
-                        mOrderSubDish.vItemType = valDB(dtrDataReader.Item("itemType"), 0)
+                        mOrderSubDish.vItemType = valDB(dtrDataReaderForSubDish.Item("itemType"), 0)
                         mOrderDish.vSubDish.Add(mOrderSubDish)
                     End While
                     dtrDataReaderForSubDish.Close()
@@ -454,7 +454,7 @@ Partial Public Class dbService
             cmdParameterAdd("@" & mySqlCommandText.vFieldName(i), mySqlCommandText.vFieldType(i), mySqlCommandText.vFieldValue(i), cmdDBCommand)
         Next
         For i As Integer = 0 To mySqlCommandText.vIDName.Count - 1
-            If mySqlCommandText.vIDName.Count - 1 = 0 Then
+            If i = 0 Then
                 tmpConditionText &= " where [" & Replace(mySqlCommandText.vIDName(i), "]", "]]") & "] = ? "
             Else
                 tmpConditionText &= "and [" & Replace(mySqlCommandText.vIDName(i), "]", "]]") & "] = ? "
