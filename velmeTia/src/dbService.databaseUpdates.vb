@@ -113,7 +113,7 @@ Partial Public Class dbService
         command.CommandType = CommandType.Text
         command.Connection = connection
         If initTerminalNo = -1 Then
-            myQuery.AppendLine(" UPDATE order")
+            myQuery.AppendLine(" UPDATE [order]")
             myQuery.AppendLine("    SET isClosedOutAll = ?")
             myQuery.AppendLine("       ,closedOutIDAll = ?")
             myQuery.AppendLine(" " & vbTab & "  ,closedOutDateAll = ?")
@@ -123,7 +123,7 @@ Partial Public Class dbService
             Me.cmdParameterAdd("@closedOutDateAll", DbType.DateTime, initClosedOutDate, command)
             Me.cmdParameterAdd("@isCloseOutAll1", DbType.Boolean, True, command)
         Else
-            myQuery.AppendLine(" UPDATE order")
+            myQuery.AppendLine(" UPDATE [order]")
             myQuery.AppendLine("    SET isClosedOut = ?")
             myQuery.AppendLine("       ,closedOutID = ?")
             myQuery.AppendLine(" " & vbTab & "  ,closedOutDate = ?")
@@ -249,11 +249,11 @@ Partial Public Class dbService
         command.CommandType = System.Data.CommandType.Text
         command.CommandTimeout = globleReportSQLTimeOut
 
-        sql.Append(" select * from ")
+        sql.Append(" select * from ( select Lunch.totalAmount as Lunch, Dinner.totalAmount as Dinner from ")
         sql.Append(" ( ")
         sql.Append("SELECT sum(total) as totalAmount ")
-        sql.Append(" FROM order")
-        sql.Append(" where checkInTime BETWEEN CONVERT(datetime, Convert(VARCHAR(8),checkInTime,112) + ' ?') AND  CONVERT(datetime, Convert(VARCHAR(8),checkInTime,112) + ' ?')  ")
+        sql.Append(" FROM [order]")
+        sql.Append(" where checkInTime BETWEEN CONVERT(datetime, Convert(VARCHAR(8),checkInTime,112) + ' ' + ?) AND  CONVERT(datetime, Convert(VARCHAR(8),checkInTime,112) + ' ' + ?) and checkInTime BETWEEN ? AND ? ")
         sql.Append(" and orderStatus <> ? ")
         If initTerminalNo <> -1 Then
             sql.Append(" and terminalNo = ?")
@@ -266,6 +266,8 @@ Partial Public Class dbService
         End If
         Me.cmdParameterAdd("@checkInTime", DbType.String, posCommonApi.FormatDateTime(defineVariable.restaurant.vOpentTime, posCommonApi.DateFormat.ShortTime), command)
         Me.cmdParameterAdd("@checkInTime1", DbType.String, posCommonApi.FormatDateTime(defineVariable.restaurant.vLunchTime, posCommonApi.DateFormat.ShortTime), command)
+        Me.cmdParameterAdd("@checkInTimeStart", DbType.DateTime, initStartTime, command)
+        Me.cmdParameterAdd("@checkInTimeStop", DbType.DateTime, initStopTime, command)
         Me.cmdParameterAdd("@orderStatus", DbType.String, "Void", command)
         If initTerminalNo <> -1 Then
             Me.cmdParameterAdd("@terminalNo", DbType.Int32, initTerminalNo, command)
@@ -286,9 +288,9 @@ Partial Public Class dbService
         sql.Append(" ) as Lunch ")
         sql.Append(" , ")
         sql.Append(" ( ")
-        sql.Append("SELECT sum(total)")
-        sql.Append(" FROM order")
-        sql.Append(" where checkInTime BETWEEN CONVERT(datetime, Convert(VARCHAR(8),checkInTime,112) + ' ?') AND  CONVERT(datetime, Convert(VARCHAR(8), DATEADD(day, 1 ,checkInTime),112) + ' ?')  ")
+        sql.Append("SELECT sum(total) as totalAmount ")
+        sql.Append(" FROM [order]")
+        sql.Append(" where checkInTime BETWEEN CONVERT(datetime, Convert(VARCHAR(8),checkInTime,112) + ' ' + ?) AND  CONVERT(datetime, Convert(VARCHAR(8), DATEADD(day, 1 ,checkInTime),112) + ' ' + ?) and checkInTime BETWEEN ? AND ? ")
         sql.Append(" and orderStatus <> ? ")
         If initTerminalNo <> -1 Then
             sql.Append(" and terminalNo = ?")
@@ -301,6 +303,8 @@ Partial Public Class dbService
         End If
         Me.cmdParameterAdd("@checkInTime3", DbType.String, posCommonApi.FormatDateTime(posCommonApi.DateAdd(posCommonApi.DateInterval.Second, 1, defineVariable.restaurant.vLunchTime), posCommonApi.DateFormat.ShortTime), command)
         Me.cmdParameterAdd("@checkInTime4", DbType.String, posCommonApi.FormatDateTime(defineVariable.restaurant.vOpentTime, posCommonApi.DateFormat.ShortTime), command)
+        Me.cmdParameterAdd("@checkInTimeStart2", DbType.DateTime, initStartTime, command)
+        Me.cmdParameterAdd("@checkInTimeStop2", DbType.DateTime, initStopTime, command)
         Me.cmdParameterAdd("@orderStatus5", DbType.String, "Void", command)
         If initTerminalNo <> -1 Then
             Me.cmdParameterAdd("@terminalNo6", DbType.Int32, initTerminalNo, command)
