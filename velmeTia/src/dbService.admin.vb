@@ -52,12 +52,6 @@ Partial Public Class dbService
             iMyDBCommand.Parameters.Clear()
 
             vSB = New StringBuilder
-            vSB.AppendLine("INSERT  INTO [tableSection] SELECT * FROM" & OpenDataSourceForMSSQL(initCurrentSqlConStringForOpenDataSource) & "." & initCurrentDataBase & ".[dbo].[tableSection]")
-            iMyDBCommand.CommandText = vSB.ToString
-            qualifyParameterDBCommand(iMyDBCommand)
-            iMyDBCommand.ExecuteNonQuery()
-
-            vSB = New StringBuilder
             vSB.AppendLine("INSERT INTO [tableSection] SELECT * FROM " & _
                            OpenDataSourceForMSSQL(initCurrentSqlConStringForOpenDataSource) & "." & initCurrentDataBase & ".[dbo].[tableSection]")
             iMyDBCommand.CommandText = vSB.ToString
