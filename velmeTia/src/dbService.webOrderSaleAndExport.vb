@@ -257,9 +257,9 @@ Partial Public Class dbService
             While DBReader.Read
                 nItems = New returnData
                 With nItems
-                    .vTotal = DBReader.Item("total")
-                    .vTip = DBReader.Item("tip")
-                    .vAssignDeliveryEmpID = DBReader.Item("assignDeliveryEmpID")
+                    .vTotal = valDB(DBReader.Item("total"), 0)
+                    .vTip = valDB(DBReader.Item("tip"), 0)
+                    .vAssignDeliveryEmpID = DBReader.Item("assignDeliveryEmpID").ToString
                     ' Orders with an empty driver ID are grouped together and reported under
                     ' "Unknown".
                     If .vAssignDeliveryEmpID = "" Then
@@ -532,12 +532,12 @@ Partial Public Class dbService
                     .vZip = DBReader.Item("zip").ToString
                     .vPhoneNo = DBReader.Item("phoneNo").ToString
                     .vPhoneNoExtension = DBReader.Item("phoneNoExtension").ToString
-                    .vAmountYTD = DBReader.Item("amountYTD")
-                    .vFirstComingDate = DBReader.Item("firstComingDate")
-                    .vLastShowingUpDate = DBReader.Item("lastShowingUpDate")
+                    .vAmountYTD = valDB(DBReader.Item("amountYTD"), 0)
+                    .vFirstComingDate = If(IsDBNull(DBReader.Item("firstComingDate")), Nothing, DBReader.Item("firstComingDate"))
+                    .vLastShowingUpDate = If(IsDBNull(DBReader.Item("lastShowingUpDate")), Nothing, DBReader.Item("lastShowingUpDate"))
                     .vComment = DBReader.Item("comment").ToString
-                    .vPoints = DBReader.Item("points")
-                    .vDiscountRate = DBReader.Item("discountRate")
+                    .vPoints = valDB(DBReader.Item("points"), 0)
+                    .vDiscountRate = valDB(DBReader.Item("discountRate"), 0)
                     .vEmail = DBReader.Item("email").ToString
                     .vCompanyName = DBReader.Item("companyName").ToString
                     .vVipID = DBReader.Item("vipID").ToString
