@@ -292,22 +292,23 @@ Partial Public Class dbService
 
             If initCmd.CommandText.ToLower.Contains("select top") Then
                 If DBProvideName = "MySql.Data.MySqlClient" Or DBProvideName = "System.Data.SQLite" Then
-                    ' From here on the whole command text is lower-cased, including any string
-                    ' literals in it.
-                    Dim curStr As String = initCmd.CommandText.ToLower
+                    ' A lower-cased copy is used only to locate the text; the command keeps its
+                    ' original case.
+                    Dim curStr As String = initCmd.CommandText
+                    Dim lowerStr As String = curStr.ToLower
                     Dim indexStart, indexEnd As Integer
                     ' Only the first "top " is used, and the count must be followed by a space.
                     ' Example: "select top 5 name from t" yields "select  name from t Limit 5". If
                     ' nothing follows the count, Substring throws and the catch ends the rewrite.
-                    indexStart = curStr.IndexOf("top ") + 4
-                    indexEnd = curStr.IndexOf(" ", indexStart)
+                    indexStart = lowerStr.IndexOf("top ") + 4
+                    indexEnd = lowerStr.IndexOf(" ", indexStart)
 
-                    Dim replaceStr As String = "top " & curStr.Substring(indexStart, indexEnd - indexStart)
+                    Dim replaceStr As String = curStr.Substring(indexStart - 4, indexEnd - indexStart + 4)
                     ' Replace removes every occurrence of the "top N" text, not only the first
                     ' one.
                     curStr = curStr.Replace(replaceStr, "")
 
-                    replaceStr = replaceStr.Replace("top", "Limit")
+                    replaceStr = "Limit " & lowerStr.Substring(indexStart, indexEnd - indexStart)
                     initCmd.CommandText = curStr & " " & replaceStr
                 End If
             End If
