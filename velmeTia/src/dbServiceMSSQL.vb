@@ -462,7 +462,7 @@ Partial Public Class dbService
             End While
             dbReader.Close()
         Catch ex As Exception
-
+            displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
             If (previousConnectionState = ConnectionState.Closed) Then
                 connection.Close()
@@ -559,7 +559,7 @@ Partial Public Class dbService
             End While
             dbReader.Close()
         Catch ex As Exception
-
+            displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
             If (previousConnectionState = ConnectionState.Closed) Then
                 connection.Close()
@@ -635,7 +635,7 @@ Partial Public Class dbService
             End While
             dbReader.Close()
         Catch ex As Exception
-
+            displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
             If (previousConnectionState = ConnectionState.Closed) Then
                 connection.Close()
@@ -694,7 +694,7 @@ Partial Public Class dbService
             End While
             dbReader.Close()
         Catch ex As Exception
-
+            displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
             If (previousConnectionState = ConnectionState.Closed) Then
                 connection.Close()
