@@ -75,7 +75,7 @@ Partial Public Class defineVariable
 
     Public Enum actionForOrder
         saveOrder = 1
-        cancelOrder = 1
+        cancelOrder = 2
     End Enum
     ''' <summary>
     ''' Cancel is -1, outside the real choices 0 to 5.
