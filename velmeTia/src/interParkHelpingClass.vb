@@ -10,9 +10,9 @@ Public Class CMySort
         lngCompType = xlngCompType
     End Sub
     ''' <summary>
-    ''' The result comes from a Boolean converted to Integer, where True becomes -1 and False
-    ''' becomes 0. So it returns -1 when x's name comes before y's and 0 otherwise, never a positive
-    ''' number. Example: x "Apple" with y "Beef" gives -1, but x "Beef" with y "Apple" gives 0.
+    ''' The result comes from two Booleans converted to Integer, where True becomes -1 and False
+    ''' becomes 0. So it returns -1 when x's name comes before y's, 1 when it comes after, and 0
+    ''' otherwise. Example: x "Apple" with y "Beef" gives -1, and x "Beef" with y "Apple" gives 1.
     ''' </summary>
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer(Of Object).Compare
         Dim result As Integer = 0
@@ -24,7 +24,7 @@ Public Class CMySort
             Dim test2 As menuFoodType = y
             'Test class.
 
-            Dim blnRes = test1.vFoodTypeName(0) < test2.vFoodTypeName(0)
+            Dim blnRes = CInt(test1.vFoodTypeName(0) < test2.vFoodTypeName(0)) - CInt(test2.vFoodTypeName(0) < test1.vFoodTypeName(0))
             result = blnRes
         ElseIf TypeOf x Is menuDish And TypeOf y Is menuDish Or TypeOf x Is menuSubDish And TypeOf y Is menuSubDish Then
             Dim test1 As menuDish = x
@@ -40,9 +40,9 @@ Public Class CMySort
                 ' The key is the formatted menu number, a space, then the first name entry,
                 ' compared as text, not as a number. If the format does not pad, "10 Soup" sorts
                 ' before "9 Rice".
-                blnRes = posCommonApi.getMenuNoInFormat(test1.vMenuNo) + " " + test1.vDishName(0) < posCommonApi.getMenuNoInFormat(test2.vMenuNo) + " " + test2.vDishName(0)
+                blnRes = CInt(posCommonApi.getMenuNoInFormat(test1.vMenuNo) + " " + test1.vDishName(0) < posCommonApi.getMenuNoInFormat(test2.vMenuNo) + " " + test2.vDishName(0)) - CInt(posCommonApi.getMenuNoInFormat(test2.vMenuNo) + " " + test2.vDishName(0) < posCommonApi.getMenuNoInFormat(test1.vMenuNo) + " " + test1.vDishName(0))
             Else
-                blnRes = test1.vDishName(0) < test2.vDishName(0)
+                blnRes = CInt(test1.vDishName(0) < test2.vDishName(0)) - CInt(test2.vDishName(0) < test1.vDishName(0))
             End If
             result = blnRes
         End If
