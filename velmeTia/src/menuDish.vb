@@ -1054,7 +1054,7 @@ Public Class menuDish
         Try
             getMiniRequireAmountForItem = posCommonApi.Val(posCommonApi.getSingleTagXml(Me.vXmlDish, "miniRequireAmountForItem"))
         Catch ex As Exception
-            getMiniRequireAmountForItem = ""
+            getMiniRequireAmountForItem = 0
         End Try
         ' The rounding sits outside the Try, so it applies to both the parsed value and the
         ' fallback.
