@@ -438,7 +438,7 @@ Public Class menuSubDish
 
     Public Function setIsPrintQtyCount(ByVal initIsPrintQtyCount As Boolean) As Boolean
         Try
-            posCommonApi.updateAndAddFieldForXml(xmlData, "isPrintQtyCount", CStr(initIsPrintQtyCount), True)
+            Return posCommonApi.updateAndAddFieldForXml(xmlData, "isPrintQtyCount", CStr(initIsPrintQtyCount), True)
         Catch ex As Exception
         End Try
     End Function
