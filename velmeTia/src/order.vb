@@ -1273,6 +1273,7 @@ Public Class order
         For intLoopDish As Integer = 0 To vDish.Count - 1
             '03/01/2023
             vDish(intLoopDish).setTotalItemDiscount(0)
+            Dim initDishItemDiscountStart As Double = initDishTotalItemDiscount
             ' On open orders, a time-tracked dish gets its stop time moved to now on every call.
             ' Its quantity and price therefore grow between recalculations. Paid and void orders
             ' keep their last figures.
@@ -1342,7 +1343,7 @@ Public Class order
                         vDish(intLoopDish).vSubDish(intLoopSubDish).vPrice = takeOrderFunction.getItemDiscountPrice(vDish(intLoopDish), vDish(intLoopDish).vSubDish(intLoopSubDish))
                         '14092023
                         initDishTotalItemDiscount = initDishTotalItemDiscount + Math.Abs(vDish(intLoopDish).vSubDish(intLoopSubDish).vPrice)
-                        vDish(intLoopDish).setTotalItemDiscount(initDishTotalItemDiscount)
+                        vDish(intLoopDish).setTotalItemDiscount(initDishTotalItemDiscount - initDishItemDiscountStart)
                     End If
                 End If
 
@@ -1602,7 +1603,7 @@ Public Class order
             End If
 
             ' The difference is stored signed. Example: 12.34 rounded to 12.35 stores +0.01, and
-            ' 12.37 rounded to 12.40 stores +0.03.
+            ' 12.37 rounded to 12.35 stores −0.02.
             vRoundOffMoney = posCommonApi.myMathRound(roundOffTotal - vTotal, 2)
             vTotal = roundOffTotal
 
@@ -1686,16 +1687,15 @@ Public Class order
         Dim wholeNumber As Double = 0
         Dim penny As Double = 0
         Try
-            ' CInt rounds to the nearest integer, with halves going to even; it does not truncate.
-            ' wholeNumber is therefore the amount rounded to the nearest 0.10, and penny can be
-            ' negative. Example: 12.34 gives 123.4, then 123, so wholeNumber is 12.30 and penny is
-            ' 0.04. 12.37 gives 124, so wholeNumber is 12.40 and penny is −0.03.
-            wholeNumber = posCommonApi.myMathRound(CInt(initAmount * 10) / 10, 2)
+            ' Math.Floor truncates down to the dime, so penny ranges from 0 to 0.09. Example: 12.34
+            ' gives 123.4, then 123, so wholeNumber is 12.30 and penny is 0.04. 12.37 gives 123,
+            ' so wholeNumber is 12.30 and penny is 0.07.
+            wholeNumber = posCommonApi.myMathRound(Math.Floor(posCommonApi.myMathRound(initAmount * 10, 5)) / 10, 2)
             penny = posCommonApi.myMathRound(initAmount - wholeNumber, 2)
 
-            ' Pennies up to 0.02, including every negative one, keep the rounded dime, and 0.03 to
-            ' 0.07 move to the nickel. Example: 12.34 has penny 0.04 and becomes 12.35. 12.37 has
-            ' penny −0.03 and becomes 12.40.
+            ' Pennies up to 0.02 keep the dime, 0.03 to 0.07 move to the nickel, and 0.08 or more
+            ' move to the next dime. Example: 12.34 has penny 0.04 and becomes 12.35. 12.37 has
+            ' penny 0.07 and becomes 12.35.
             If penny <= 0.02 Then
                 penny = 0
             ElseIf (penny >= 0.03 And penny <= 0.07) Then
@@ -1705,8 +1705,7 @@ Public Class order
             End If
             afterRoundOffPenny = wholeNumber + penny
         Catch ex As Exception
-            ' CInt throws when amount × 10 falls outside the Int32 range, roughly ±214 million.
-            ' The amount is then returned unrounded.
+            ' If the split fails, the amount is returned unrounded.
             afterRoundOffPenny = initAmount
         End Try
         Return posCommonApi.myMathRound(afterRoundOffPenny, 2)
@@ -1716,15 +1715,13 @@ Public Class order
         Dim wholeNumber As Double = 0
         Dim penny As Double = 0
         Try
-            ' Method 1 uses the same nearest-dime split as method 0, so penny again ranges from
-            ' about −0.05 to +0.05.
-            wholeNumber = posCommonApi.myMathRound(CInt(initAmount * 10) / 10, 2)
+            ' Method 1 splits down to the dime as method 0 does, so penny ranges from 0 to 0.09.
+            wholeNumber = posCommonApi.myMathRound(Math.Floor(posCommonApi.myMathRound(initAmount * 10, 5)) / 10, 2)
             penny = posCommonApi.myMathRound(initAmount - wholeNumber, 2)
 
-            ' Pennies of 0.04 or less, and all negative ones, keep the dime. Larger ones up to
-            ' 0.09 become 0.05. Example: 12.33 gives 12.30 with penny 0.03 and stays 12.30. 12.45
-            ' gives CInt(124.5) = 124, so wholeNumber is 12.40, penny is 0.05, and the result is
-            ' 12.45.
+            ' Pennies of 0.04 or less keep the dime, and 0.05 to 0.09 become 0.05. Example: 12.33
+            ' gives 12.30 with penny 0.03 and stays 12.30. 12.37 gives 12.30 with penny 0.07, and
+            ' the result is 12.35.
             If penny <= 0.04 Then
                 penny = 0
             ElseIf (penny <= 0.09) Then
@@ -2721,8 +2718,10 @@ Public Class order
     Public Sub clearAllDishItems(ByVal initUserID As String, ByVal initReason As String)
         Try
 
-            For Each lp As orderDish In dish
-                removeItemFromOrder(lp, initUserID, initReason)
+            For Each lp As orderDish In dish.ToList()
+                If dish.Contains(lp) Then
+                    removeItemFromOrder(lp, initUserID, initReason)
+                End If
             Next
         Catch ex As Exception
         End Try
