@@ -640,7 +640,7 @@ Public Class orderSubSubDish
     Private type As Integer = 0
 
 
-    Private color As Integer
+    Private color As String = "0"
 
     Property vOrderSubSubDishID() As String
         Get
