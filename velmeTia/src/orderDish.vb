@@ -610,7 +610,7 @@ Public Class orderDish
         Try
             retD = posCommonApi.Val(posCommonApi.getSingleTagXml(comment, "totalItemDiscount"))
         Catch ex As Exception
-            retD = ""
+            retD = 0
         End Try
         Return posCommonApi.myMathRound(retD, 2)
     End Function
@@ -999,7 +999,7 @@ Public Class orderDish
             retD = posCommonApi.Val(posCommonApi.getSingleTagXml(comment, "miniRequireAmountForItem"))
 
         Catch ex As Exception
-            retD = ""
+            retD = 0
         End Try
         Return posCommonApi.myMathRound(retD, 2)
     End Function
@@ -1160,7 +1160,7 @@ Public Class orderDish
             ' 3 hours. Exactly 120 minutes has no remainder and stays at 2.00 hours.
             If Me.getTypeRateTimeTrack = 1 Then
                 If timeMinutesTimeTrack Mod 60 > 0 Then
-                    roundedHours = CInt(roundedHours) + 1
+                    roundedHours = Math.Floor(roundedHours) + 1
                 ElseIf timeMinutesTimeTrack = 0 Then
                     roundedHours = 1
                 End If
