@@ -76,9 +76,8 @@ Public Class orderPrint
 
         ' A non-empty address passed to the constructor takes precedence. Otherwise the address is
         ' the text between the first and the last '@', e.g. "lan@abc@Feed5" gives "abc". With only
-        ' one '@' the length is negative and Substring throws. Through the constructor's catch,
-        ' none of the settings below are then applied.
-        If localDeviceAddress = "" And initDeviceName.Contains("@") Then
+        ' one '@' no address is taken from the name.
+        If localDeviceAddress = "" And initDeviceName.IndexOf("@") < initDeviceName.LastIndexOf("@") Then
             localDeviceAddress = initDeviceName.Substring(initDeviceName.IndexOf("@") + 1, initDeviceName.LastIndexOf("@") - 1 - initDeviceName.IndexOf("@"))
         End If
 
@@ -313,8 +312,8 @@ Public Class orderPrint
                 Else
                     Call startPrinting()
                 End If
-                ' localErrorMsg is the only failure signal checked, and ESCPOSPrinting never
-                ' assigns it.
+                ' localErrorMsg is the only failure signal checked. ESCPOSPrinting assigns it only
+                ' when the text has no Lines root.
                 If localErrorMsg <> "" Then
                     printReceipt = False
                 End If
@@ -329,10 +328,12 @@ Public Class orderPrint
             Else
                 If localDisplayAlert IsNot Nothing Then localDisplayAlert.Invoke("Order Print", strError & vbCrLf & ex.Message, "Ok")
             End If
+            printReceipt = False
+            Exit Function
         End Try
         ' Threaded path: a running print thread of this instance is aborted, and Finally always
-        ' starts a new one. This path chooses by deviceName rather than the connection type, and
-        ' has no lan or bluetooth branch.
+        ' starts a new one. This path chooses by the connection type, as the synchronous path
+        ' does.
         Try
             If startPrintThread IsNot Nothing Then
                 If startPrintThread.ThreadState = Threading.ThreadState.Running Then
@@ -344,9 +345,9 @@ Public Class orderPrint
             Try
                 If initType = 1 Then
                     startPrintThread = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf startPrintHibachiImageBox))
-                ElseIf deviceName.ToLower.Contains("poslink") Or deviceName.ToLower.Contains("localpax") Then
+                ElseIf localConnnectionType.ToLower.Contains("poslink") Or localConnnectionType.ToLower.Contains("localpax") Then
                     startPrintThread = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf POSLinkPrinting))
-                ElseIf deviceName.Contains("Raw") Then
+                ElseIf localConnnectionType.Contains("Raw") Or localConnnectionType.IndexOf("lan") = 0 Or localConnnectionType.IndexOf("bluetooth") = 0 Then
                     startPrintThread = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf ESCPOSPrinting))
                 Else
                     startPrintThread = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf startPrinting))
@@ -489,9 +490,19 @@ Public Class orderPrint
         localBw.Write(getTextEncodingGetBytes(getESCPOSInititalPrinter(), localCodePage))
         If isPrintLogo = True Then
         End If
-        ' This read is outside the per-line Try. A document whose root is not Lines throws out of
-        ' the method.
-        localReader.ReadStartElement("Lines")
+        ' A document whose root is not Lines is reported and nothing is sent.
+        Try
+            localReader.ReadStartElement("Lines")
+        Catch ex As Exception
+            Dim strError As String = "Invoice #:" & localOrderInvoiceNo & " did not print to " & deviceName
+            localErrorMsg = strError & vbCrLf & ex.Message
+            If localOrderID <> "" And localAddOrderLogDel IsNot Nothing Then
+                localAddOrderLogDel.Invoke("", "Order Print", localOrderID, localErrorMsg, True, localTerminalInfo.vTerminalNo)
+            End If
+            If localDisplayAlert IsNot Nothing Then localDisplayAlert.Invoke("Printing", localErrorMsg, "Ok")
+            localReader.Close()
+            Exit Sub
+        End Try
         While (localReader.Read())
             Try
                 'Only detect start elements.
@@ -1084,7 +1095,15 @@ Public Class orderPrint
         Dim localCount As Integer = 0
         Dim localReader As XmlReader = XmlReader.Create(stringReader)
         Dim localMultiLinesText As New List(Of String)
-        localReader.ReadStartElement("Lines")
+        Try
+            localReader.ReadStartElement("Lines")
+        Catch ex As Exception
+            localErrorMsg = "Invoice #:" & localOrderInvoiceNo & " did not print to " & deviceName & vbCrLf & ex.Message
+            If localOrderID <> "" And localAddOrderLogDel IsNot Nothing Then localAddOrderLogDel.Invoke("", "Order Print", localOrderID, localErrorMsg, True, localTerminalInfo.vTerminalNo)
+            If localDisplayAlert IsNot Nothing Then localDisplayAlert.Invoke("Printing", localErrorMsg, "Ok")
+            localReader.Close()
+            Exit Sub
+        End Try
         While (localReader.Read())
             Try
                 'Only detect start elements.
@@ -1163,10 +1182,10 @@ Public Class orderPrint
                     Next
                 End If
             Catch ex As Exception
-                ' A failed line is skipped without an alert; the error text is built but never
-                ' shown.
+                ' A failed line is skipped; only the first failure raises an alert.
                 If localCount = 0 Then
                     Dim strError As String = "Invoice #:" & localOrderInvoiceNo & " did not print to " & deviceName
+                    If localDisplayAlert IsNot Nothing Then localDisplayAlert.Invoke("Printing", strError & vbCrLf & ex.Message, "Ok")
                     localCount += 1
                 End If
             End Try
