@@ -368,7 +368,7 @@ Public Class posCommonApi
         Dim myResult As String = Expression.ToString
         Select Case NamedFormat
             Case DateFormat.GeneralDate
-                myResult = String.Format("{0:D}", myDate)
+                myResult = String.Format("{0:G}", myDate)
             Case DateFormat.LongDate
                 myResult = String.Format("{0:D}", myDate)
             Case DateFormat.ShortDate
@@ -805,7 +805,7 @@ Public Class posCommonApi
                 itemWord.ToLower <> "(LH)".ToLower And _
                 itemWord.ToLower <> "(CF)".ToLower And _
                 itemWord.ToLower <> "1/2" And _
-                IsNumeric(initName) = False And _
+                IsNumeric(itemWord) = False And _
                 itemWord.ToLower <> "or".ToLower Then
                     ' A word in parentheses contributes its second character. "Chicken w. Rice
                     ' (CB)" gives "CR" because "w." and "(CB)" are skipped.
