@@ -493,6 +493,7 @@ Partial Public Class takeOrderFunction
                     vLineNo = Val(vData(3))
                     ' Hyphens go after the 3rd and 6th digits, so "5551234567" becomes
                     ' "555-123-4567".
+                    If vPhoneNo.Length = 11 Then vPhoneNo = vPhoneNo.Substring(1, 10)
                     vPhoneNo = vPhoneNo.Insert(3, "-").Insert(7, "-")
                 Case 4
                     If vData(1).Contains("P") Then
