@@ -146,8 +146,8 @@ Partial Public Class takeOrderFunction
                 printData.AppendLine(" Web Order Open Time")
                 printData.AppendLine()
                 tempdata = "Monday"
-                ' startTime and stopTime are shared by all seven days, so a day whose times fail
-                ' to parse inside isGetRstOpenTime can print the previous day's values.
+                ' startTime and stopTime are shared by all seven days. A day whose times fail to
+                ' parse inside isGetRstOpenTime prints as Closed.
                 If isGetRstOpenTime(initRst, startTime, stopTime, DayOfWeek.Monday) Then
                     tempdata = tempdata & vbNewLine & posCommonApi.FormatDateTime(startTime, posCommonApi.DateFormat.LongTime) & " To " & posCommonApi.FormatDateTime(stopTime, posCommonApi.DateFormat.LongTime) & vbNewLine
 
@@ -226,9 +226,8 @@ Partial Public Class takeOrderFunction
         Dim startTime As Date = Date.MinValue
         Dim stopTime As Date = Date.MinValue
         Dim isOpenToDO As Boolean = False
-        ' isOpenToDO is set before either CDate runs, so if a time fails to parse, the swallowed
-        ' exception leaves the method returning True while the ByRef times keep whatever the
-        ' caller passed in.
+        ' If a time fails to parse, the exception is swallowed, the method returns False and
+        ' both ByRef times are set to Date.MinValue.
         Try
             Select Case initDayOfWeek
                 Case DayOfWeek.Monday
@@ -275,7 +274,9 @@ Partial Public Class takeOrderFunction
                 initStopTime = Date.MinValue
             End If
         Catch ex As Exception
-
+            isOpenToDO = False
+            initStartTime = Date.MinValue
+            initStopTime = Date.MinValue
         End Try
         Return isOpenToDO
     End Function
@@ -334,9 +335,9 @@ Partial Public Class takeOrderFunction
             ' the data.
             memstream.Close()
             Dim result = memstream.ToArray()
-            ' ASCIIEncoding turns every byte above 0x7F into '?', so any non-ASCII characters in
-            ' the response come back as '?'.
-            html = (New ASCIIEncoding()).GetString(result)
+            ' The response body is UTF-8 text, so it is decoded as UTF-8 to keep non-ASCII
+            ' characters intact.
+            html = Encoding.UTF8.GetString(result)
         End If
         Return html
     End Function
