@@ -86,9 +86,9 @@ Partial Public Class takeOrderFunction
                 result = False
                 initOrder.vErrorMsg = initOrder.vErrorMsg + "Not Setup Yet"
             Else
-                ' The charge and tip are taken from the order's vTotal and vTip. The tender type
+                ' The charge and tip are taken from initTotalAmount and initTotalTip. The tender type
                 ' is passed as its integer value.
-                If PosLinkTerminal.posLinkCreditSale(initOrder, initUserID, initOrder.vTotal, initOrder.vTip, "", "", Nothing, CType(tempCardType, Integer), initTerminalInfo, initAddOrderLog, initReportStatusForCC, initPayPartialOrderWithCreditCardTran) Then
+                If PosLinkTerminal.posLinkCreditSale(initOrder, initUserID, initTotalAmount, initTotalTip, "", "", Nothing, CType(tempCardType, Integer), initTerminalInfo, initAddOrderLog, initReportStatusForCC, initPayPartialOrderWithCreditCardTran) Then
                     result = True
                 End If
             End If
