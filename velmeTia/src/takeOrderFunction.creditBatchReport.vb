@@ -403,7 +403,7 @@ exit_sub:
                     ' characters throws here, and the catch below then replaces every message
                     ' gathered so far with the exception text.
                     If oneCreditCardTran.vMaskAccount.Substring(oneCreditCardTran.vMaskAccount.Length - 4) <> initCreditCardTranFromServer.vMaskAccount.Substring(initCreditCardTranFromServer.vMaskAccount.Length - 4) Then
-                        initCreditCardTranFromServer.vErrorMessage = initCreditCardTranFromServer.vErrorMessage & "Last 4 Account is not match"
+                        initCreditCardTranFromServer.vErrorMessage = initCreditCardTranFromServer.vErrorMessage & "Last 4 Account is not match" & vbCrLf
                     End If
                     ' A server CreditSale with no approval number is let through when the local
                     ' record is CreditAddTip, so that pair is not flagged on approval number. VB
