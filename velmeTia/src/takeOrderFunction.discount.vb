@@ -43,7 +43,7 @@ Partial Public Class takeOrderFunction
                 GoTo exitFromHere
             End If
 
-            Select Case Date.Today.DayOfWeek
+            Select Case vOrderCheckInTime.DayOfWeek
                 Case DayOfWeek.Monday
                     vDays = "Monday"
                 Case DayOfWeek.Tuesday
@@ -236,7 +236,7 @@ exitFromHere:
                     GoTo exitFromHere
                 End If
 
-                Select Case Date.Today.DayOfWeek
+                Select Case vOrderCheckInTime.DayOfWeek
                     Case DayOfWeek.Monday
                         vDays = "Monday"
                     Case DayOfWeek.Tuesday
