@@ -36,9 +36,9 @@ namespace solvaRa.Droid.Tests
 
             goToTheMenuOfHistory();
             tap("tappable: History");
-            waitFor("row: 1 | [A1] SPRING ROLLS | 3.95");
+            waitFor("row: 1  | [A1] SPRING ROLLS | 3.95");
             Assert.Contains("label: " + posCommonApi.FormatCurrency(second.vTotal), phone.Screen.Text);
-            tap("row: 1 | [A1] SPRING ROLLS");
+            tap("row: 1  | [A1] SPRING ROLLS");
             tap("button: Add a Dish");
             answer("Ok");
             tap("button: Cancel");

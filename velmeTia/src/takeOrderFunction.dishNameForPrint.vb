@@ -352,13 +352,13 @@ Partial Public Class takeOrderFunction
             End If
         End If
 
-        ' For one or two characters the width passed is no more than the current length, so
-        ' PadRight returns the text unchanged: "3" stays "3".
+        ' For one or two characters PadRight fills the text out to two characters: "3" becomes
+        ' "3 ".
         If result.ToString.Length > 2 Then
 
             result = result.ToString
         Else
-            result = result.ToString.PadRight(2 - result.ToString.Length, " ")
+            result = result.ToString.PadRight(2, " ")
         End If
         ' Sub-dishes return "" unless the caller asks for their quantity.
         If initOrderDish.isSubDish And Not isPrintQtyForSubDish Then
