@@ -163,7 +163,7 @@ Partial Public Class takeOrderFunction
 
             'get suitable dish to give discount
             For Each checkDish As orderDish In initOrder.vDish
-                If checkDish.getGroupDisc() = initGroupDisc And checkDish.getBuyNGetNOffID = "" Then
+                If checkDish.getGroupDisc() <> "" AndAlso Val(checkDish.getGroupDisc()) = initGroupDisc And checkDish.getBuyNGetNOffID = "" Then
                     vGroupDiscDish.Add(checkDish)
                     vTotalBuyNGroupDiscDishQty += 1
                 End If
