@@ -199,6 +199,7 @@ Partial Public Class takeOrderFunction
         Try
             '--- object
             With initTableStatus
+                vGuest = .vGuest
                 If defineVariable.restaurant.vDisplayTableOrderTextType = 0 Then '------default
                     If initIsBar = True Then
                         vTextForTable = .vCustomerFName & vbCrLf & "#" & .vInvoiceNo & " {" & .vName & "}" & vbCrLf & "[" & posCommonApi.DateDiff(posCommonApi.DateInterval.Minute, .vOrderCheckInTime, Date.Now) & " Min]"
@@ -443,7 +444,7 @@ Partial Public Class takeOrderFunction
         ElseIf initSubDish.getTypeRequest() = 1 Then
             itemPrice = posCommonApi.myMathRound(itemPrice + initSubDish.vDishPrice(currentUseSize), 2)
         ElseIf initSubDish.getTypeRequest() = 0 Then
-            itemPrice = getMenuDishPrice(initMenuDish, currentUseSize, initOrder.vOrderType)
+            itemPrice = getMenuDishPrice(initMenuDish, If(initSubDish.vDefaultSize = -1, 5, initSubDish.vDefaultSize), initOrder.vOrderType)
         End If
         Return itemPrice
     End Function
