@@ -166,7 +166,7 @@ Partial Public Class takeOrderFunction
         Dim listReturn As New List(Of orderDish)
         For Each cOrderDish As orderDish In initOrder.vDish
             If groupSilimarDish(listReturn, cOrderDish) = False Then
-                listReturn.Add(cOrderDish)
+                listReturn.Add(cOrderDish.DeepClone())
             End If
         Next
         Return listReturn
