@@ -492,7 +492,9 @@ Public Class orderPrint
         End If
         ' A document whose root is not Lines is reported and nothing is sent.
         Try
-            localReader.ReadStartElement("Lines")
+            If Not localReader.IsStartElement("Lines") Then
+                localReader.ReadStartElement("Lines")
+            End If
         Catch ex As Exception
             Dim strError As String = "Invoice #:" & localOrderInvoiceNo & " did not print to " & deviceName
             localErrorMsg = strError & vbCrLf & ex.Message
@@ -1096,7 +1098,9 @@ Public Class orderPrint
         Dim localReader As XmlReader = XmlReader.Create(stringReader)
         Dim localMultiLinesText As New List(Of String)
         Try
-            localReader.ReadStartElement("Lines")
+            If Not localReader.IsStartElement("Lines") Then
+                localReader.ReadStartElement("Lines")
+            End If
         Catch ex As Exception
             localErrorMsg = "Invoice #:" & localOrderInvoiceNo & " did not print to " & deviceName & vbCrLf & ex.Message
             If localOrderID <> "" And localAddOrderLogDel IsNot Nothing Then localAddOrderLogDel.Invoke("", "Order Print", localOrderID, localErrorMsg, True, localTerminalInfo.vTerminalNo)
