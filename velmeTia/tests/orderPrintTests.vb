@@ -108,6 +108,25 @@ Public Class orderPrintTests
     End Sub
 
     <Fact>
+    Public Sub printReceiptOnAPrintThreadHandsTheEscPosBytesOver()
+        Dim localWasSynchronous As Boolean = defineVariable.restaurant.vDoNotUseMultiThreadPrinting
+        defineVariable.restaurant.vDoNotUseMultiThreadPrinting = False
+        Try
+            Dim localPrint As New orderPrint(buildLayout({"12", "Fried Rice", "", "12.50"}), "lan@127.0.0.1@", 0, False, initDisplayAlert:=AddressOf displayAlert, initPrintData:=AddressOf printData)
+
+            Assert.True(localPrint.printReceipt())
+            For i As Integer = 1 To 50
+                If printedData IsNot Nothing Or alerts.Count > 0 Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+        Finally
+            defineVariable.restaurant.vDoNotUseMultiThreadPrinting = localWasSynchronous
+        End Try
+        Assert.Empty(alerts)
+        Assert.Contains("Fried Rice".PadRight(37) & "12.50", Encoding.ASCII.GetString(printedData))
+    End Sub
+
+    <Fact>
     Public Sub printReceiptToCardTerminalPrinterPrintsTheTerminalsLayout()
         Dim localTerminal As New terminalInfo
         localTerminal.vPosLinkCommType = "TCP"
