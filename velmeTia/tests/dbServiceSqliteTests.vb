@@ -51,6 +51,16 @@ Public Class dbServiceSqliteTests
         End Using
     End Sub
 
+    Private Function readValue(database As String, sql As String) As Object
+        Using connection = db.DbProviderFactoriesGetFactory("System.Data.SQLite").CreateConnection()
+            connection.ConnectionString = store.connectionString(database)
+            connection.Open()
+            Dim command = connection.CreateCommand()
+            command.CommandText = sql
+            Return command.ExecuteScalar()
+        End Using
+    End Function
+
     <Fact>
     Public Sub menuFoodTypesDishesSubDishesCombosAndImages()
         Dim foodType As New menuFoodType With {.vFoodTypeID = "FT1", .vType = defineVariable.foodType.dish, .vFoodTypeName = New List(Of String) From {"Soup", "Tang"}}
@@ -173,6 +183,24 @@ Public Class dbServiceSqliteTests
         Assert.True(db.savePOItem(New poItem With {.vID = "POI1", .vPOID = "PO1", .vQty = 4}))
         Assert.Equal("PO1", db.getPO("PO1").vID)
         Assert.Equal(4.0, Assert.Single(db.getALLPOItemByPOID("PO1")).vQty)
+    End Sub
+
+    <Fact>
+    Public Sub inventorySaleBeyondStockLeavesNoHistory()
+        Dim day As Date = Date.Today.AddDays(-20)
+        Assert.True(db.addNewInventoryItem(New inventoryItem With {.vItemID = "D20", .vInStock = 5}))
+        Assert.False(db.addInventoryTran(New inventoryTran With {.vItemID = "D20", .vQuantity = 7, .vTransactionType = "Sale", .vTransactionTime = day}))
+        Assert.True(db.addInventoryTran(New inventoryTran With {.vItemID = "D20", .vQuantity = 3, .vTransactionType = "Sale", .vTransactionTime = day}))
+        Assert.Equal(2.0, db.getInventoryItem("D20").vInStock)
+        Assert.Equal(3.0, db.getInventoryTransactionSummary(day.AddHours(-1), day.AddHours(1)).Sum(Function(r) r.vSale))
+    End Sub
+
+    <Fact>
+    Public Sub newStoreKeepsCityAndZipCodeApart()
+        Assert.True(db.addNewStoreInfo(New storeInfo With {.vID = "20", .vStoreID = "ST20", .vCity = "Springfield", .vZipCode = "62701"}))
+        ' Read as stored: getStoreInfo decrypts these columns.
+        Assert.Equal("Springfield", readValue("restaurantPos", "SELECT city FROM storeInfo WHERE ID = '20'"))
+        Assert.Equal("62701", readValue("restaurantPos", "SELECT zipCode FROM storeInfo WHERE ID = '20'"))
     End Sub
 
     <Fact>
