@@ -339,4 +339,17 @@ Public Class dbServiceSqliteTests
         Assert.True(db.addNewClientMessage(New clientMessage With {.vID = "M1", .vOrderID = "WO1", .vCreatedTime = Date.Now}))
         Assert.Equal("WO1", db.getClientMessage("M1").vOrderID)
     End Sub
+
+    <Fact>
+    Public Sub orderListsByTypeAndOpenOrdersWithoutAStatus()
+        Dim day As Date = Date.Today.AddDays(-20)
+        For Each row In {Tuple.Create("O21", day.AddDays(-10), "DineIn"), Tuple.Create("O22", day.AddHours(12), "Delivery"), Tuple.Create("O23", day.AddHours(13), "Delivery")}
+            Assert.True(db.saveOrderDB(New order With {.vOrderID = row.Item1, .vCheckInTime = row.Item2, .vOrderType = row.Item3, .vOrderStatus = defineVariable.statusPaid}))
+        Next
+        insertRow("transactionPos", "UPDATE [order] SET [orderStatus] = NULL WHERE [orderID] IN (?, ?)", "O21", "O23")
+
+        ' A type's list keeps to the time window; an order without a status counts as open.
+        Assert.Equal({"O22", "O23"}, db.getAllOrderAndCustomerInfo("Delivery", day, day.AddDays(1)).Select(Function(o) o.vOrderID).OrderBy(Function(id) id))
+        Assert.Equal("O23", Assert.Single(db.getAllOrderAndCustomerInfo("OpenOrder", day, day.AddDays(1))).vOrderID)
+    End Sub
 End Class
