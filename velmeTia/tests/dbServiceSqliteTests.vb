@@ -352,4 +352,13 @@ Public Class dbServiceSqliteTests
         Assert.Equal({"O22", "O23"}, db.getAllOrderAndCustomerInfo("Delivery", day, day.AddDays(1)).Select(Function(o) o.vOrderID).OrderBy(Function(id) id))
         Assert.Equal("O23", Assert.Single(db.getAllOrderAndCustomerInfo("OpenOrder", day, day.AddDays(1))).vOrderID)
     End Sub
+
+    <Fact>
+    Public Sub giftCardSaleKeepsItsTip()
+        Dim now As Date = Date.Now
+        Assert.True(db.addNewGiftCardAndTransaction(New giftCard With {.vID = "G3", .vPurchaseAmount = 30, .vBalance = 30, .vIssueTime = now},
+                                                    New giftCardTran With {.vID = "GT7", .vGiftCardID = "G3", .vPurchaseAmount = 30, .vTranAction = "Add", .vInvoiceTime = now}))
+        Assert.True(db.updateGiftCardAndAddTransaction(New giftCardTran With {.vID = "GT8", .vGiftCardID = "G3", .vPurchaseAmount = 12, .vTipAmount = 2, .vTranAction = "Sale", .vInvoiceTime = now}))
+        Assert.Equal(2.0, db.getGiftcardTranHistory("G3").Single(Function(t) t.vID = "GT8").vTipAmount)
+    End Sub
 End Class
