@@ -361,4 +361,11 @@ Public Class dbServiceSqliteTests
         Assert.True(db.updateGiftCardAndAddTransaction(New giftCardTran With {.vID = "GT8", .vGiftCardID = "G3", .vPurchaseAmount = 12, .vTipAmount = 2, .vTranAction = "Sale", .vInvoiceTime = now}))
         Assert.Equal(2.0, db.getGiftcardTranHistory("G3").Single(Function(t) t.vID = "GT8").vTipAmount)
     End Sub
+
+    <Fact>
+    Public Sub itemDeductNumbersGoOnPastFourDigits()
+        Assert.True(db.addNewItemDeduct(New itemDeduct With {.vID = "DED8", .vItemID = "9999", .vType = 8}))
+        Assert.True(db.addNewItemDeduct(New itemDeduct With {.vID = "DED9", .vItemID = "10000", .vType = 8}))
+        Assert.Equal("10001", db.getMaxItemDeductItemID(8))
+    End Sub
 End Class
