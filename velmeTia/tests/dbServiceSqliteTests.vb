@@ -325,6 +325,35 @@ Public Class dbServiceSqliteTests
     End Sub
 
     <Fact>
+    Public Sub cardExpiryClearedOnlyBetweenItsTagsAndCardsOfCustomersBeforeTheCutOff()
+        Dim anOrder As New order With {.vOrderID = "O9", .vCheckInTime = Date.Today.AddDays(-12), .vOrderStatus = defineVariable.statusPaid}
+        anOrder.vCustomerInfo.vComment = "Gate 0127<ccExpDate>0127</ccExpDate>"
+        Assert.True(db.saveOrderDB(anOrder))
+        Assert.True(db.emptyOrderTranCreditCardInfoDB(Date.Today.AddDays(-11)))
+        Assert.Equal("Gate 0127<ccExpDate></ccExpDate>", db.getOrderDB("O9", initDoNotUseSerialObject:=True).vCustomerInfo.vComment)
+
+        Assert.True(db.addCustomerDb(New customerInfo With {.vCustomerID = "5550009", .vFirstComingDate = Date.Today.AddDays(-30), .vComment = "<cc>4111111111111111</cc>"}))
+        Assert.True(db.emptyCustomerInfoCreditCard(Date.Today.AddDays(-11)))
+        Assert.Equal("<cc></cc>", db.getCustomerInfofromDB("5550009").vComment)
+    End Sub
+
+    <Fact>
+    Public Sub itemDiscountTotalsFollowTheStoreAndTheInvoiceTime()
+        Dim day As Date = Date.Today.AddDays(-15)
+        For Each storeID In {"ST1", "ST2"}
+            Dim anOrder As New order With {.vOrderID = "O-" & storeID, .vStoreID = storeID, .vCheckInTime = day.AddDays(-1), .vInvoiceOrderTime = day.AddHours(12), .vOrderStatus = defineVariable.statusPaid}
+            Dim dish As New orderDish With {.vOrderDishID = "OD-" & storeID, .vOrderID = anOrder.vOrderID, .vItemID = "D1", .vQuantity = 1, .vPrice = 10, .vStatus = "Sent"}
+            dish.vSubDish.Add(New orderSubDish With {.vOrderSubDishID = "OS-" & storeID, .vOrderDishID = dish.vOrderDishID, .vItemID = "<Disc>Disc</Disc>", .vQuantity = 1, .vPrice = -2, .vStatus = "Sent"})
+            anOrder.vDish.Add(dish)
+            Assert.True(db.saveOrderDB(anOrder))
+        Next
+        Dim totals As returnData = Assert.Single(db.getSumOfAllOrderDiscount(day, day.AddDays(1), isInvoiceTime:=True, initStoreID:="ST1"))
+        Assert.Equal(-2.0, totals.vItemDiscount)
+        Assert.Equal(1, totals.vItemDiscountCount)
+        Assert.Equal(2, db.getAllOrderItemDiscountDetail(day, day.AddDays(1), isInvoiceTime:=True).Count)
+    End Sub
+
+    <Fact>
     Public Sub webOrderInvoicesAndTheirCleanUp()
         Dim invoiceNo As Double = db.getMaxWebOrderInvoiceNo()
         Assert.Equal(70001.0, invoiceNo)
