@@ -48,6 +48,8 @@ Partial Public Class dbService
                     .vUnitCost = valDB(vDDR.Item("unitCost"), 0)
                     .vRebate = valDB(vDDR.Item("rebate"), 0)
                     .vUnitPrice = valDB(vDDR.Item("unitPrice"), 0)
+                    .vOriginalUnitPrice = valDB(vDDR.Item("originalUnitPrice"), 0)
+                    .vCreditBottle = valDB(vDDR.Item("creditBottle"), 0)
                     .vNumOfCase = valDB(vDDR.Item("numOfCase"), 0)
 
                     .vCaseCost = valDB(vDDR.Item("caseCost"), 0)
