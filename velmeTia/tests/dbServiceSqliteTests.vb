@@ -204,6 +204,25 @@ Public Class dbServiceSqliteTests
     End Sub
 
     <Fact>
+    Public Sub purchaseOrderItemKeepsItsOriginalPriceAndBottleCreditWhenChanged()
+        Assert.True(db.savePOItem(New poItem With {.vID = "POI7", .vPOID = "PO7", .vQty = 2, .vOriginalUnitPrice = 3.5, .vCreditBottle = 1.25}))
+        Dim item As poItem = db.getPOItem("POI7")
+        item.vQty = 5
+        Assert.True(db.savePOItem(item))
+        Dim saved As poItem = Assert.Single(db.getALLPOItemByPOID("PO7"))
+        Assert.Equal(5.0, saved.vQty)
+        Assert.Equal(3.5, saved.vOriginalUnitPrice)
+        Assert.Equal(1.25, saved.vCreditBottle)
+    End Sub
+
+    <Fact>
+    Public Sub generatedIngredientReportIsFoundByItsCreatedTime()
+        Dim created As Date = Date.Today.AddDays(-15).AddHours(6)
+        Assert.True(db.addAutoGeneratorReport(New autoGeneratorReport With {.vID = "AR1", .vHtmlReport = "<p>Rice</p>", .vCreatedTime = created}))
+        Assert.Equal(created, Assert.Single(db.getListSendAutoGenerateReport(created.AddHours(-1), created.AddHours(1))).vCreatedTime)
+    End Sub
+
+    <Fact>
     Public Sub reservationsAppointmentsAndTables()
         Dim arrive As Date = Date.Today.AddHours(19)
         Assert.True(db.saveReservation(New reservation With {.vID = "RS1", .vFirstName = "Bo", .vArriveTime = arrive, .vStatus = "Booked"}))
@@ -246,6 +265,28 @@ Public Class dbServiceSqliteTests
 
         Assert.True(db.savePayOut(New payOut With {.vID = "P1", .vPayAmount = 12, .vPayOutTime = day.AddHours(13), .vPaymentType = "Cash"}))
         Assert.Equal(12.0, Assert.Single(db.payOutSummary(day, day.AddDays(1))).vPayAmount)
+    End Sub
+
+    <Fact>
+    Public Sub saleByOrderTypeTotalsEveryOrderTypeWhenNoneIsGiven()
+        Dim day As Date = Date.Today.AddDays(-20)
+        Assert.True(db.saveOrderDB(New order With {.vOrderID = "O20", .vOrderType = "DineIn", .vCheckInTime = day.AddHours(12), .vOrderStatus = defineVariable.statusPaid, .vTotal = 10, .vTip = 2}))
+        Assert.True(db.saveOrderDB(New order With {.vOrderID = "O21", .vOrderType = "ToGo", .vCheckInTime = day.AddHours(13), .vOrderStatus = defineVariable.statusPaid, .vTotal = 5, .vTip = 1}))
+        Dim sales As returnData = db.getTotalSaleOrderType(day, day.AddDays(1))
+        Assert.Equal(2, sales.vCount)
+        Assert.Equal(15.0, sales.vTotal)
+        Assert.Equal(3.0, sales.vTip)
+        Assert.Equal(10.0, db.getTotalSaleOrderType(day, day.AddDays(1), initOrderType:="DineIn").vTotal)
+    End Sub
+
+    <Fact>
+    Public Sub tipRateOfWorkingEmployeesForTheWholeDay()
+        Assert.True(db.saveUserInfo(New userInfo With {.vID = "E5", .vLoginID = "bo", .vFirstName = "Bo", .vDinnerTipRate = 0.05}))
+        Dim signIn As Date = Date.Today.AddDays(-25).AddHours(17)
+        Assert.True(db.saveTimeCard(New timeCard With {.vID = "TC5", .vEmployeeID = "E5", .vSignInTime = signIn, .vLastActionStatus = defineVariable.statusSignIn}))
+        Dim rate As returnData = db.getAverageOfTotalTipRateForTotalWorkingEmployee(signIn.AddHours(-1), signIn.AddHours(1))
+        Assert.Equal(1, rate.vCount)
+        Assert.Equal(5.0, rate.vTotalTipRate)
     End Sub
 
     <Fact>
