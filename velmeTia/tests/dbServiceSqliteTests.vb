@@ -258,6 +258,8 @@ Public Class dbServiceSqliteTests
         Assert.Equal(0.0, db.getAllOpenBatchCreditCardSummarySale().vTip)
         Assert.True(db.addNewCreditBatch(New creditBatch With {.vID = "B1", .vBatchTime = day.AddHours(23), .vTotalBatchAmount = 23}))
         Assert.Equal(23.0, Assert.Single(db.getListCreditBatch(day, day.AddDays(1))).vTotalBatchAmount)
+        Assert.True(db.updateCreditBatch(New creditBatch With {.vID = "B1", .vBatchTime = day.AddHours(23), .vTotalBatchAmount = 30}))
+        Assert.Equal(30.0, Assert.Single(db.getListCreditBatch(day, day.AddDays(1))).vTotalBatchAmount)
 
         Assert.True(db.saveClosedOut(New closedOut With {.vID = "CO1", .vIsCashIn = True, .vTerminalNo = 1, .vCashInAmount = 100, .vStartTime = day}))
         Assert.Equal(1, db.isCashInDB(1))
