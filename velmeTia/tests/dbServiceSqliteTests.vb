@@ -147,6 +147,8 @@ Public Class dbServiceSqliteTests
         Assert.Equal(signIn.AddHours(8), Assert.Single(db.getAllEmployeeTimeSession(signIn.AddHours(-1), signIn.AddHours(1), "E1")).vSignOutTime)
         Assert.True(db.addEmployeeLogDB(New posLog With {.vID = "L1", .vEmployeeID = "E1", .vAction = "SignIn", .vActionTime = signIn}))
         Assert.Equal("SignIn", db.getEmployeeLog("L1").vAction)
+        Assert.True(db.addEmployeeLogDB(New posLog With {.vID = "L2", .vEmployeeID = "E1", .vAction = "SignIn", .vActionTime = signIn, .vTerminalNo = 2}))
+        Assert.Equal("L2", Assert.Single(db.getAllEmployeeLogSummary(signIn.AddHours(-1), signIn.AddHours(1), 2)).vID)
     End Sub
 
     <Fact>
