@@ -700,12 +700,11 @@ Public Class menuDish
         End Try
     End Function
     ''' <summary>
-    ''' Nothing assigns the return value, so it is always False and cannot signal success, and
-    ''' failures are swallowed by the Catch. setDoNotPrint and setCountAsGuest behave the same way.
+    ''' Returns whether the tag was written; a failure gives False.
     ''' </summary>
     Public Function setIsPrintQtyCount(initIsPrintQtyCount As Boolean) As Boolean
         Try
-            POSCommonApi.updateAndAddFieldForXml(Me.vXmlDish, "isPrintQtyCount", initIsPrintQtyCount, True)
+            Return POSCommonApi.updateAndAddFieldForXml(Me.vXmlDish, "isPrintQtyCount", initIsPrintQtyCount, True)
         Catch ex As Exception
         End Try
     End Function

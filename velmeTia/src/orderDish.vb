@@ -751,7 +751,7 @@ Public Class orderDish
     End Function
     Public Function setIsPrintQtyCount(ByVal initIsPrintQtyCount As Boolean) As Boolean
         Try
-            posCommonApi.updateAndAddFieldForXml(comment, "isPrintQtyCount", CStr(initIsPrintQtyCount), True)
+            Return posCommonApi.updateAndAddFieldForXml(comment, "isPrintQtyCount", CStr(initIsPrintQtyCount), True)
         Catch ex As Exception
 
         End Try
