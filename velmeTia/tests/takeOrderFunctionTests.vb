@@ -75,4 +75,48 @@ Public Class takeOrderFunctionTests
         Assert.Equal(-2.0, myDish.vSubDish(0).vPrice, 2)
         Assert.Equal(18.0, myOrder.vSubTotal, 2)
     End Sub
+
+    <Theory>
+    <InlineData(0, 12.37, 12.35)>
+    <InlineData(0, 12.38, 12.4)>
+    <InlineData(1, 12.37, 12.35)>
+    Public Sub pennyRoundingTakesTheTotalToANickel(initMethod As Integer, initPrice As Double, initTotal As Double)
+        Dim myOrder As order = newPickUpOrder()
+        myOrder.vTaxRate = 0
+        myOrder.vIsRoundOffAmount = True
+        myOrder.setRoundOffPennyMethod(initMethod)
+        myOrder.vDish.Add(takeOrderFunction.buildNewOrderDish(newDish("A", {initPrice}), 1, defineVariable.ItemPrice.small, defineVariable.ItemPrice.small, "", "", myOrder, ""))
+
+        myOrder.calculateOrder()
+
+        Assert.Equal(initTotal, myOrder.vTotal, 2)
+    End Sub
+
+    <Fact>
+    Public Sub aTimedItemBillsEachStartedHourOnce()
+        Dim myOrder As order = newPickUpOrder()
+        Dim myDish As orderDish = takeOrderFunction.buildNewOrderDish(newDish("Table", {0}), 1, defineVariable.ItemPrice.small, defineVariable.ItemPrice.small, "", "", myOrder, "")
+        myDish.setEnableTimeTrack(True)
+        myDish.setTypeRateTimeTrack(1)
+        myDish.setHourRateTimeTrack(20)
+        ' One hour forty minutes: two started hours.
+        myDish.setStartTimeTimeTrack(New Date(2024, 1, 1, 10, 0, 0))
+        myDish.setStopTimeTimeTrack(New Date(2024, 1, 1, 11, 40, 0))
+
+        myDish.calculateTimeTrack()
+
+        Assert.Equal(40.0, myDish.vPrice, 2)
+    End Sub
+
+    <Fact>
+    Public Sub clearingAnOrderKeepsADeletedRecordOfEveryDish()
+        Dim myOrder As order = newPickUpOrder()
+        myOrder.vDish.Add(takeOrderFunction.buildNewOrderDish(newDish("A", {5}), 1, defineVariable.ItemPrice.small, defineVariable.ItemPrice.small, "", "", myOrder, ""))
+        myOrder.vDish.Add(takeOrderFunction.buildNewOrderDish(newDish("B", {6}), 1, defineVariable.ItemPrice.small, defineVariable.ItemPrice.small, "", "", myOrder, ""))
+
+        myOrder.clearAllDishItems("7", "")
+
+        Assert.Empty(myOrder.vDish)
+        Assert.Equal(2, myOrder.vDeletedDish.Count)
+    End Sub
 End Class
