@@ -381,7 +381,7 @@ exitFromHere:
             If vBuyNQty = 0 Then Exit Sub
             If vGetNOffDisc = "" Then Exit Sub
             For Each vOrderDish As orderDish In initOrder.vDish
-                If vOrderDish.getGroupDisc() = initGroupDisc And vOrderDish.getBuyNGetNOffID() = "" Then
+                If vOrderDish.getGroupDisc() <> "" AndAlso Val(vOrderDish.getGroupDisc()) = initGroupDisc And vOrderDish.getBuyNGetNOffID() = "" Then
                     vArrayDiscItem.Add(vOrderDish)
                     vQtyOrderDish = vQtyOrderDish + 1
 
@@ -460,7 +460,7 @@ exitFromHere:
                 vArrayDiscItem = New ArrayList
                 vQtyOrderDish = 0
                 For Each vOrderDish As orderDish In initOrder.vDish
-                    If vOrderDish.getGroupDisc() = initGroupDisc And vOrderDish.getBuyNGetNOffID() = "" Then
+                    If vOrderDish.getGroupDisc() <> "" AndAlso Val(vOrderDish.getGroupDisc()) = initGroupDisc And vOrderDish.getBuyNGetNOffID() = "" Then
                         vArrayDiscItem.Add(vOrderDish)
                         vQtyOrderDish = vQtyOrderDish + 1
 
@@ -503,7 +503,7 @@ exitFromHere:
             For Each vOrderDish As orderDish In initOrder.vDish
                 ' Lines that earned no discount get the same ID, so a later pass does not count
                 ' them again.
-                If vOrderDish.getGroupDisc() = initGroupDisc And vOrderDish.getBuyNGetNOffID() = "" Then
+                If vOrderDish.getGroupDisc() <> "" AndAlso Val(vOrderDish.getGroupDisc()) = initGroupDisc And vOrderDish.getBuyNGetNOffID() = "" Then
                     vOrderDish.setBuyNGetNOffID(vBuyNGetID)
                 Else
                     'for unit order
