@@ -119,4 +119,67 @@ Public Class takeOrderFunctionTests
         Assert.Empty(myOrder.vDish)
         Assert.Equal(2, myOrder.vDeletedDish.Count)
     End Sub
+
+    ' A schedule (item or group discount) open from 01:00 to 23:00 on the given days, for pick-up orders.
+    Private Shared Function newSchedule(initDays As DayOfWeek()) As String
+        Dim mySchedule As String = "<PickUp>True</PickUp>"
+        For Each myDay As DayOfWeek In initDays
+            mySchedule &= "<" & myDay.ToString & "><Disable>1</Disable><StartTime>01:00</StartTime><StopTime>23:00</StopTime></" & myDay.ToString & ">"
+        Next
+        Return mySchedule
+    End Function
+
+    <Fact>
+    Public Sub aScheduledDiscountFollowsTheCheckInDay()
+        Dim myOrder As order = newPickUpOrder()
+        Dim myYesterday As Date = Date.Today.AddDays(-1)
+        myOrder.vCheckInTime = myYesterday.AddHours(12)
+        defineVariable.restaurant.vitemDiscSche = newSchedule({myYesterday.DayOfWeek})
+        defineVariable.restaurant.vGroupDisc1 = "<enableGroupDisc>True</enableGroupDisc><discAmtPercentage>10%</discAmtPercentage>" & newSchedule({myYesterday.DayOfWeek})
+
+        Assert.True(takeOrderFunction.vIsScheduleItemDisc(myOrder, False))
+        Assert.Equal("10%", takeOrderFunction.getGroupDiscAmountOrPercentage(myOrder, 1, False, False, False))
+    End Sub
+
+    <Fact>
+    Public Sub aBuyNDiscountIsFormedBesideADishWithoutAGroup()
+        For Each myByGroup As Boolean In {False, True}
+            Dim myOrder As order = newPickUpOrder()
+            myOrder.vCheckInTime = Date.Today.AddHours(12)
+            defineVariable.restaurant.vGroupDisc1 = "<enableGroupDisc>True</enableGroupDisc><enableBuyNQtyGetOff>True</enableBuyNQtyGetOff><buyNQty>2</buyNQty><getNOffDisc>50%</getNOffDisc>" &
+                newSchedule(CType([Enum].GetValues(GetType(DayOfWeek)), DayOfWeek()))
+            Dim myNoGroup As orderDish = takeOrderFunction.buildNewOrderDish(newDish("C", {4}), 1, defineVariable.ItemPrice.small, defineVariable.ItemPrice.small, "", "", myOrder, "")
+            myNoGroup.setGroupDisc("")
+            myOrder.vDish.Add(myNoGroup)
+            For Each myPrice As Double In {10, 6}
+                Dim myMenuDish As menuDish = newDish("G" & myPrice, {myPrice})
+                myMenuDish.vGroupDisc = 1
+                myOrder.vDish.Add(takeOrderFunction.buildNewOrderDish(myMenuDish, 1, defineVariable.ItemPrice.small, defineVariable.ItemPrice.small, "", "", myOrder, ""))
+            Next
+
+            If myByGroup Then
+                takeOrderFunction.refreshBuyNGetNOffByGroup(myOrder, False)
+            Else
+                takeOrderFunction.refreshBuyNGetNOff(myOrder, False)
+            End If
+            myOrder.calculateOrder()
+
+            ' The cheaper of the two group dishes (6.00) is half off.
+            Assert.Equal(17.0, myOrder.vSubTotal, 2)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub groupingDishesForPrintLeavesTheOrderAlone()
+        Dim myOrder As order = newPickUpOrder()
+        For i As Integer = 1 To 2
+            myOrder.vDish.Add(takeOrderFunction.buildNewOrderDish(newDish("A", {5}), 1, defineVariable.ItemPrice.small, defineVariable.ItemPrice.small, "", "", myOrder, ""))
+        Next
+
+        Dim myGrouped As List(Of orderDish) = takeOrderFunction.groupOrderDishForPrint(myOrder)
+
+        Assert.Equal(2.0, myGrouped.Single().vQuantity)
+        Assert.Equal(1.0, myOrder.vDish(0).vQuantity)
+        Assert.Equal(5.0, myOrder.vDish(0).vPrice, 2)
+    End Sub
 End Class
