@@ -452,9 +452,9 @@ Partial Public Class takeOrderFunction
     Public Shared Sub setTipForOrder(ByRef initOrder As order, initStrTip As String, initIsCalculateTotal As Boolean)
         If initStrTip.Contains("%") Then
             initOrder.vIsTipByPercent = True
-            ' The rate is kept as a fraction rounded to 2 places, so only whole percentages
-            ' survive. The fixed tip is zeroed and stays 0 here.
-            initOrder.vTipRate = posCommonApi.myMathRound(posCommonApi.Val(posCommonApi.getPercentageOff(initStrTip)) / 100, 2)
+            ' The rate is kept as a fraction of the percentage rounded to 2 places (17.5% gives
+            ' 0.175). The fixed tip is zeroed and stays 0 here.
+            initOrder.vTipRate = posCommonApi.myMathRound(posCommonApi.Val(posCommonApi.getPercentageOff(initStrTip)), 2) / 100
             initOrder.vTip = 0
             ' Both branches clear vIsAutoTip, so a tip set here replaces any automatic tip.
             initOrder.vIsAutoTip = False
@@ -783,12 +783,12 @@ Partial Public Class takeOrderFunction
 
         ' Does nothing, not even a recalculation, when the store flag is off.
         If initRst.vIsFirstOrderUseCouponForNewUser Then
-            ' The percent form stores a fraction rounded to 2 places (whole percentages only) and
-            ' zeroes the fixed amount; the amount form does the reverse.
+            ' The percent form stores a fraction of the percentage rounded to 2 places and zeroes
+            ' the fixed amount; the amount form does the reverse.
             If initRst.vStrFirstOrderCouponPerOrAmt.Contains("%") Then
                 initOrder.vIsCouponByPercent = True
                 initOrder.vCoupon = 0
-                initOrder.vCouponRate = posCommonApi.myMathRound(posCommonApi.Val(posCommonApi.getPercentageOff(initRst.vStrFirstOrderCouponPerOrAmt)) / 100, 2)
+                initOrder.vCouponRate = posCommonApi.myMathRound(posCommonApi.Val(posCommonApi.getPercentageOff(initRst.vStrFirstOrderCouponPerOrAmt)), 2) / 100
             Else
                 initOrder.vIsCouponByPercent = False
                 initOrder.vCoupon = posCommonApi.myMathRound(posCommonApi.Val(initRst.vStrFirstOrderCouponPerOrAmt), 2)
