@@ -93,6 +93,17 @@ Public Class takeOrderFunctionTests
     End Sub
 
     <Fact>
+    Public Sub aTipOfAHalfPercentKeepsTheHalf()
+        Dim myOrder As order = newPickUpOrder()
+        myOrder.vDish.Add(takeOrderFunction.buildNewOrderDish(newDish("A", {20}), 1, defineVariable.ItemPrice.small, defineVariable.ItemPrice.small, "", "", myOrder, ""))
+
+        takeOrderFunction.setTipForOrder(myOrder, "17.5%", True)
+
+        Assert.Equal(0.175, myOrder.vTipRate, 3)
+        Assert.Equal(3.5, myOrder.vTip, 2)
+    End Sub
+
+    <Fact>
     Public Sub aTimedItemBillsEachStartedHourOnce()
         Dim myOrder As order = newPickUpOrder()
         Dim myDish As orderDish = takeOrderFunction.buildNewOrderDish(newDish("Table", {0}), 1, defineVariable.ItemPrice.small, defineVariable.ItemPrice.small, "", "", myOrder, "")
