@@ -719,7 +719,7 @@ Public Class menuDish
 
     Public Function setDoNotPrint(initDoNotPrint As String) As Boolean
         Try
-            POSCommonApi.updateAndAddFieldForXml(Me.vXmlDish, "doNotPrint", initDoNotPrint, True)
+            Return POSCommonApi.updateAndAddFieldForXml(Me.vXmlDish, "doNotPrint", initDoNotPrint, True)
         Catch ex As Exception
         End Try
     End Function
@@ -735,7 +735,7 @@ Public Class menuDish
     End Function
     Public Function setCountAsGuest(initIsCountAsGuest As Boolean) As Boolean
         Try
-            POSCommonApi.updateAndAddFieldForXml(Me.vXmlDish, "CountAsGuest", initIsCountAsGuest, True)
+            Return POSCommonApi.updateAndAddFieldForXml(Me.vXmlDish, "CountAsGuest", initIsCountAsGuest, True)
         Catch ex As Exception
         End Try
     End Function

@@ -456,7 +456,7 @@ Public Class menuSubDish
 
     Public Function setDoNotPrint(ByVal initDoNotPrint As String) As Boolean
         Try
-            posCommonApi.updateAndAddFieldForXml(xmlData, "doNotPrint", initDoNotPrint, True)
+            Return posCommonApi.updateAndAddFieldForXml(xmlData, "doNotPrint", initDoNotPrint, True)
         Catch ex As Exception
         End Try
     End Function
@@ -473,7 +473,7 @@ Public Class menuSubDish
 
     Public Function setIsSkipItemChoice(ByVal initisSkipItemChoice As Boolean) As Boolean
         Try
-            posCommonApi.updateAndAddFieldForXml(xmlData, "isSkipItemChoice", CStr(initisSkipItemChoice), True)
+            Return posCommonApi.updateAndAddFieldForXml(xmlData, "isSkipItemChoice", CStr(initisSkipItemChoice), True)
         Catch ex As Exception
         End Try
     End Function
@@ -490,7 +490,7 @@ Public Class menuSubDish
 
     Public Function setIsOverRidePrintOnTopIndexForDish(ByVal initIsOverRidePrintOnTopIndexForDish As Boolean) As Boolean
         Try
-            posCommonApi.updateAndAddFieldForXml(xmlData, "isOverRidePrintOnTopIndexForDish", CStr(initIsOverRidePrintOnTopIndexForDish), True)
+            Return posCommonApi.updateAndAddFieldForXml(xmlData, "isOverRidePrintOnTopIndexForDish", CStr(initIsOverRidePrintOnTopIndexForDish), True)
         Catch ex As Exception
         End Try
     End Function

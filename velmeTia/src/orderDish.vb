@@ -768,7 +768,7 @@ Public Class orderDish
     End Function
     Public Function setDoNotPrint(ByVal initDoNotPrint As String) As Boolean
         Try
-            posCommonApi.updateAndAddFieldForXml(comment, "doNotPrint", initDoNotPrint, True)
+            Return posCommonApi.updateAndAddFieldForXml(comment, "doNotPrint", initDoNotPrint, True)
         Catch ex As Exception
 
         End Try
@@ -803,7 +803,7 @@ Public Class orderDish
     End Function
     Public Function setCountAsGuest(ByVal initIsCountAsGuest As Boolean) As Boolean
         Try
-            posCommonApi.updateAndAddFieldForXml(comment, "CountAsGuest", CStr(initIsCountAsGuest), True)
+            Return posCommonApi.updateAndAddFieldForXml(comment, "CountAsGuest", CStr(initIsCountAsGuest), True)
         Catch ex As Exception
 
         End Try

@@ -430,12 +430,11 @@ Public Class orderSubDish
         End Try
     End Function
     ''' <summary>
-    ''' Declared as a Function but never assigns its result, so it always returns False whether
-    ''' or not the tag was written.
+    ''' Returns whether the tag was written.
     ''' </summary>
     Public Function setDoNotPrint(ByVal initDoNotPrint As String) As Boolean
         Try
-            posCommonApi.updateAndAddFieldForXml(comment, "doNotPrint", initDoNotPrint, True)
+            Return posCommonApi.updateAndAddFieldForXml(comment, "doNotPrint", initDoNotPrint, True)
         Catch ex As Exception
 
         End Try
@@ -583,11 +582,11 @@ Public Class orderSubDish
         End Try
     End Function
     ''' <summary>
-    ''' Declared as a Function but never assigns its result, so it always returns False.
+    ''' Returns whether the tag was written.
     ''' </summary>
     Public Function setIsOverRidePrintOnTopIndexForDish(ByVal initIsOverRidePrintOnTopIndexForDish As Boolean) As Boolean
         Try
-            posCommonApi.updateAndAddFieldForXml(comment, "isOverRidePrintOnTopIndexForDish", initIsOverRidePrintOnTopIndexForDish, True)
+            Return posCommonApi.updateAndAddFieldForXml(comment, "isOverRidePrintOnTopIndexForDish", initIsOverRidePrintOnTopIndexForDish, True)
         Catch ex As Exception
 
         End Try
