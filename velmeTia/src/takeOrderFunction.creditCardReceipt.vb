@@ -10,13 +10,11 @@ Partial Public Class takeOrderFunction
         Dim getXmlFile As String
         Dim strTipSuggetList As List(Of String) = New List(Of String)
 
-        ' Despite its name, this is used as a font size argument. It is the base size 11 plus the
-        ' configured receipt offset. For example, an offset of 2 gives 13.
-        Dim isBoldFont As Integer = 11 + restaurant.vCreditCardReceiptFontSize
+        Dim receiptFontSize As Integer = 11 + restaurant.vCreditCardReceiptFontSize
         Dim xBoldStyle As defineVariable.FontStyle = defineVariable.FontStyle.Regular
         Dim xfontName As String = restaurant.vFontNameForPrinting
-        Dim isUnderline As Integer = 0
-        Dim fontSizeC As String = 10
+        Dim indented As Integer = 0
+        Dim fontColor As String = 10
 
 
         Dim myMemoryStream As New System.IO.MemoryStream()
@@ -46,41 +44,41 @@ Partial Public Class takeOrderFunction
         ' font offset.
         If restaurant.vTitle <> "" Then
             wr.WriteStartElement("Line")
-            makeALineProperty(wr, "14", xBoldStyle, fontSizeC, xfontName, isUnderline)
+            makeALineProperty(wr, "14", xBoldStyle, fontColor, xfontName, indented)
             textThreeFieldXml(wr, "", restaurant.vTitle, "")
             wr.WriteEndElement()
         End If
         If restaurant.vStoreName <> "" Then
             wr.WriteStartElement("Line")
-            makeALineProperty(wr, "12", xBoldStyle, fontSizeC, xfontName, isUnderline)
+            makeALineProperty(wr, "12", xBoldStyle, fontColor, xfontName, indented)
             textThreeFieldXml(wr, "", restaurant.vStoreName, "")
             wr.WriteEndElement()
         End If
         ' The street line and the city line below are always written, unlike the optional lines
         ' around them.
         wr.WriteStartElement("Line")
-        makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+        makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
         textThreeFieldXml(wr, "", restaurant.vAddressNumber + " " + restaurant.vStreetName, "")
         wr.WriteEndElement()
         If restaurant.vAddress2 <> "" Then
             wr.WriteStartElement("Line")
-            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
             textThreeFieldXml(wr, "", restaurant.vAddress2, "")
             wr.WriteEndElement()
         End If
         wr.WriteStartElement("Line")
-        makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+        makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
         textThreeFieldXml(wr, "", restaurant.vCity + ", " + restaurant.vState + " " + restaurant.vZipCode, "")
         wr.WriteEndElement()
         If restaurant.vPhone1 <> "" Then
             wr.WriteStartElement("Line")
-            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
             textThreeFieldXml(wr, "", restaurant.vPhone1, "")
             wr.WriteEndElement()
         End If
         If restaurant.vPhone2 <> "" Then
             wr.WriteStartElement("Line")
-            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
             textThreeFieldXml(wr, "", restaurant.vPhone2, "")
             wr.WriteEndElement()
         End If
@@ -90,22 +88,22 @@ Partial Public Class takeOrderFunction
         ' transaction types.
         If isWeChatOrAliTransaction(initCreditCardTran.vTransactionType) Then
             wr.WriteStartElement("Line")
-            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
             textThreeFieldXml(wr, "", " ", "")
             wr.WriteEndElement()
 
             wr.WriteStartElement("Line")
-            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
             textThreeFieldXml(wr, "", "MERCHANT ID: " + posCommonApi.getSingleTagXml(initCreditCardTran.vXmlTran, "MerchantID"), "")
             wr.WriteEndElement()
         ElseIf restaurant.vMerchantID <> "" Then
             wr.WriteStartElement("Line")
-            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
             textThreeFieldXml(wr, "", " ", "")
             wr.WriteEndElement()
 
             wr.WriteStartElement("Line")
-            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
             textThreeFieldXml(wr, "", "MERCHANT ID: " + restaurant.vMerchantID, "")
             wr.WriteEndElement()
         End If
@@ -118,13 +116,13 @@ Partial Public Class takeOrderFunction
                 ' block.
                 If tranTypeGiftBalance <> .vTransactionType Then
                     wr.WriteStartElement("Line")
-                    makeALineProperty(wr, 14, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                    makeALineProperty(wr, 14, xBoldStyle, fontColor, xfontName, indented)
                     textThreeFieldXml(wr, "", "Invoice No#" + CStr(.vOrderInvoiceNo), "")
                     wr.WriteEndElement()
                 End If
                 If .vInitialOrderByName <> "" Then
                     wr.WriteStartElement("Line")
-                    makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                    makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                     textThreeFieldXml(wr, "Order Initial By", "", .vInitialOrderByName)
                     wr.WriteEndElement()
 
@@ -132,56 +130,56 @@ Partial Public Class takeOrderFunction
                 ' -1 means no terminal. Terminal 0 still prints.
                 If .vTerminalNo > -1 Then
                     wr.WriteStartElement("Line")
-                    makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                    makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                     textThreeFieldXml(wr, "Terminal No", "", CStr(.vTerminalNo))
                     wr.WriteEndElement()
                 End If
                 If .vTableName <> "" Then
                     wr.WriteStartElement("Line")
-                    makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                    makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                     textThreeFieldXml(wr, "Table", "", .vTableName)
                     wr.WriteEndElement()
                 End If
                 If .vTableGroupName <> "" Then
                     wr.WriteStartElement("Line")
-                    makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                    makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                     textThreeFieldXml(wr, "Table Group", "", .vTableGroupName)
                     wr.WriteEndElement()
                 End If
             End If
             If restaurant.vEnableCreditCardServerID Then
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "ServerID", "", .vServerID)
                 wr.WriteEndElement()
             End If
             wr.WriteStartElement("Line")
-            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
             textThreeFieldXml(wr, "Operator", "", .vOperatorName)
             wr.WriteEndElement()
             ' For WeChat and Alipay, vMaskAccount holds the transaction ID and prints in full. For
             ' card transactions, it goes through getHideCreditCard before printing.
             If isWeChatOrAliTransaction(.vTransactionType) Then
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "Transaction ID #", "", .vMaskAccount)
                 wr.WriteEndElement()
             Else
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "Acct#", "", getHideCreditCard(.vMaskAccount))
                 wr.WriteEndElement()
             End If
             wr.WriteStartElement("Line")
-            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
             textThreeFieldXml(wr, "Name", "", .vBillName)
             wr.WriteEndElement()
             wr.WriteStartElement("Line")
-            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
             textThreeFieldXml(wr, "Card Type", "", .vAccountCardType)
             wr.WriteEndElement()
             wr.WriteStartElement("Line")
-            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
             textThreeFieldXml(wr, "Transaction Type", "", .vTransactionType)
             wr.WriteEndElement()
             ' Despite the setting's name, setting it to True still prints a date line, just the
@@ -189,12 +187,12 @@ Partial Public Class takeOrderFunction
             ' the current culture's format.
             If restaurant.vDoNotPrintCCTime Then
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "Date", "", posCommonApi.FormatDateTime(.vTransactionTime, posCommonApi.DateFormat.ShortDate))
                 wr.WriteEndElement()
             Else
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "Date", "", CStr(.vTransactionTime))
                 wr.WriteEndElement()
             End If
@@ -202,7 +200,7 @@ Partial Public Class takeOrderFunction
             ' WeChat and Alipay receipts have no approval number line.
             If Not isWeChatOrAliTransaction(.vTransactionType) Then
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "Approved Number", "", .vApprovedNum)
                 wr.WriteEndElement()
             End If
@@ -211,12 +209,12 @@ Partial Public Class takeOrderFunction
                 ' Any entry where vIsSwipe is False is labelled Manually.
                 If .vIsSwipe = True Then
                     wr.WriteStartElement("Line")
-                    makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                    makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                     textThreeFieldXml(wr, "Entry", "", "Swiped")
                     wr.WriteEndElement()
                 Else
                     wr.WriteStartElement("Line")
-                    makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                    makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                     textThreeFieldXml(wr, "Entry", "", "Manually")
                     wr.WriteEndElement()
                 End If
@@ -229,12 +227,12 @@ Partial Public Class takeOrderFunction
                 ' the tip, either as suggestions or blank lines.
                 If .vAmountTip = 0 Then
                     wr.WriteStartElement("Line")
-                    makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                    makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                     textThreeFieldXml(wr, "", " ", "")
                     wr.WriteEndElement()
 
                     wr.WriteStartElement("Line")
-                    makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                    makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                     textThreeFieldXml(wr, "Total", "", posCommonApi.Format(.vAmountTotal - .vAmountTip, "0.00"))
                     wr.WriteEndElement()
 
@@ -256,68 +254,68 @@ Partial Public Class takeOrderFunction
                                 ' around the suggestion header.
                                 Dim cDash As String = posCommonApi.strDup(200, "-")
                                 wr.WriteStartElement("Line")
-                                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                                 textThreeFieldXml(wr, "", cDash, "")
                                 wr.WriteEndElement()
 
                                 wr.WriteStartElement("Line")
-                                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                                 textThreeFieldXml(wr, "", tipSuggestionNameP.vName(0), "")
                                 wr.WriteEndElement()
 
                                 wr.WriteStartElement("Line")
-                                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                                 textThreeFieldXml(wr, "", cDash, "")
                                 wr.WriteEndElement()
 
                                 For i As Integer = 0 To strTipSuggetList.Count - 1
                                     wr.WriteStartElement("Line")
-                                    makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                                    makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                                     textThreeFieldXml(wr, strTipSuggetList.Item(i), "", "")
                                     wr.WriteEndElement()
                                 Next
 
                                 wr.WriteStartElement("Line")
-                                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                                 textThreeFieldXml(wr, "", cDash, "")
                                 wr.WriteEndElement()
                             End If
                         Else
                             wr.WriteStartElement("Line")
-                            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                             textThreeFieldXml(wr, "", " ", "")
                             wr.WriteEndElement()
 
                             wr.WriteStartElement("Line")
-                            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                             textThreeFieldXml(wr, getTipName(0), "", "__________")
                             wr.WriteEndElement()
 
                             wr.WriteStartElement("Line")
-                            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                             textThreeFieldXml(wr, "", " ", "")
                             wr.WriteEndElement()
 
                             wr.WriteStartElement("Line")
-                            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                             textThreeFieldXml(wr, "Grand Total", "", "__________")
                             wr.WriteEndElement()
                         End If
                     End If
                 Else
                     wr.WriteStartElement("Line")
-                    makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                    makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                     textThreeFieldXml(wr, "", " ", "")
                     wr.WriteEndElement()
 
                     wr.WriteStartElement("Line")
-                    makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                    makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                     textThreeFieldXml(wr, "Total", "", posCommonApi.Format(.vAmountTotal - .vAmountTip, "0.00"))
                     wr.WriteEndElement()
 
                     If Not (restaurant.vNoTipSettingCreditCardTran) Then
                         wr.WriteStartElement("Line")
-                        makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                        makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
 
                         textThreeFieldXml(wr, getTipName(0), "", posCommonApi.Format(.vAmountTip, "0.00"))
                         wr.WriteEndElement()
@@ -325,12 +323,12 @@ Partial Public Class takeOrderFunction
 
                     If Not (restaurant.vNoTipSettingCreditCardTran) Then
                         wr.WriteStartElement("Line")
-                        makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                        makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                         textThreeFieldXml(wr, "", "", "=============")
                         wr.WriteEndElement()
 
                         wr.WriteStartElement("Line")
-                        makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                        makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                         textThreeFieldXml(wr, "Grand Total", "", posCommonApi.Format(.vAmountTotal, "0.00"))
                         wr.WriteEndElement()
                     End If
@@ -339,27 +337,27 @@ Partial Public Class takeOrderFunction
                     ' been entered, and only when tips are enabled.
                     If restaurant.vShowAdditionalTipFieldInCreditCardReceipt And Not (restaurant.vNoTipSettingCreditCardTran) Then
                         wr.WriteStartElement("Line")
-                        makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                        makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                         textThreeFieldXml(wr, "", " ", "")
                         wr.WriteEndElement()
 
                         wr.WriteStartElement("Line")
-                        makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                        makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                         textThreeFieldXml(wr, "Additional " + getTipName(0), "", "__________")
                         wr.WriteEndElement()
 
                         wr.WriteStartElement("Line")
-                        makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                        makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                         textThreeFieldXml(wr, "", " ", "")
                         wr.WriteEndElement()
 
                         wr.WriteStartElement("Line")
-                        makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                        makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                         textThreeFieldXml(wr, "Final Grand Total", "", "__________")
                         wr.WriteEndElement()
 
                         wr.WriteStartElement("Line")
-                        makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                        makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                         textThreeFieldXml(wr, "", " ", "")
                         wr.WriteEndElement()
                     End If
@@ -370,32 +368,32 @@ Partial Public Class takeOrderFunction
             ' type gets it.
             If tranTypeGiftAddValue = .vTransactionType Or tranTypeGiftRedeem = .vTransactionType Or tranTypeGiftBalance = .vTransactionType Then
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "", " ", "")
                 wr.WriteEndElement()
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "Balance", "", posCommonApi.Format(.vAmountBalance, "0.00"))
                 wr.WriteEndElement()
             End If
 
             If .vPaymentType <> "" Then
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "Payment Type", "", getPaymentTypeName(.vPaymentType, 0))
                 wr.WriteEndElement()
             End If
 
             wr.WriteStartElement("Line")
-            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
             textThreeFieldXml(wr, "", "I AGREE TO PAY ABOVE", "")
             wr.WriteEndElement()
             wr.WriteStartElement("Line")
-            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
             textThreeFieldXml(wr, "", "TOTAL AMOUNT ACCORDING", "")
             wr.WriteEndElement()
             wr.WriteStartElement("Line")
-            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
             textThreeFieldXml(wr, "", "TO CARD ISSUER AGREEMENT", "")
             wr.WriteEndElement()
 
@@ -426,7 +424,7 @@ Partial Public Class takeOrderFunction
                         posCommonApi.updateAndAddFieldForXml(XML2, "typeData", 1, True)
 
                         wr.WriteStartElement("Line")
-                        makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                        makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                         textThreeFieldXml(wr, xML1, XML2, "")
                         wr.WriteEndElement()
                     ElseIf posCommonApi.myMathRound(posCommonApi.Val(posCommonApi.getSingleTagXml(.vXmlTran, "signatureType")), 2) = 3 Then
@@ -436,7 +434,7 @@ Partial Public Class takeOrderFunction
                         posCommonApi.updateAndAddFieldForXml(XML2, "typeData", 1, True)
 
                         wr.WriteStartElement("Line")
-                        makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                        makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                         textThreeFieldXml(wr, xML1, XML2, "")
                         wr.WriteEndElement()
                     Else
@@ -447,7 +445,7 @@ Partial Public Class takeOrderFunction
                             posCommonApi.updateAndAddFieldForXml(XML2, "typeData", 1, True)
 
                             wr.WriteStartElement("Line")
-                            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                             textThreeFieldXml(wr, xML1, XML2, "")
                             wr.WriteEndElement()
                         ElseIf restaurant.vCreditCardMethod = 4 Then
@@ -457,63 +455,63 @@ Partial Public Class takeOrderFunction
                             posCommonApi.updateAndAddFieldForXml(XML2, "typeData", 1, True)
 
                             wr.WriteStartElement("Line")
-                            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                             textThreeFieldXml(wr, xML1, XML2, "")
                             wr.WriteEndElement()
                         End If
                     End If
 
                     wr.WriteStartElement("Line")
-                    makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                    makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                     textThreeFieldXml(wr, "", " ", "")
                     wr.WriteEndElement()
                 Else
                     wr.WriteStartElement("Line")
-                    makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                    makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                     textThreeFieldXml(wr, "", " ", "")
                     wr.WriteEndElement()
                 End If
 
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "", "X_______________________", "")
                 wr.WriteEndElement()
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "", "SIGNATURE", "")
                 wr.WriteEndElement()
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "", " ", "")
                 wr.WriteEndElement()
 
                 If restaurant.vCreditCardNoteOnReceipt <> "" Then
                     wr.WriteStartElement("Line")
-                    makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                    makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                     textThreeFieldXml(wr, restaurant.vCreditCardNoteOnReceipt, "", "")
                     wr.WriteEndElement()
                 End If
 
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "", "THANK YOU", "")
                 wr.WriteEndElement()
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "", "MERCHANT COPY", "")
                 ' The copy label follows THANK YOU, so both copies end with the sequence number
                 ' and the chip-card codes.
                 wr.WriteEndElement()
             Else
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "", " ", "")
                 wr.WriteEndElement()
 
                 ' On the customer copy, the note comes before any signature.
                 If restaurant.vCreditCardNoteOnReceipt <> "" Then
                     wr.WriteStartElement("Line")
-                    makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                    makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                     textThreeFieldXml(wr, restaurant.vCreditCardNoteOnReceipt, "", "")
                     wr.WriteEndElement()
                 End If
@@ -528,7 +526,7 @@ Partial Public Class takeOrderFunction
                         posCommonApi.updateAndAddFieldForXml(XML2, "typeData", 1, True)
 
                         wr.WriteStartElement("Line")
-                        makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                        makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                         textThreeFieldXml(wr, xML1, XML2, "")
                         wr.WriteEndElement()
                     ElseIf posCommonApi.myMathRound(posCommonApi.Val(posCommonApi.getSingleTagXml(.vXmlTran, "signatureType")), 2) = 3 Then
@@ -538,7 +536,7 @@ Partial Public Class takeOrderFunction
                         posCommonApi.updateAndAddFieldForXml(XML2, "typeData", 1, True)
 
                         wr.WriteStartElement("Line")
-                        makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                        makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                         textThreeFieldXml(wr, xML1, XML2, "")
                         wr.WriteEndElement()
                     Else
@@ -549,7 +547,7 @@ Partial Public Class takeOrderFunction
                             posCommonApi.updateAndAddFieldForXml(XML2, "typeData", 1, True)
 
                             wr.WriteStartElement("Line")
-                            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                             textThreeFieldXml(wr, xML1, XML2, "")
                             wr.WriteEndElement()
                         ElseIf restaurant.vCreditCardMethod = 4 Then
@@ -559,28 +557,28 @@ Partial Public Class takeOrderFunction
                             posCommonApi.updateAndAddFieldForXml(XML2, "typeData", 1, True)
 
                             wr.WriteStartElement("Line")
-                            makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                            makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                             textThreeFieldXml(wr, xML1, XML2, "")
                             wr.WriteEndElement()
                         End If
                     End If
 
                     wr.WriteStartElement("Line")
-                    makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                    makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                     textThreeFieldXml(wr, "", "X_______________________", "")
                     wr.WriteEndElement()
                     wr.WriteStartElement("Line")
-                    makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                    makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                     textThreeFieldXml(wr, "", "SIGNATURE", "")
                     wr.WriteEndElement()
 
                 End If
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "", "THANK YOU", "")
                 wr.WriteEndElement()
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "", "CUSTOMER COPY", "")
                 wr.WriteEndElement()
             End If
@@ -589,7 +587,7 @@ Partial Public Class takeOrderFunction
                 wr.WriteStartElement("Line")
                 ' The sequence number uses the fixed size 14, like the invoice line, not the
                 ' scaled body size.
-                makeALineProperty(wr, 14, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, 14, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "", "Credit Card Seq#" + CStr(.vCreditSeq), "")
                 wr.WriteEndElement()
             End If
@@ -606,7 +604,7 @@ Partial Public Class takeOrderFunction
                         wr.WriteStartElement("Line")
                         ' Suggestion lines here are sized from the subtotal font setting, not the
                         ' credit card receipt offset. A setting of 2 gives size 14.
-                        makeALineProperty(wr, 12 + subtotalFontSize, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                        makeALineProperty(wr, 12 + subtotalFontSize, xBoldStyle, fontColor, xfontName, indented)
                         textThreeFieldXml(wr, "", strTipSuggetList.Item(i), "")
                         wr.WriteEndElement()
                     Next
@@ -620,7 +618,7 @@ Partial Public Class takeOrderFunction
 
             If .vResultCode <> "" Then
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont - controlISpace, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize - controlISpace, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "Result Code:" + .vResultCode, "", "")
                 wr.WriteEndElement()
             End If
@@ -629,63 +627,63 @@ Partial Public Class takeOrderFunction
             ' dropped.
             If .vHostCode <> "" AndAlso .vTC <> "" Then
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont - controlISpace, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize - controlISpace, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "Host Code:" + .vHostCode, "", "")
                 wr.WriteEndElement()
             End If
 
             If .vTC <> "" Then
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont - controlISpace, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize - controlISpace, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "TC:" + .vTC, "", "")
                 wr.WriteEndElement()
             End If
 
             If .vAID <> "" Then
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont - controlISpace, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize - controlISpace, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "AID:" + .vAID, "", "")
                 wr.WriteEndElement()
             End If
 
             If .vTVR <> "" Then
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont - controlISpace, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize - controlISpace, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "TVR:" + .vTVR, "", "")
                 wr.WriteEndElement()
             End If
 
             If .vIAD <> "" Then
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont - controlISpace, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize - controlISpace, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "IAD:" + .vIAD, "", "")
                 wr.WriteEndElement()
             End If
 
             If .vTSI <> "" Then
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont - controlISpace, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize - controlISpace, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "TSI:" + .vTSI, "", "")
                 wr.WriteEndElement()
             End If
 
             If .vARC <> "" Then
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont - controlISpace, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize - controlISpace, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "ARC:" + .vARC, "", "")
                 wr.WriteEndElement()
             End If
 
             If .vATC <> "" Then
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont - controlISpace, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize - controlISpace, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "ATC:" + .vATC, "", "")
                 wr.WriteEndElement()
             End If
 
             If .vCardHolderVerificationMethod <> "" Then
                 wr.WriteStartElement("Line")
-                makeALineProperty(wr, isBoldFont - controlISpace, xBoldStyle, fontSizeC, xfontName, isUnderline)
+                makeALineProperty(wr, receiptFontSize - controlISpace, xBoldStyle, fontColor, xfontName, indented)
                 textThreeFieldXml(wr, "CVM:" + .vCardHolderVerificationMethod, "", "")
                 wr.WriteEndElement()
             End If
