@@ -400,8 +400,8 @@ Partial Public Class takeOrderFunction
             ' These start empty and are filled by updateAndAddFieldForXml. They are shared by both
             ' copy branches, but only one branch and one signature case run per call, so each is
             ' filled at most once.
-            Dim xML1 As String = ""
-            Dim XML2 As String = ""
+            Dim signatureImageField As String = ""
+            Dim signatureSizeField As String = ""
 
             ' The merchant copy always ends with a signature line, with the captured image above
             ' it when there is one. The receipt note comes after the signature here, but before it
@@ -418,45 +418,45 @@ Partial Public Class takeOrderFunction
                         ' The image is passed by the file path returned from the save call, not as
                         ' bytes in the layout. The path goes in the first text field and the size
                         ' fields in the second, so this line carries no visible text.
-                        posCommonApi.updateAndAddFieldForXml(xML1, "printImageForPathFile", getFilePathAfterSaveContentByByte(strTempPath, initCreditCardTran.vID, initCreditCardTran.vSignatureESCPOSData), True)
-                        posCommonApi.updateAndAddFieldForXml(XML2, "width", 205, True)
-                        posCommonApi.updateAndAddFieldForXml(XML2, "height", 83, True)
-                        posCommonApi.updateAndAddFieldForXml(XML2, "typeData", 1, True)
+                        posCommonApi.updateAndAddFieldForXml(signatureImageField, "printImageForPathFile", getFilePathAfterSaveContentByByte(strTempPath, initCreditCardTran.vID, initCreditCardTran.vSignatureESCPOSData), True)
+                        posCommonApi.updateAndAddFieldForXml(signatureSizeField, "width", 205, True)
+                        posCommonApi.updateAndAddFieldForXml(signatureSizeField, "height", 83, True)
+                        posCommonApi.updateAndAddFieldForXml(signatureSizeField, "typeData", 1, True)
 
                         wr.WriteStartElement("Line")
                         makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
-                        textThreeFieldXml(wr, xML1, XML2, "")
+                        textThreeFieldXml(wr, signatureImageField, signatureSizeField, "")
                         wr.WriteEndElement()
                     ElseIf posCommonApi.myMathRound(posCommonApi.Val(posCommonApi.getSingleTagXml(.vXmlTran, "signatureType")), 2) = 3 Then
-                        posCommonApi.updateAndAddFieldForXml(xML1, "printImageForPathFile", getFilePathAfterSaveContentByByte(strTempPath, initCreditCardTran.vID, initCreditCardTran.vSignatureESCPOSData), True)
-                        posCommonApi.updateAndAddFieldForXml(XML2, "width", 205, True)
-                        posCommonApi.updateAndAddFieldForXml(XML2, "height", 83, True)
-                        posCommonApi.updateAndAddFieldForXml(XML2, "typeData", 1, True)
+                        posCommonApi.updateAndAddFieldForXml(signatureImageField, "printImageForPathFile", getFilePathAfterSaveContentByByte(strTempPath, initCreditCardTran.vID, initCreditCardTran.vSignatureESCPOSData), True)
+                        posCommonApi.updateAndAddFieldForXml(signatureSizeField, "width", 205, True)
+                        posCommonApi.updateAndAddFieldForXml(signatureSizeField, "height", 83, True)
+                        posCommonApi.updateAndAddFieldForXml(signatureSizeField, "typeData", 1, True)
 
                         wr.WriteStartElement("Line")
                         makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
-                        textThreeFieldXml(wr, xML1, XML2, "")
+                        textThreeFieldXml(wr, signatureImageField, signatureSizeField, "")
                         wr.WriteEndElement()
                     Else
                         If restaurant.vCreditCardMethod = 0 Then
-                            posCommonApi.updateAndAddFieldForXml(xML1, "printImageForPathFile", getFilePathAfterSaveContentByByte(strTempPath, initCreditCardTran.vID, initCreditCardTran.vSignatureESCPOSData), True)
-                            posCommonApi.updateAndAddFieldForXml(XML2, "width", 205, True)
-                            posCommonApi.updateAndAddFieldForXml(XML2, "height", 83, True)
-                            posCommonApi.updateAndAddFieldForXml(XML2, "typeData", 1, True)
+                            posCommonApi.updateAndAddFieldForXml(signatureImageField, "printImageForPathFile", getFilePathAfterSaveContentByByte(strTempPath, initCreditCardTran.vID, initCreditCardTran.vSignatureESCPOSData), True)
+                            posCommonApi.updateAndAddFieldForXml(signatureSizeField, "width", 205, True)
+                            posCommonApi.updateAndAddFieldForXml(signatureSizeField, "height", 83, True)
+                            posCommonApi.updateAndAddFieldForXml(signatureSizeField, "typeData", 1, True)
 
                             wr.WriteStartElement("Line")
                             makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
-                            textThreeFieldXml(wr, xML1, XML2, "")
+                            textThreeFieldXml(wr, signatureImageField, signatureSizeField, "")
                             wr.WriteEndElement()
                         ElseIf restaurant.vCreditCardMethod = 4 Then
-                            posCommonApi.updateAndAddFieldForXml(xML1, "printImageForPathFile", getFilePathAfterSaveContentByByte(strTempPath, initCreditCardTran.vID, initCreditCardTran.vSignatureESCPOSData), True)
-                            posCommonApi.updateAndAddFieldForXml(XML2, "width", 205, True)
-                            posCommonApi.updateAndAddFieldForXml(XML2, "height", 83, True)
-                            posCommonApi.updateAndAddFieldForXml(XML2, "typeData", 1, True)
+                            posCommonApi.updateAndAddFieldForXml(signatureImageField, "printImageForPathFile", getFilePathAfterSaveContentByByte(strTempPath, initCreditCardTran.vID, initCreditCardTran.vSignatureESCPOSData), True)
+                            posCommonApi.updateAndAddFieldForXml(signatureSizeField, "width", 205, True)
+                            posCommonApi.updateAndAddFieldForXml(signatureSizeField, "height", 83, True)
+                            posCommonApi.updateAndAddFieldForXml(signatureSizeField, "typeData", 1, True)
 
                             wr.WriteStartElement("Line")
                             makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
-                            textThreeFieldXml(wr, xML1, XML2, "")
+                            textThreeFieldXml(wr, signatureImageField, signatureSizeField, "")
                             wr.WriteEndElement()
                         End If
                     End If
@@ -520,45 +520,45 @@ Partial Public Class takeOrderFunction
                 ' captured. With no signature there is no line to sign.
                 If initCreditCardTran.vSignature <> "" Then
                     If posCommonApi.myMathRound(posCommonApi.Val(posCommonApi.getSingleTagXml(.vXmlTran, "signatureType")), 2) = 2 Then
-                        posCommonApi.updateAndAddFieldForXml(xML1, "printImageForPathFile", getFilePathAfterSaveContentByByte(strTempPath, initCreditCardTran.vID, initCreditCardTran.vSignatureESCPOSData), True)
-                        posCommonApi.updateAndAddFieldForXml(XML2, "width", 205, True)
-                        posCommonApi.updateAndAddFieldForXml(XML2, "height", 83, True)
-                        posCommonApi.updateAndAddFieldForXml(XML2, "typeData", 1, True)
+                        posCommonApi.updateAndAddFieldForXml(signatureImageField, "printImageForPathFile", getFilePathAfterSaveContentByByte(strTempPath, initCreditCardTran.vID, initCreditCardTran.vSignatureESCPOSData), True)
+                        posCommonApi.updateAndAddFieldForXml(signatureSizeField, "width", 205, True)
+                        posCommonApi.updateAndAddFieldForXml(signatureSizeField, "height", 83, True)
+                        posCommonApi.updateAndAddFieldForXml(signatureSizeField, "typeData", 1, True)
 
                         wr.WriteStartElement("Line")
                         makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
-                        textThreeFieldXml(wr, xML1, XML2, "")
+                        textThreeFieldXml(wr, signatureImageField, signatureSizeField, "")
                         wr.WriteEndElement()
                     ElseIf posCommonApi.myMathRound(posCommonApi.Val(posCommonApi.getSingleTagXml(.vXmlTran, "signatureType")), 2) = 3 Then
-                        posCommonApi.updateAndAddFieldForXml(xML1, "printImageForPathFile", getFilePathAfterSaveContentByByte(strTempPath, initCreditCardTran.vID, initCreditCardTran.vSignatureESCPOSData), True)
-                        posCommonApi.updateAndAddFieldForXml(XML2, "width", 205, True)
-                        posCommonApi.updateAndAddFieldForXml(XML2, "height", 83, True)
-                        posCommonApi.updateAndAddFieldForXml(XML2, "typeData", 1, True)
+                        posCommonApi.updateAndAddFieldForXml(signatureImageField, "printImageForPathFile", getFilePathAfterSaveContentByByte(strTempPath, initCreditCardTran.vID, initCreditCardTran.vSignatureESCPOSData), True)
+                        posCommonApi.updateAndAddFieldForXml(signatureSizeField, "width", 205, True)
+                        posCommonApi.updateAndAddFieldForXml(signatureSizeField, "height", 83, True)
+                        posCommonApi.updateAndAddFieldForXml(signatureSizeField, "typeData", 1, True)
 
                         wr.WriteStartElement("Line")
                         makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
-                        textThreeFieldXml(wr, xML1, XML2, "")
+                        textThreeFieldXml(wr, signatureImageField, signatureSizeField, "")
                         wr.WriteEndElement()
                     Else
                         If restaurant.vCreditCardMethod = 0 Then
-                            posCommonApi.updateAndAddFieldForXml(xML1, "printImageForPathFile", getFilePathAfterSaveContentByByte(strTempPath, initCreditCardTran.vID, initCreditCardTran.vSignatureESCPOSData), True)
-                            posCommonApi.updateAndAddFieldForXml(XML2, "width", 205, True)
-                            posCommonApi.updateAndAddFieldForXml(XML2, "height", 83, True)
-                            posCommonApi.updateAndAddFieldForXml(XML2, "typeData", 1, True)
+                            posCommonApi.updateAndAddFieldForXml(signatureImageField, "printImageForPathFile", getFilePathAfterSaveContentByByte(strTempPath, initCreditCardTran.vID, initCreditCardTran.vSignatureESCPOSData), True)
+                            posCommonApi.updateAndAddFieldForXml(signatureSizeField, "width", 205, True)
+                            posCommonApi.updateAndAddFieldForXml(signatureSizeField, "height", 83, True)
+                            posCommonApi.updateAndAddFieldForXml(signatureSizeField, "typeData", 1, True)
 
                             wr.WriteStartElement("Line")
                             makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
-                            textThreeFieldXml(wr, xML1, XML2, "")
+                            textThreeFieldXml(wr, signatureImageField, signatureSizeField, "")
                             wr.WriteEndElement()
                         ElseIf restaurant.vCreditCardMethod = 4 Then
-                            posCommonApi.updateAndAddFieldForXml(xML1, "printImageForPathFile", getFilePathAfterSaveContentByByte(strTempPath, initCreditCardTran.vID, initCreditCardTran.vSignatureESCPOSData), True)
-                            posCommonApi.updateAndAddFieldForXml(XML2, "width", 205, True)
-                            posCommonApi.updateAndAddFieldForXml(XML2, "height", 83, True)
-                            posCommonApi.updateAndAddFieldForXml(XML2, "typeData", 1, True)
+                            posCommonApi.updateAndAddFieldForXml(signatureImageField, "printImageForPathFile", getFilePathAfterSaveContentByByte(strTempPath, initCreditCardTran.vID, initCreditCardTran.vSignatureESCPOSData), True)
+                            posCommonApi.updateAndAddFieldForXml(signatureSizeField, "width", 205, True)
+                            posCommonApi.updateAndAddFieldForXml(signatureSizeField, "height", 83, True)
+                            posCommonApi.updateAndAddFieldForXml(signatureSizeField, "typeData", 1, True)
 
                             wr.WriteStartElement("Line")
                             makeALineProperty(wr, receiptFontSize, xBoldStyle, fontColor, xfontName, indented)
-                            textThreeFieldXml(wr, xML1, XML2, "")
+                            textThreeFieldXml(wr, signatureImageField, signatureSizeField, "")
                             wr.WriteEndElement()
                         End If
                     End If
