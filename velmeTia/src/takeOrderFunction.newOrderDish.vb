@@ -471,13 +471,12 @@ Partial Public Class takeOrderFunction
     ''' Builds the text shown on a menu button for the given language index.
     ''' </summary>
     Public Shared Function getMenuDishNameForDisplay(ByVal initMenuDish As menuDish, ByVal initLang As Integer) As String
-        Dim ZZ As String = ""
-        Dim obj As New inventoryItem
+        Dim buttonText As String = ""
         With initMenuDish
             If restaurant.vIsShowMenuNoOnDisplayButton = True And .vMenuNo.Trim <> "" Then
                 ' The spaces reserve room for the menu number, one per character. Example: "12"
                 ' gives two spaces.
-                ZZ = strDup(.vMenuNo.Length, " ")
+                buttonText = strDup(.vMenuNo.Length, " ")
             End If
             ' The display name replaces the dish name only for language 0, and only when it is not
             ' empty.
@@ -485,14 +484,14 @@ Partial Public Class takeOrderFunction
                 If .vDisplayName <> "" Then
                     ' "&" is doubled so Windows Forms shows a literal ampersand instead of a
                     ' mnemonic underline.
-                    ZZ = ZZ & .vDisplayName.ToString.Replace("&", "&&")
+                    buttonText = buttonText & .vDisplayName.Replace("&", "&&")
                 Else
-                    ZZ = ZZ & .vDishName(initLang).ToString.Replace("&", "&&")
+                    buttonText = buttonText & .vDishName(initLang).Replace("&", "&&")
                 End If
             Else
-                ZZ = ZZ & .vDishName(initLang).ToString.Replace("&", "&&")
+                buttonText = buttonText & .vDishName(initLang).Replace("&", "&&")
             End If
         End With
-        getMenuDishNameForDisplay = ZZ
+        getMenuDishNameForDisplay = buttonText
     End Function
 End Class
