@@ -658,11 +658,9 @@ Public Class posCommonApi
     Public Shared Function get64EncodeString(initString As String) As String
         ' ASCII turns every non-ASCII character into "?" before encoding, so such characters do
         ' not come back from get64DecodeString.
-        Dim utf8BString As Byte() = System.Text.Encoding.ASCII.GetBytes(initString)
+        Dim asciiBytes As Byte() = System.Text.Encoding.ASCII.GetBytes(initString)
 
-        Dim myResult As String = Convert.ToBase64String(utf8BString)
-
-        Return myResult
+        Return Convert.ToBase64String(asciiBytes)
     End Function
 
     Public Shared Function get64DecodeString(initString As String) As String
