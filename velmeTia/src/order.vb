@@ -1803,10 +1803,10 @@ Public Class order
         If initOrderDishID <> "" Then
             Dim tmpDishSubDishDisc As New orderSubDish
             Dim tmpSelDish As New orderDish
-            Dim isMaxSaleAmountPerDisc As Double = 0
+            Dim maxDiscountAmount As Double = 0
             Dim newDiscAmount As Double = 0
             Try
-                isMaxSaleAmountPerDisc = posCommonApi.myMathRound(posCommonApi.Val(posCommonApi.getSingleTagXml(xmlNote, "maxDiscAmtForPreferAccount")), 2)
+                maxDiscountAmount = posCommonApi.myMathRound(posCommonApi.Val(posCommonApi.getSingleTagXml(xmlNote, "maxDiscAmtForPreferAccount")), 2)
                 '05.05.2022
             Catch ex As Exception
 
@@ -1814,7 +1814,7 @@ Public Class order
 
             ' A zero cap, which also results from a failed read, returns before anything is
             ' removed. Existing lines then stay in place.
-            If isMaxSaleAmountPerDisc = 0 Then
+            If maxDiscountAmount = 0 Then
                 Return
             End If
             For Each selDish As orderDish In dish
@@ -1849,8 +1849,8 @@ Public Class order
                 If tmpSelDish.vOrderDishID <> "" Then
                     ' The discount is the lower of the dish price and the cap. Example: with cap
                     ' 10, an 18.00 dish gets 10 and a 6.00 dish gets 6.
-                    If tmpSelDish.vPrice > isMaxSaleAmountPerDisc Then
-                        newDiscAmount = isMaxSaleAmountPerDisc
+                    If tmpSelDish.vPrice > maxDiscountAmount Then
+                        newDiscAmount = maxDiscountAmount
                     Else
                         newDiscAmount = tmpSelDish.vPrice
                     End If
@@ -1869,16 +1869,16 @@ Public Class order
         If initOrderDishID <> "" Then
             Dim tmpDishSubDishDisc As New orderSubDish
             Dim tmpSelDish As New orderDish
-            Dim isMaxSaleAmountPerDisc As Double = 0
+            Dim maxDiscountAmount As Double = 0
             Dim newDiscAmount As Double = 0
             Try
-                isMaxSaleAmountPerDisc = posCommonApi.myMathRound(posCommonApi.Val(posCommonApi.getSingleTagXml(xmlNote, "maxDiscAmtForPreferAccountAppe")), 2)
+                maxDiscountAmount = posCommonApi.myMathRound(posCommonApi.Val(posCommonApi.getSingleTagXml(xmlNote, "maxDiscAmtForPreferAccountAppe")), 2)
                 '05.05.2022
             Catch ex As Exception
 
             End Try
 
-            If isMaxSaleAmountPerDisc = 0 Then
+            If maxDiscountAmount = 0 Then
                 Return
             End If
             For Each selDish As orderDish In dish
@@ -1905,8 +1905,8 @@ Public Class order
             If initIsRemovePreferAccount = True Then
             Else
                 If tmpSelDish.vOrderDishID <> "" Then
-                    If tmpSelDish.vPrice > isMaxSaleAmountPerDisc Then
-                        newDiscAmount = isMaxSaleAmountPerDisc
+                    If tmpSelDish.vPrice > maxDiscountAmount Then
+                        newDiscAmount = maxDiscountAmount
                     Else
                         newDiscAmount = tmpSelDish.vPrice
                     End If
