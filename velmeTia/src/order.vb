@@ -2065,7 +2065,7 @@ Public Class order
     ''' only buffet dishes.
     ''' </summary>
     Public Function isCertifiedBuffetDish() As Boolean
-        Dim isCertifiedTotalItemCount As Double = posCommonApi.myMathRound(guestNo + childrenGuestNo, 2)
+        Dim requiredItemCount As Double = posCommonApi.myMathRound(guestNo + childrenGuestNo, 2)
         Dim runningTotalDishCount As Double = 0
         isCertifiedBuffetDish = False
 
@@ -2084,7 +2084,7 @@ Public Class order
                 End If
             End If
         Next
-        If runningTotalDishCount >= isCertifiedTotalItemCount Then
+        If runningTotalDishCount >= requiredItemCount Then
             isCertifiedBuffetDish = True
         End If
     End Function
@@ -2278,7 +2278,7 @@ Public Class order
     ''' only requests of 0 or 1 can succeed.
     ''' </summary>
     Public Function isCertifiedLiquorDish(ByVal initRequestTotalItem As Integer) As Boolean
-        Dim isCertifiedTotalItemCount As Double = initRequestTotalItem
+        Dim requiredItemCount As Double = initRequestTotalItem
         Dim runningTotalDishCount As Double = 0
         isCertifiedLiquorDish = False
 
@@ -2295,7 +2295,7 @@ Public Class order
             End If
         Next
 
-        If runningTotalDishCount >= isCertifiedTotalItemCount Then
+        If runningTotalDishCount >= requiredItemCount Then
             isCertifiedLiquorDish = True
         End If
     End Function
