@@ -464,8 +464,8 @@ Partial Public Class dbService
                 End If
                 qualifyParameterDBCommand(trnDBCommand)
                 ' Anything other than one affected row counts as a failure.
-                Dim isQuerySuccess As Integer = .ExecuteNonQuery
-                If isQuerySuccess = 1 Then
+                Dim rowsAffected As Integer = .ExecuteNonQuery
+                If rowsAffected = 1 Then
                     isSuccess = True
                 Else
                     isSuccess = False
@@ -533,8 +533,8 @@ Partial Public Class dbService
                     trnDBConnection.Open()
                 End If
                 qualifyParameterDBCommand(trnDBCommand)
-                Dim isQuerySuccess As Integer = .ExecuteNonQuery
-                If isQuerySuccess = 1 Then
+                Dim rowsAffected As Integer = .ExecuteNonQuery
+                If rowsAffected = 1 Then
                     isSuccess = True
                 Else
                     isSuccess = False
