@@ -293,8 +293,8 @@ Partial Public Class dbService
         sqlStr = New StringBuilder
         command.Connection = connection
         command.CommandType = CommandType.Text
-        ' intError starts False and is set only by a row count of 0 or by an exception.
-        Dim intError As Boolean
+        ' isFailed starts False and is set only by a row count of 0 or by an exception.
+        Dim isFailed As Boolean
         Dim iniConState As ConnectionState
 
         iniConState = connection.State
@@ -344,16 +344,16 @@ Partial Public Class dbService
             qualifyParameterDBCommand(command)
             ' A row count of 0 is treated as failure, so False means either an exception or
             ' nothing written.
-            If command.ExecuteNonQuery = 0 Then intError = True
+            If command.ExecuteNonQuery = 0 Then isFailed = True
         Catch ex As Exception
-            intError = True
+            isFailed = True
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
             If iniConState = ConnectionState.Closed Then
                 connection.Close()
             End If
         End Try
-        If intError Then
+        If isFailed Then
             addGiftCardTransactionOnly = False
         Else
             addGiftCardTransactionOnly = True
@@ -373,7 +373,7 @@ Partial Public Class dbService
         sqlStr = New StringBuilder
         command.Connection = connection
         command.CommandType = CommandType.Text
-        Dim intError As Boolean
+        Dim isFailed As Boolean
         Dim iniConState As ConnectionState
 
         iniConState = connection.State
@@ -443,16 +443,16 @@ Partial Public Class dbService
             qualifyParameterDBCommand(command)
             ' When no row has this ID, 0 rows are affected and the result is False, the same as on
             ' a database error.
-            If command.ExecuteNonQuery = 0 Then intError = True
+            If command.ExecuteNonQuery = 0 Then isFailed = True
         Catch ex As Exception
-            intError = True
+            isFailed = True
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
             If iniConState = ConnectionState.Closed Then
                 connection.Close()
             End If
         End Try
-        If intError Then
+        If isFailed Then
             updateGiftCardTransactionOnly = False
         Else
             updateGiftCardTransactionOnly = True
@@ -471,7 +471,7 @@ Partial Public Class dbService
         sqlStr = New StringBuilder
         command.Connection = connection
         command.CommandType = CommandType.Text
-        Dim intError As Boolean
+        Dim isFailed As Boolean
         Dim iniConState As ConnectionState
 
         iniConState = connection.State
@@ -488,16 +488,16 @@ Partial Public Class dbService
             command.CommandText = sqlStr.ToString
             cmdParameterAdd("@ID", DbType.String, initID, command)
             qualifyParameterDBCommand(command)
-            If command.ExecuteNonQuery = 0 Then intError = True
+            If command.ExecuteNonQuery = 0 Then isFailed = True
         Catch ex As Exception
-            intError = True
+            isFailed = True
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
             If iniConState = ConnectionState.Closed Then
                 connection.Close()
             End If
         End Try
-        If intError Then
+        If isFailed Then
             deleteGiftCardTransactionOnly = False
         Else
             deleteGiftCardTransactionOnly = True
