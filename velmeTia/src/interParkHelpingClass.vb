@@ -19,18 +19,13 @@ Public Class CMySort
         If TypeOf x Is menuFoodType And TypeOf y Is menuFoodType Then
             ' The < operator on strings follows the Option Compare setting in force. Under Binary,
             ' names order by character code, so uppercase letters come before lowercase ones.
-            Dim test1 As menuFoodType = x
-            'Test class.
-            Dim test2 As menuFoodType = y
-            'Test class.
+            Dim xItem As menuFoodType = x
+            Dim yItem As menuFoodType = y
 
-            Dim blnRes = CInt(test1.vFoodTypeName(0) < test2.vFoodTypeName(0)) - CInt(test2.vFoodTypeName(0) < test1.vFoodTypeName(0))
-            result = blnRes
+            result = CInt(xItem.vFoodTypeName(0) < yItem.vFoodTypeName(0)) - CInt(yItem.vFoodTypeName(0) < xItem.vFoodTypeName(0))
         ElseIf TypeOf x Is menuDish And TypeOf y Is menuDish Or TypeOf x Is menuSubDish And TypeOf y Is menuSubDish Then
-            Dim test1 As menuDish = x
-            'Test class.
-            Dim test2 As menuDish = y
-            'Test class.
+            Dim xItem As menuDish = x
+            Dim yItem As menuDish = y
 
             Dim blnRes = 0
             ' The restaurant flag is read on every call, so changing it between sorts changes the
@@ -40,9 +35,9 @@ Public Class CMySort
                 ' The key is the formatted menu number, a space, then the first name entry,
                 ' compared as text, not as a number. If the format does not pad, "10 Soup" sorts
                 ' before "9 Rice".
-                blnRes = CInt(posCommonApi.getMenuNoInFormat(test1.vMenuNo) + " " + test1.vDishName(0) < posCommonApi.getMenuNoInFormat(test2.vMenuNo) + " " + test2.vDishName(0)) - CInt(posCommonApi.getMenuNoInFormat(test2.vMenuNo) + " " + test2.vDishName(0) < posCommonApi.getMenuNoInFormat(test1.vMenuNo) + " " + test1.vDishName(0))
+                blnRes = CInt(posCommonApi.getMenuNoInFormat(xItem.vMenuNo) + " " + xItem.vDishName(0) < posCommonApi.getMenuNoInFormat(yItem.vMenuNo) + " " + yItem.vDishName(0)) - CInt(posCommonApi.getMenuNoInFormat(yItem.vMenuNo) + " " + yItem.vDishName(0) < posCommonApi.getMenuNoInFormat(xItem.vMenuNo) + " " + xItem.vDishName(0))
             Else
-                blnRes = CInt(test1.vDishName(0) < test2.vDishName(0)) - CInt(test2.vDishName(0) < test1.vDishName(0))
+                blnRes = CInt(xItem.vDishName(0) < yItem.vDishName(0)) - CInt(yItem.vDishName(0) < xItem.vDishName(0))
             End If
             result = blnRes
         End If
@@ -75,37 +70,29 @@ Public Class CMyItemSort
                 ' Two-argument String.Compare is culture-sensitive and case-sensitive. Its order
                 ' can differ from CMySort's < comparison and can change with the current culture.
                 ' A null name sorts before any string without throwing.
-                Dim test1 As menuFoodType = x
-                'Test class.
-                Dim test2 As menuFoodType = y
-                'Test class.
-                Dim blnRes = String.Compare(test1.vFoodTypeName(0), test2.vFoodTypeName(0))
-                result = blnRes
+                Dim xItem As menuFoodType = x
+                Dim yItem As menuFoodType = y
+                result = String.Compare(xItem.vFoodTypeName(0), yItem.vFoodTypeName(0))
             ElseIf TypeOf x Is menuDish And TypeOf y Is menuDish Then
-                Dim test1 As menuDish = x
-                'Test class.
-                Dim test2 As menuDish = y
-                'Test class.
+                Dim xItem As menuDish = x
+                Dim yItem As menuDish = y
 
                 Dim blnRes = 0
                 ' Inside this branch the type test is always true, so only the restaurant flag
                 ' decides the key.
                 If defineVariable.Restaurant.vIsShowMenuNoOnDisplayButton And TypeOf x Is menuDish And TypeOf y Is menuDish Then
-                    blnRes = String.Compare(posCommonApi.getMenuNoInFormat(test1.vMenuNo) + " " + test1.vDishName(0), posCommonApi.getMenuNoInFormat(test2.vMenuNo) + " " + test2.vDishName(0))
+                    blnRes = String.Compare(posCommonApi.getMenuNoInFormat(xItem.vMenuNo) + " " + xItem.vDishName(0), posCommonApi.getMenuNoInFormat(yItem.vMenuNo) + " " + yItem.vDishName(0))
                 Else
-                    blnRes = String.Compare(test1.vDishName(0), test2.vDishName(0))
+                    blnRes = String.Compare(xItem.vDishName(0), yItem.vDishName(0))
                 End If
 
                 result = blnRes
             ElseIf TypeOf x Is menuSubDish And TypeOf y Is menuSubDish Then
                 ' Sub-dishes are always ordered by name alone, whatever the menu-number flag says.
-                Dim test1 As menuSubDish = x
-                'Test class.
-                Dim test2 As menuSubDish = y
-                'Test class.
+                Dim xItem As menuSubDish = x
+                Dim yItem As menuSubDish = y
 
-                Dim blnRes = String.Compare(test1.vDishName(0), test2.vDishName(0))
-                result = blnRes
+                result = String.Compare(xItem.vDishName(0), yItem.vDishName(0))
             End If
         Catch ex As System.Exception
 
