@@ -248,22 +248,22 @@ Public Class mySortMenuPosition
         lngCompType = xlngCompType
     End Sub
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer(Of Object).Compare
-        Dim lngResult As Integer = 1
+        Dim result As Integer = 1
         If TypeOf x Is menuFoodType And TypeOf y Is menuFoodType Then
-            Dim lngX As menuFoodType = CType(x, menuFoodType)
-            Dim lngY As menuFoodType = CType(y, menuFoodType)
-            lngResult = If(lngX.vPosition < lngY.vPosition, -1, If(lngX.vPosition > lngY.vPosition, 1, 0))
+            Dim xItem As menuFoodType = CType(x, menuFoodType)
+            Dim yItem As menuFoodType = CType(y, menuFoodType)
+            result = If(xItem.vPosition < yItem.vPosition, -1, If(xItem.vPosition > yItem.vPosition, 1, 0))
         ElseIf TypeOf x Is menuDish And TypeOf y Is menuDish Then
-            Dim lngX As menuDish = CType(x, menuDish)
-            Dim lngY As menuDish = CType(y, menuDish)
-            lngResult = If(lngX.vPosition < lngY.vPosition, -1, If(lngX.vPosition > lngY.vPosition, 1, 0))
+            Dim xItem As menuDish = CType(x, menuDish)
+            Dim yItem As menuDish = CType(y, menuDish)
+            result = If(xItem.vPosition < yItem.vPosition, -1, If(xItem.vPosition > yItem.vPosition, 1, 0))
         ElseIf TypeOf x Is menuSubDish And TypeOf y Is menuSubDish Then
-            Dim lngX As menuSubDish = CType(x, menuSubDish)
-            Dim lngY As menuSubDish = CType(y, menuSubDish)
-            lngResult = If(lngX.vPosition < lngY.vPosition, -1, If(lngX.vPosition > lngY.vPosition, 1, 0))
+            Dim xItem As menuSubDish = CType(x, menuSubDish)
+            Dim yItem As menuSubDish = CType(y, menuSubDish)
+            result = If(xItem.vPosition < yItem.vPosition, -1, If(xItem.vPosition > yItem.vPosition, 1, 0))
 
         End If
-        Return lngResult
+        Return result
     End Function
 End Class
 Public Class mySortMenuFoodTypePosition
