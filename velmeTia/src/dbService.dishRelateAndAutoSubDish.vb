@@ -12,7 +12,7 @@ Partial Public Class dbService
     ''' menuDish when nothing matches.
     ''' </summary>
     Public Function getMenuDish(initDishID As String, Optional initIsShowMsg As Boolean = True, Optional initStoreID As String = "") As menuDish
-        Dim result_ As New menuDish
+        Dim result As New menuDish
         Dim rstConn As DbConnection = DBfactory.CreateConnection
         rstConn.ConnectionString = rstConString
 
@@ -44,7 +44,7 @@ Partial Public Class dbService
             ' dishID is expected to match one row. A second row would overwrite the single fields
             ' but append another two names and eleven prices, giving lists of 4 and 22 entries.
             While reader.Read
-                With result_
+                With result
                     ' Text columns use ToString, which turns a DBNull into an empty string.
                     .vItemID = reader("dishID").ToString
                     .vMenuNo = reader("menuNo").ToString
@@ -143,14 +143,14 @@ Partial Public Class dbService
         Catch ex As Exception
             ' Any error discards the partly filled dish, so the caller gets the same empty
             ' menuDish as when no row matches. initIsShowMsg is passed on to displayError.
-            result_ = New menuDish
+            result = New menuDish
             Call displayError(ex, defineVariable.errorType.sql, initIsShowMsg, "", True)
         Finally
             If preRstState = ConnectionState.Closed Then
                 rstConn.Close()
             End If
         End Try
-        Return result_
+        Return result
     End Function
 
     ''' <summary>
@@ -158,7 +158,7 @@ Partial Public Class dbService
     ''' one store.
     ''' </summary>
     Public Function getSubDishItemByFoodType(initFoodTypeID As String, Optional initStoreID As String = "", Optional initSubDishType As Integer = -1) As List(Of menuSubDish)
-        Dim result_ As New List(Of menuSubDish)()
+        Dim result As New List(Of menuSubDish)()
         Dim sqlWhere As New StringBuilder
         Dim rstConn As DbConnection = DBfactory.CreateConnection
         rstConn.ConnectionString = rstConString
@@ -182,7 +182,7 @@ Partial Public Class dbService
                 sqlWhere.Append(" where subDishType = ? ")
                 cmdParameterAdd("@subDishType", DbType.Int32, initSubDishType, cmd)
             Else
-                Return result_
+                Return result
             End If
 
         End If
@@ -256,20 +256,20 @@ Partial Public Class dbService
                     .vInActive = If(valDB(reader("inActive"), 0) = 0, False, True)
 
                 End With
-                result_.Add(subDish)
+                result.Add(subDish)
             End While
             reader.Close()
         Catch ex As Exception
             ' A failure drops the rows already read and returns an empty list, the same result as
             ' no match. Here the error is always shown.
-            result_ = New List(Of menuSubDish)
+            result = New List(Of menuSubDish)
             Call displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
             If preRstState = ConnectionState.Closed Then
                 rstConn.Close()
             End If
         End Try
-        Return result_
+        Return result
     End Function
 
     ''' <summary>
@@ -330,7 +330,7 @@ Partial Public Class dbService
     ''' existing pair. Success means exactly one inserted row.
     ''' </summary>
     Public Function addDishRelate(initDishID As String, initSubDishID As String, initSubType As defineVariable.subDishType) As Boolean
-        Dim result_ As Boolean
+        Dim result As Boolean
         Dim strSQL As New StringBuilder
 
         Dim rstConn As DbConnection = DBfactory.CreateConnection
@@ -356,20 +356,20 @@ Partial Public Class dbService
             qualifyParameterDBCommand(cmd)
             ' Only exactly one inserted row counts as success.
             If cmd.ExecuteNonQuery() = 1 Then
-                result_ = True
+                result = True
             Else
-                result_ = False
+                result = False
             End If
 
         Catch ex As Exception
-            result_ = False
+            result = False
             Call displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
             If preRstState = ConnectionState.Closed Then
                 rstConn.Close()
             End If
         End Try
-        Return result_
+        Return result
     End Function
 
     ''' <summary>
@@ -377,7 +377,7 @@ Partial Public Class dbService
     ''' means exactly one inserted row.
     ''' </summary>
     Public Function addAutoSubDish(initSubDishID As String, initSubType As defineVariable.subDishType, initFoodTypeID As String, initID As String) As Boolean
-        Dim result_ As Boolean
+        Dim result As Boolean
         Dim strSQL As New StringBuilder
 
         Dim rstConn As DbConnection = DBfactory.CreateConnection
@@ -402,20 +402,20 @@ Partial Public Class dbService
             End If
             qualifyParameterDBCommand(cmd)
             If cmd.ExecuteNonQuery() = 1 Then
-                result_ = True
+                result = True
             Else
-                result_ = False
+                result = False
             End If
 
         Catch ex As Exception
-            result_ = False
+            result = False
             Call displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
             If preRstState = ConnectionState.Closed Then
                 rstConn.Close()
             End If
         End Try
-        Return result_
+        Return result
     End Function
 
     ''' <summary>
@@ -423,7 +423,7 @@ Partial Public Class dbService
     ''' row exists and when the query fails.
     ''' </summary>
     Public Function isDishRelateExist(initDishID As String, initSubDishID As String) As Boolean
-        Dim result_ As Boolean
+        Dim result As Boolean
 
         Dim strSQL As New StringBuilder
         Dim tmpStoreInfo As New storeInfo
@@ -450,18 +450,18 @@ Partial Public Class dbService
             qualifyParameterDBCommand(cmd)
             Dim reader As DbDataReader = cmd.ExecuteReader(Data.CommandBehavior.Default)
             While reader.Read
-                result_ = True
+                result = True
             End While
             reader.Close()
         Catch ex As Exception
-            result_ = False
+            result = False
             Call displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
             If preRstState = ConnectionState.Closed Then
                 rstConn.Close()
             End If
         End Try
-        Return result_
+        Return result
     End Function
 
     ''' <summary>
@@ -469,7 +469,7 @@ Partial Public Class dbService
     ''' no row and on error.
     ''' </summary>
     Public Function isAutoSubDishExist(initSubDishID As String, initFoodTypeID As String) As Boolean
-        Dim result_ As Boolean
+        Dim result As Boolean
 
         Dim strSQL As New StringBuilder
         Dim tmpStoreInfo As New storeInfo
@@ -496,22 +496,22 @@ Partial Public Class dbService
             qualifyParameterDBCommand(cmd)
             Dim reader As DbDataReader = cmd.ExecuteReader(Data.CommandBehavior.Default)
             While reader.Read
-                result_ = True
+                result = True
             End While
             reader.Close()
         Catch ex As Exception
-            result_ = False
+            result = False
             Call displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
             If preRstState = ConnectionState.Closed Then
                 rstConn.Close()
             End If
         End Try
-        Return result_
+        Return result
     End Function
 
     Public Function deleteDishRelate(initDishID As String, initSubDishID As String) As Boolean
-        Dim result_ As Boolean
+        Dim result As Boolean
 
         Dim strSQL As New StringBuilder
 
@@ -537,26 +537,26 @@ Partial Public Class dbService
             ' Only exactly one deleted row counts as success. If duplicate links matched, the rows
             ' are still deleted but False is returned.
             If cmd.ExecuteNonQuery() = 1 Then
-                result_ = True
+                result = True
             Else
-                result_ = False
+                result = False
             End If
         Catch ex As Exception
-            result_ = False
+            result = False
             Call displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
             If preRstState = ConnectionState.Closed Then
                 rstConn.Close()
             End If
         End Try
-        Return result_
+        Return result
     End Function
 
     ''' <summary>
     ''' Deletes by ID alone, so every row carrying that ID is removed.
     ''' </summary>
     Public Function deleteAutoSubDish(initID As String) As Boolean
-        Dim result_ As Boolean
+        Dim result As Boolean
 
         Dim strSQL As New StringBuilder
 
@@ -580,26 +580,26 @@ Partial Public Class dbService
             qualifyParameterDBCommand(cmd)
             ' Unlike deleteDishRelate, any number of deleted rows above zero counts as success.
             If cmd.ExecuteNonQuery() > 0 Then
-                result_ = True
+                result = True
             Else
-                result_ = False
+                result = False
             End If
         Catch ex As Exception
-            result_ = False
+            result = False
             Call displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
             If preRstState = ConnectionState.Closed Then
                 rstConn.Close()
             End If
         End Try
-        Return result_
+        Return result
     End Function
     ''' <summary>
     ''' The inner join leaves out links whose sub dish has no menuSubDish row. On error an empty
     ''' list is returned.
     ''' </summary>
     Public Function getMenuDishRelate(initDishID As String, initType As defineVariable.subDishType) As List(Of dishRelate)
-        Dim result_ As New List(Of dishRelate)()
+        Dim result As New List(Of dishRelate)()
 
         Dim rstConn As DbConnection = DBfactory.CreateConnection
         rstConn.ConnectionString = rstConString
@@ -637,18 +637,18 @@ Partial Public Class dbService
                     .vSubDishName.Add(reader("name1"))
                     .vSubDishName.Add(reader("name2"))
                 End With
-                result_.Add(subDish)
+                result.Add(subDish)
             End While
             reader.Close()
         Catch ex As Exception
-            result_ = New List(Of dishRelate)
+            result = New List(Of dishRelate)
             Call displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
             If preRstState = ConnectionState.Closed Then
                 rstConn.Close()
             End If
         End Try
-        Return result_
+        Return result
     End Function
 
 #End Region
