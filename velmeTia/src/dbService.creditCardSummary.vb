@@ -571,7 +571,6 @@ Partial Public Class dbService
         Dim conTran As Common.DbConnection = DBfactory.CreateConnection()
         conTran.ConnectionString = trnConString
         Dim cmdTrn As Common.DbCommand = conTran.CreateCommand()
-        Dim strSql As New List(Of returnData)
         Dim readTran As Common.DbDataReader
         Dim tmpAct As New returnData
         cmdTrn.Connection = conTran
@@ -624,7 +623,6 @@ Partial Public Class dbService
         Dim conTran As Common.DbConnection = DBfactory.CreateConnection()
         conTran.ConnectionString = trnConString
         Dim cmdTrn As Common.DbCommand = conTran.CreateCommand()
-        Dim strSql As New List(Of returnData)
         Dim readTran As Common.DbDataReader
         Dim tmpAct As New returnData
         cmdTrn.Connection = conTran
