@@ -2008,14 +2008,14 @@ Public Class order
     ''' first because removing from a List inside its own For Each throws.
     ''' </summary>
     Public Sub deleteDishAsSubDish(ByVal initParentDishID As String, ByVal initUserID As String, ByVal initReason As String)
-        Dim tmpLst As New List(Of Object)
+        Dim tmpLst As New List(Of orderDish)
         For Each lp As orderDish In dish
             If lp.isSubDish = True And lp.getParentOrderDishID = initParentDishID Then
                 tmpLst.Add(lp)
             End If
         Next
-        For Each lp As Object In tmpLst
-            With CType(lp, orderDish)
+        For Each lp As orderDish In tmpLst
+            With lp
                 ' Pending quantity changes are rolled back so the deleted record holds the last
                 ' sent quantity. "Sent" keeps its quantity, and "Add" has nothing to roll back.
                 If .vStatus = "ChangeQt" Then
@@ -2035,12 +2035,12 @@ Public Class order
                 End If
             End With
             ' The reason is appended to any existing comment rather than replacing it.
-            CType(lp, orderDish).vComment += initReason
-            CType(lp, orderDish).vStatus = "Deleted"
-            CType(lp, orderDish).vDeletedBy = initUserID
-            CType(lp, orderDish).vDeletedStatus = 1
-            Me.deletedDish.Add(CType(lp, orderDish))
-            dish.Remove(CType(lp, orderDish))
+            lp.vComment += initReason
+            lp.vStatus = "Deleted"
+            lp.vDeletedBy = initUserID
+            lp.vDeletedStatus = 1
+            Me.deletedDish.Add(lp)
+            dish.Remove(lp)
         Next
     End Sub
     Public Sub setChildrenAge(ByVal initChildrenAge As String)
@@ -2620,15 +2620,15 @@ Public Class order
     ''' infinity instead of throwing.
     ''' </summary>
     Public Sub addAndRemoveDishAsSubDish(ByVal initParentDishID As String, ByVal initOriginalParentDishQty As Double, ByVal initNewSubDishQty As Double, ByVal initUserID As String)
-        Dim tmpLst As New List(Of Object)
+        Dim tmpLst As New List(Of orderDish)
         For Each lp As orderDish In dish
             If lp.isSubDish = True And lp.getParentOrderDishID = initParentDishID Then
                 tmpLst.Add(lp)
             End If
         Next
         Dim initSubDishPrice As Double = 0
-        For Each lp As Object In tmpLst
-            With CType(lp, orderDish)
+        For Each lp As orderDish In tmpLst
+            With lp
                 ' A child already sent becomes "ChangeQt", with its previous quantity saved so
                 ' deleteDishAsSubDish can roll it back.
                 If .vStatus = "Sent" Then
