@@ -555,8 +555,7 @@ Public Class posCommonApi
         Dim myOldXml As String = SerializeAnObject(initOriginalDataType)
         ' Works only when the XML written for the source type can be read as the target type;
         ' otherwise Nothing is returned.
-        Dim newdata = deSerializeAnObject(myOldXml, initNewDataType)
-        Return newdata
+        Return deSerializeAnObject(myOldXml, initNewDataType)
 
     End Function
 

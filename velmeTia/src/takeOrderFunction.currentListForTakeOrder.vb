@@ -437,8 +437,7 @@ GetListItemAfter:
                 Return item
             End If
         Next
-        Dim vResult = New userInfo
-        Return vResult
+        Return New userInfo
     End Function
     ''' <summary>
     ''' Only Void and Paid count as closed. Any other status is open.

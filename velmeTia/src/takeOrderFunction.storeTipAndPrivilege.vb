@@ -97,8 +97,7 @@ Partial Public Class takeOrderFunction
         ' Points divided by the convert rate, rounded to 2 places. For example, 250 points at rate
         ' 100 gives 2.50. Double division by a zero rate does not throw; it yields Infinity, or
         ' NaN when points are also 0.
-        Dim couponAmount As Double = posCommonApi.myMathRound(initCurrentRewardPoint / initStoreInfo.vRewardConvertRate, 2)
-        Return couponAmount
+        Return posCommonApi.myMathRound(initCurrentRewardPoint / initStoreInfo.vRewardConvertRate, 2)
     End Function
 
     ''' <summary>
