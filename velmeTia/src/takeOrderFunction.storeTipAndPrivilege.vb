@@ -740,9 +740,9 @@ Partial Public Class takeOrderFunction
         currentOrder.vVipDiscount = 0
         currentOrder.vVipDiscountRate = 0
         currentOrder.vIsVipByPercentage = False
-        ' The same setup as buildNewOrderReservation except for vTypeOrder: 3 here, 5 there. Tax,
-        ' surcharge, VIP and discount are all zeroed.
-        currentOrder.vTypeOrder = 3
+        ' The same setup as buildNewOrderReservation except for vTypeOrder: giftcardSellOrder here,
+        ' bookingOrder there. Tax, surcharge, VIP and discount are all zeroed.
+        currentOrder.vTypeOrder = defineVariable.typeOfOrder.giftcardSellOrder
 
         'Fix tax
         currentOrder.vTaxRate = 0
@@ -765,7 +765,7 @@ Partial Public Class takeOrderFunction
         currentOrder.vVipDiscount = 0
         currentOrder.vVipDiscountRate = 0
         currentOrder.vIsVipByPercentage = False
-        currentOrder.vTypeOrder = 5
+        currentOrder.vTypeOrder = defineVariable.typeOfOrder.bookingOrder
 
         'Fix tax
         currentOrder.vTaxRate = 0
