@@ -1303,11 +1303,11 @@ Public Class order
             ' dish's tax weight.
             initSubTotal += vDish(intLoopDish).vPrice
             initOriginalPrice = vDish(intLoopDish).vPrice
-            ' Only top-level dishes count toward totalOrderDishCount. Item type 1 counts as one
-            ' whatever its quantity, and other types count their quantity. Example: a type-1 item
+            ' Only top-level dishes count toward totalOrderDishCount. A scale item counts as one
+            ' whatever its quantity, and other types count their quantity. Example: a scale item
             ' with quantity 2.5 and a plain dish with quantity 3 give 4.
             If dish(intLoopDish).isSubDish = False Then
-                If dish(intLoopDish).vItemType = 1 Then
+                If dish(intLoopDish).vItemType = defineVariable.itemType.scaleItem Then
                     initItemCountOnlyhIncludeParent += 1
                 Else
                     initItemCountOnlyhIncludeParent += vDish(intLoopDish).vQuantity

@@ -343,8 +343,8 @@ Partial Public Class takeOrderFunction
     Public Shared Function getQuantityForDishPrint(ByVal initQuantity As Double, ByVal initOrderDish As orderDish, initLang As Integer, Optional ByVal isPrintQtyForSubDish As Boolean = False) As String
         Dim result As String = ""
         result = CStr(initQuantity)
-        ' Type 1 items get the scale unit appended; both languages use the first unit entry.
-        If initOrderDish.vItemType = 1 Then
+        ' Scale items get the scale unit appended; both languages use the first unit entry.
+        If initOrderDish.vItemType = defineVariable.itemType.scaleItem Then
             If initLang = 0 Then
                 result += defineVariable.rstTerminalInfo.vScaleMeasureUnit(0)
             ElseIf initLang = 1 Then

@@ -19,7 +19,7 @@ Partial Public Class takeOrderFunction
                 End If
             End If
             If initMenuDish.vIsScaleItem = True Then
-                .vItemType = 1
+                .vItemType = defineVariable.itemType.scaleItem
             End If
             If initIsReturnItem = True Then
                 .vQuantity = (initQuantity * -1)
@@ -142,7 +142,7 @@ Partial Public Class takeOrderFunction
                 End If
             End If
             If initMenuDish.vIsScaleItem = True Then
-                .vItemType = 1
+                .vItemType = defineVariable.itemType.scaleItem
             End If
             If initIsReturnItem = True Then
                 .vQuantity = (initQuantity * -1)
