@@ -2374,7 +2374,7 @@ final:
             Dim result As ExecutionResult = New ExecutionResult()
             Dim posLinkTransactionR As New posLinkTransactionData
             initAddOrderLog(initOperatorName, "procssingPayment=T:" & terminalInfoMasterTerminal.vTerminalNo, initCreditTran.vOrderID, "Voided:OrderInvoice#" & initCreditTran.vOrderInvoiceNo & "/Total:" & initCreditTran.vAmountTotal, True, initTerminalInfo.vTerminalNo)
-            If initCreditTran.vTenderType = 0 Then 'if CreditCard
+            If initCreditTran.vTenderType = defineVariable.paymentTenderType.credit Then 'if CreditCard
                 Dim creditReq = buildCreditRequest(amountInfo, accountInfo, checkInfo, traceInfo, avsInfo, cashierInfo, commercialInfo, motoECommerce, restaurant, hostGateway, transactionBehavior, original,
                                                  multiMerchant, fleetCard, TransType.VOID)
                 Dim creditRsp = New Transaction.DoCreditRsp()
@@ -2383,7 +2383,7 @@ final:
                     posLinkTransactionR = GetResponse(creditRsp)
                 End If
 
-            ElseIf initCreditTran.vTenderType = 1 Then
+            ElseIf initCreditTran.vTenderType = defineVariable.paymentTenderType.debit Then
                 Dim debitReq = buildDebitRequest(amountInfo, accountInfo, checkInfo, traceInfo, avsInfo, cashierInfo, commercialInfo, motoECommerce, restaurant, hostGateway, transactionBehavior, original,
                                                  multiMerchant, fleetCard, TransType.VOID)
                 Dim debitR = New Transaction.DoDebitRsp()
@@ -2978,7 +2978,7 @@ final:
                 initAddOrderLog(initOperatorName, "procssingPayment=T:" & initTerminalInfo.vTerminalNo, initCreditCardTran.vOrderID, "AddTip:OrderInvoice#" & initCreditCardTran.vOrderInvoiceNo & "/Total:" & initCreditCardTran.vAmountTotal, True, initTerminalInfo.vTerminalNo)
                 Dim result As ExecutionResult = New ExecutionResult()
                 Dim posLinkTransactionR As New posLinkTransactionData
-                If initCreditCardTran.vTenderType = 0 Then 'if CreditCard
+                If initCreditCardTran.vTenderType = defineVariable.paymentTenderType.credit Then 'if CreditCard
                     Dim creditReq = buildCreditRequest(amountInfo, accountInfo, checkInfo, traceInfo, avsInfo, cashierInfo, commercialInfo, motoECommerce, restaurant, hostGateway, transactionBehavior, original,
                                                      multiMerchant, fleetCard, TransType.ADJUST)
                     Dim creditRsp = New Transaction.DoCreditRsp()
@@ -2987,7 +2987,7 @@ final:
                         posLinkTransactionR = GetResponse(creditRsp)
                     End If
 
-                ElseIf initCreditCardTran.vTenderType = 1 Then
+                ElseIf initCreditCardTran.vTenderType = defineVariable.paymentTenderType.debit Then
                     Dim debitReq = buildDebitRequest(amountInfo, accountInfo, checkInfo, traceInfo, avsInfo, cashierInfo, commercialInfo, motoECommerce, restaurant, hostGateway, transactionBehavior, original,
                                                      multiMerchant, fleetCard, TransType.ADJUST)
                     Dim debitR = New Transaction.DoDebitRsp()
