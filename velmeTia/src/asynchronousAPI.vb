@@ -315,7 +315,7 @@ Partial Public Class takeOrderFunction
                 isUpdateAlready = False
                 ' Food type codes are: 0 general, 3 cooking style, 2 request, 1 accessory. Any
                 ' other vType is ignored.
-                If tempFoodType.vType = 0 Then ' foodType
+                If tempFoodType.vType = defineVariable.foodType.dish Then ' foodType
                     For i = 0 To menuAllDishFoodTypeID.Count - 1
                         If tempFoodType.vFoodTypeID = menuAllDishFoodTypeID.Item(i).vFoodTypeID Then
                             menuAllDishFoodTypeID.Item(i) = tempFoodType
@@ -329,7 +329,7 @@ Partial Public Class takeOrderFunction
                         menuAllDishFoodTypeID.Add(tempFoodType)
                         intUpdateTotal = intUpdateTotal + 1
                     End If
-                ElseIf tempFoodType.vType = 3 Then 'cook style
+                ElseIf tempFoodType.vType = defineVariable.foodType.cookingStyle Then 'cook style
                     For i = 0 To menuCookingStyleFoodType.Count - 1
                         If tempFoodType.vFoodTypeID = menuCookingStyleFoodType.Item(i).vFoodTypeID Then
                             menuCookingStyleFoodType.Item(i) = tempFoodType
@@ -342,7 +342,7 @@ Partial Public Class takeOrderFunction
                         menuCookingStyleFoodType.Add(tempFoodType)
                         intUpdateTotal = intUpdateTotal + 1
                     End If
-                ElseIf tempFoodType.vType = 2 Then 'request
+                ElseIf tempFoodType.vType = defineVariable.foodType.request Then 'request
                     For i = 0 To menuRequestFoodType.Count - 1
                         If tempFoodType.vFoodTypeID = menuRequestFoodType.Item(i).vFoodTypeID Then
                             menuRequestFoodType.Item(i) = tempFoodType
@@ -357,7 +357,7 @@ Partial Public Class takeOrderFunction
                         intUpdateTotal = intUpdateTotal + 1
                     End If
 
-                ElseIf tempFoodType.vType = 1 Then 'accessary
+                ElseIf tempFoodType.vType = defineVariable.foodType.accessory Then 'accessary
                     For i = 0 To menuAccessoryFoodType.Count - 1
                         If tempFoodType.vFoodTypeID = menuAccessoryFoodType.Item(i).vFoodTypeID Then
                             menuAccessoryFoodType.Item(i) = tempFoodType
@@ -405,7 +405,7 @@ END_2:
                 isUpdateAlready = False
                 ' Sub-dish codes differ from the food type codes above: here 0 is accessory, 2
                 ' cooking style and 1 request. Any other vType is ignored.
-                If tempSubmenu.vType = 0 Then 'accessary
+                If tempSubmenu.vType = defineVariable.subDishType.accessory Then 'accessary
                     For i = 0 To menuAccessory.Count - 1
                         If tempSubmenu.vItemID = menuAccessory.Item(i).vItemID Then
                             menuAccessory.Item(i) = tempSubmenu
@@ -419,7 +419,7 @@ END_2:
                         menuAccessory.Add(tempSubmenu)
                         intUpdateTotal = intUpdateTotal + 1
                     End If
-                ElseIf tempSubmenu.vType = 2 Then 'cook stysle
+                ElseIf tempSubmenu.vType = defineVariable.subDishType.cookingStyle Then 'cook stysle
                     For i = 0 To menuCookingStyle.Count - 1
                         If tempSubmenu.vItemID = menuCookingStyle.Item(i).vItemID Then
                             menuCookingStyle.Item(i) = tempSubmenu
@@ -434,7 +434,7 @@ END_2:
                         intUpdateTotal = intUpdateTotal + 1
                     End If
 
-                ElseIf tempSubmenu.vType = 1 Then 'request
+                ElseIf tempSubmenu.vType = defineVariable.subDishType.request Then 'request
                     For i = 0 To menuRequest.Count - 1
                         If tempSubmenu.vItemID = menuRequest.Item(i).vItemID Then
                             menuRequest.Item(i) = tempSubmenu

@@ -1335,7 +1335,7 @@ Public Class order
             End If
             For intLoopSubDish As Integer = 0 To vDish(intLoopDish).vSubDish.Count - 1
                 'booking 2888
-                If vDish(intLoopDish).vSubDish(intLoopSubDish).vType = 1 Then
+                If vDish(intLoopDish).vSubDish(intLoopSubDish).vType = defineVariable.subDishType.request Then
                     ' Item-discount sub-dishes have their price recomputed against the current
                     ' parent, so the discount follows any change in price or quantity. Their
                     ' absolute values are accumulated for totalItemDiscount.
@@ -1619,7 +1619,7 @@ Public Class order
     End Sub
     Public Function isContainDiscountInDish(ByVal initOrderDish As orderDish) As Boolean
         For Each loopItem As orderSubDish In initOrderDish.vSubDish
-            If loopItem.vType = 1 Then
+            If loopItem.vType = defineVariable.subDishType.request Then
                 If takeOrderFunction.isDiscountItem(loopItem.vItemID) = True Then
                     Return True
                 End If
@@ -1825,7 +1825,7 @@ Public Class order
                 For Each tmpLp As orderSubDish In selDish.vSubDish
                     ' The inner loop keeps the last matching type-2 discount of each dish. At most
                     ' one line per dish is removed per call.
-                    If tmpLp.vType = 1 Then
+                    If tmpLp.vType = defineVariable.subDishType.request Then
                         If takeOrderFunction.isDiscountItem(tmpLp.vItemID) = True Then
                             If takeOrderFunction.getDiscountType(tmpLp.vComment) = typeDiscount.preferredAccountDisc Then
                                 tmpDishSubDishDisc = tmpLp
@@ -1885,7 +1885,7 @@ Public Class order
                 tmpDishSubDishDisc = New orderSubDish
                 'booking 2888
                 For Each tmpLp As orderSubDish In selDish.vSubDish
-                    If tmpLp.vType = 1 Then
+                    If tmpLp.vType = defineVariable.subDishType.request Then
                         If takeOrderFunction.isDiscountItem(tmpLp.vItemID) = True Then
                             If takeOrderFunction.getDiscountType(tmpLp.vComment) = typeDiscount.preferredAccountDiscAppe Then
                                 tmpDishSubDishDisc = tmpLp
@@ -2749,7 +2749,7 @@ Public Class order
         Dim tmpPrepaidPaidByValue As String = ""
         For Each lp As orderDish In vDish
             For Each subDishLp As orderSubDish In lp.vSubDish
-                If subDishLp.vType = 1 And subDishLp.vItemID.Contains("<Disc>Disc</Disc>") = True Then
+                If subDishLp.vType = defineVariable.subDishType.request And subDishLp.vItemID.Contains("<Disc>Disc</Disc>") = True Then
                     If subDishLp.isOverideDiscountByAdvanceSetting() = True Then
                         'Jan 21, 2023
                         tmpPrepaidPaidByValue = posCommonApi.getSingleTagXml(subDishLp.getIsOverideDiscountByAdvanceSettingXml, initPrepaidPaidByValue)

@@ -372,7 +372,7 @@ Public Class orderDish
     Public Function getAccessoryCount() As Integer
         Dim initAccessoryCount As Integer = 0
         For Each orderSubDish As orderSubDish In subDish
-            If orderSubDish.vType = 0 Then
+            If orderSubDish.vType = defineVariable.subDishType.accessory Then
                 initAccessoryCount = initAccessoryCount + orderSubDish.vQuantity
             End If
         Next
@@ -381,7 +381,7 @@ Public Class orderDish
     Public Function getAccessoryQuantityCount() As Double
         Dim initAccessoryQuantityCount As Double = 0
         For Each orderSubDish As orderSubDish In subDish
-            If orderSubDish.vType = 0 Then
+            If orderSubDish.vType = defineVariable.subDishType.accessory Then
                 initAccessoryQuantityCount = initAccessoryQuantityCount + orderSubDish.vQuantity
             End If
         Next
@@ -393,7 +393,7 @@ Public Class orderDish
     Public Function getCookingStyleQuantityCount() As Double
         Dim initCookingStyleQuantityCount As Double = 0
         For Each orderSubDish As orderSubDish In subDish
-            If orderSubDish.vType = 2 Then
+            If orderSubDish.vType = defineVariable.subDishType.cookingStyle Then
                 initCookingStyleQuantityCount = initCookingStyleQuantityCount + orderSubDish.vQuantity
             End If
         Next
@@ -966,7 +966,7 @@ Public Class orderDish
     ''' </summary>
     Public Sub setDiscountQtyAsOrderItem()
         For Each xOrderSubDish As orderSubDish In subDish
-            If xOrderSubDish.vType = 1 Then
+            If xOrderSubDish.vType = defineVariable.subDishType.request Then
                 If takeOrderFunction.isDiscountItem(xOrderSubDish.vItemID) = True Then
                     Dim discInfo As String = xOrderSubDish.getOriginalDisc()
                     ' A percentage discount, or one with no original value, is left as it is

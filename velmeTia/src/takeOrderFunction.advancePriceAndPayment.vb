@@ -42,7 +42,7 @@ Partial Public Class takeOrderFunction
                     If quantity <> "" Then result = result & quantity
                     ' For type-2 sub dishes, the cooking-style action name is placed directly
                     ' before the sub dish name with no space between them.
-                    If eachSubDish.vType = 2 Then result = result & getCookingStyleActionName(eachSubDish.vCookingStyleAction, initLang).Trim
+                    If eachSubDish.vType = defineVariable.subDishType.cookingStyle Then result = result & getCookingStyleActionName(eachSubDish.vCookingStyleAction, initLang).Trim
                     result = result & getSubDishName(eachSubDish, initLang)
 
                     'Upcharge item
@@ -67,7 +67,7 @@ Partial Public Class takeOrderFunction
                     End If
                     If quantity <> "" Then result = result & quantity
 
-                    If eachSubDish.vType = 2 Then result = result & getCookingStyleActionName(eachSubDish.vCookingStyleAction, initLang).Trim
+                    If eachSubDish.vType = defineVariable.subDishType.cookingStyle Then result = result & getCookingStyleActionName(eachSubDish.vCookingStyleAction, initLang).Trim
                     result = result & getSubDishName(eachSubDish, initLang)
                     'Upcharge item
                     If eachSubDish.vPrice = 0 Then
@@ -262,7 +262,7 @@ Partial Public Class takeOrderFunction
         End If
 
         'IsUseCookingStylePrice
-        If (defineVariable.restaurant.vIsUseCookingStylePrice And initMenuSubDish.vType = 2) Then
+        If (defineVariable.restaurant.vIsUseCookingStylePrice And initMenuSubDish.vType = defineVariable.subDishType.cookingStyle) Then
             Select Case initCookingStyleAction
                 Case 4  'Missed upcharge: Need show cooking style price
                     result = initMenuSubDish.vDishPrice(defineVariable.ItemPrice.MisCharge)

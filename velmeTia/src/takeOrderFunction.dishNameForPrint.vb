@@ -420,11 +420,11 @@ Partial Public Class takeOrderFunction
                 ' Type 0 is an accessory with size, 1 a request and 2 a cooking style; any other
                 ' type gives "".
                 Select Case orderSubDish.vType
-                    Case 0
+                    Case defineVariable.subDishType.accessory
                         result = " ".PadLeft(8, " ") + getWithName(initLang) + " " + subQuantity.ToString + " " + getDishSizeName(orderSubDish.vSize, initLang).Trim() + subName
-                    Case 1
+                    Case defineVariable.subDishType.request
                         result = " ".PadLeft(8, " ") + getRequestName(initLang) + " " + subQuantity.ToString + " " + subName
-                    Case 2
+                    Case defineVariable.subDishType.cookingStyle
                         ' The action name carries its own trailing space, so no separator is added
                         ' before the name.
                         result = " ".PadLeft(8, " ") + subQuantity.ToString + " " + getCookingStyleActionName(orderSubDish.vCookingStyleAction, initLang) + subName
@@ -433,15 +433,15 @@ Partial Public Class takeOrderFunction
             Else
 
                 Select Case orderSubDish.vType
-                    Case 0
+                    Case defineVariable.subDishType.accessory
                         subName = getAccessoryName(orderSubDish.vItemID.ToString, initLang)
                         result = " ".PadLeft(8, " ") + getWithName(initLang) + " " + subQuantity.ToString + " " + getDishSizeName(orderSubDish.vSize, initLang).Trim() + subName
-                    Case 1
+                    Case defineVariable.subDishType.request
                         ' This overload looks up the request by ID and passes the sub-dish, so a
                         ' discount request reads its type from the sub-dish comment.
                         subName = getRequestName(orderSubDish.vItemID.ToString, initLang, initSubDish)
                         result = " ".PadLeft(8, " ") + getRequestName(initLang) + " " + subQuantity.ToString + " " + subName
-                    Case 2
+                    Case defineVariable.subDishType.cookingStyle
                         subName = getCookingStyleName(orderSubDish.vItemID.ToString, initLang)
                         result = " ".PadLeft(8, " ") + subQuantity.ToString + " " + getCookingStyleActionName(orderSubDish.vCookingStyleAction, initLang) + subName
                 End Select
@@ -451,23 +451,23 @@ Partial Public Class takeOrderFunction
             If donotShowOnlyOneQt Then
                 If subName <> "" Then
                     Select Case orderSubDish.vType
-                        Case 0
+                        Case defineVariable.subDishType.accessory
                             result = " ".PadLeft(8, " ") + getWithName(initLang) + " " + getDishSizeName(orderSubDish.vSize, initLang).Trim() + subName
-                        Case 1
+                        Case defineVariable.subDishType.request
                             result = " ".PadLeft(8, " ") + getRequestName(initLang) + " " + subName
-                        Case 2
+                        Case defineVariable.subDishType.cookingStyle
                             result = " ".PadLeft(8, " ") + getCookingStyleActionName(orderSubDish.vCookingStyleAction, initLang) + subName
                     End Select
 
                 Else
                     Select Case orderSubDish.vType
-                        Case 0
+                        Case defineVariable.subDishType.accessory
                             subName = getAccessoryName(orderSubDish.vItemID.ToString, initLang)
                             result = " ".PadLeft(8, " ") + getWithName(initLang) + " " + getDishSizeName(orderSubDish.vSize, initLang).Trim() + subName
-                        Case 1
+                        Case defineVariable.subDishType.request
                             subName = getRequestName(orderSubDish.vItemID.ToString, initLang, initSubDish)
                             result = " ".PadLeft(8, " ") + getRequestName(initLang) + " " + subName
-                        Case 2
+                        Case defineVariable.subDishType.cookingStyle
                             subName = getCookingStyleName(orderSubDish.vItemID.ToString, initLang)
                             result = " ".PadLeft(8, " ") + getCookingStyleActionName(orderSubDish.vCookingStyleAction, initLang) + subName
                     End Select

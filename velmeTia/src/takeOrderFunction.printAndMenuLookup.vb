@@ -195,11 +195,11 @@ Partial Public Class takeOrderFunction
         Dim strReturn As String = initSubDish.vItemID
 
         Select Case initSubDish.vType
-            Case 0
+            Case defineVariable.subDishType.accessory
                 strReturn = getAccessoryName(initSubDish.vItemID, initLang)
-            Case 2
+            Case defineVariable.subDishType.cookingStyle
                 strReturn = getCookingStyleName(initSubDish.vItemID, initLang)
-            Case 1
+            Case defineVariable.subDishType.request
                 strReturn = getRequestName(initSubDish.vItemID, initLang, initSubDish)
         End Select
 
