@@ -435,7 +435,7 @@ Partial Public Class dbService
         command.CommandType = CommandType.Text
         command.Connection = connection
 
-        Dim avListing As New printerInfo
+        Dim importedPrinter As New printerInfo
         Dim count As Integer = 0
         ' The trailing $ addresses the worksheet named menuDish inside the Excel 8.0 workbook.
         command.CommandText = "SELECT distinct printToWhere FROM [menuDish$]"
@@ -447,8 +447,8 @@ Partial Public Class dbService
             qualifyParameterDBCommand(command)
             dbReader = command.ExecuteReader(CommandBehavior.Default)
             While dbReader.Read
-                avListing = New printerInfo
-                With avListing
+                importedPrinter = New printerInfo
+                With importedPrinter
                     .vID = buildNewID(count, "")
                     .vIndex = valDB(dbReader("printToWhere"), 0)
                     .vDescription = "Printer No" & .vIndex
@@ -458,7 +458,7 @@ Partial Public Class dbService
                 ' count grows for every printer read, so each buildNewID call gets a different
                 ' sequence number within this import.
                 count += 1
-                addNewSinglePrinter(avListing, False)
+                addNewSinglePrinter(importedPrinter, False)
             End While
             dbReader.Close()
         Catch ex As Exception
@@ -488,7 +488,7 @@ Partial Public Class dbService
         command = connection.CreateCommand
         command.CommandType = CommandType.Text
         command.Connection = connection
-        Dim avListing As New menuFoodType
+        Dim importedFoodType As New menuFoodType
         command.CommandText = "SELECT * FROM [menuDish$]"
         Dim previousConnectionState As ConnectionState = connection.State
         Try
@@ -498,8 +498,8 @@ Partial Public Class dbService
             qualifyParameterDBCommand(command)
             dbReader = command.ExecuteReader(CommandBehavior.Default)
             While dbReader.Read
-                avListing = New menuFoodType
-                With avListing
+                importedFoodType = New menuFoodType
+                With importedFoodType
                     .vFoodTypeID = dbReader("foodTypeID").ToString
                     ' Two entries are added first so that indexes 0 and 1 exist before the
                     ' optional name columns overwrite them.
@@ -550,9 +550,9 @@ Partial Public Class dbService
                     End If
                 End With
 
-                If avListing.vFoodTypeID <> "" Then
-                    If isFoodTypeExist(avListing.vFoodTypeID, False) = False Then
-                        addNewFoodType(avListing, False)
+                If importedFoodType.vFoodTypeID <> "" Then
+                    If isFoodTypeExist(importedFoodType.vFoodTypeID, False) = False Then
+                        addNewFoodType(importedFoodType, False)
                     End If
                 End If
 
@@ -584,7 +584,7 @@ Partial Public Class dbService
         command = connection.CreateCommand
         command.CommandType = CommandType.Text
         command.Connection = connection
-        Dim avListing As New menuFoodType
+        Dim importedFoodType As New menuFoodType
         command.CommandText = "SELECT distinct foodTypeID,type,foodTypeIndex FROM [menuSubDish$]"
         Dim previousConnectionState As ConnectionState = connection.State
         Try
@@ -594,8 +594,8 @@ Partial Public Class dbService
             qualifyParameterDBCommand(command)
             dbReader = command.ExecuteReader(CommandBehavior.Default)
             While dbReader.Read
-                avListing = New menuFoodType
-                With avListing
+                importedFoodType = New menuFoodType
+                With importedFoodType
                     ' With initIsKeepSameFoodTypeID False, each index gets its own category. For
                     ' example, ID "A" with index "2" becomes "A-2" before getFormatID.
                     If initIsKeepSameFoodTypeID = True Then
@@ -628,8 +628,8 @@ Partial Public Class dbService
 
                 ' Every non-empty ID is passed to addNewFoodType without an existence check,
                 ' unlike the menuDish import.
-                If avListing.vFoodTypeID <> "" Then
-                    addNewFoodType(avListing, False)
+                If importedFoodType.vFoodTypeID <> "" Then
+                    addNewFoodType(importedFoodType, False)
                 End If
 
             End While
