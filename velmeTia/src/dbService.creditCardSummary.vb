@@ -30,7 +30,7 @@ Partial Public Class dbService
 
         ' The state is captured before Open so that Finally closes the connection only when it was
         ' closed beforehand.
-        Dim x As ConnectionState = conTrn.State
+        Dim previousConnectionState As ConnectionState = conTrn.State
 
         Try
             If conTrn.State = ConnectionState.Closed Then
@@ -56,7 +56,7 @@ Partial Public Class dbService
             falseCount = -1
             displayError(ex, defineVariable.errorType.sql, False, "", True)
         Finally
-            If x = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 conTrn.Close()
             End If
         End Try
@@ -113,7 +113,7 @@ Partial Public Class dbService
         sb.Append(" group by accountCardType")
 
         cmdTrn.CommandText = sb.ToString
-        Dim x As ConnectionState = conTran.State
+        Dim previousConnectionState As ConnectionState = conTran.State
         Try
             If conTran.State = ConnectionState.Closed Then
                 conTran.Open()
@@ -136,7 +136,7 @@ Partial Public Class dbService
             tmpList = New List(Of returnData)
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
-            If x = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 conTran.Close()
             End If
         End Try
@@ -178,7 +178,7 @@ Partial Public Class dbService
         sb.Append(" group by accountCardType")
 
         cmdTrn.CommandText = sb.ToString
-        Dim x As ConnectionState = conTran.State
+        Dim previousConnectionState As ConnectionState = conTran.State
         Try
             If conTran.State = ConnectionState.Closed Then
                 conTran.Open()
@@ -200,7 +200,7 @@ Partial Public Class dbService
             tmpList = New List(Of returnData)
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
-            If x = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 conTran.Close()
             End If
         End Try
@@ -250,7 +250,7 @@ Partial Public Class dbService
             cmdTrn.CommandText = strSql.ToString
         End If
 
-        Dim x As ConnectionState = conTran.State
+        Dim previousConnectionState As ConnectionState = conTran.State
         Try
             If conTran.State = ConnectionState.Closed Then
                 conTran.Open()
@@ -333,7 +333,7 @@ Partial Public Class dbService
             tmpList = New List(Of creditCardTran)
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
-            If x = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 conTran.Close()
             End If
         End Try
@@ -378,7 +378,7 @@ Partial Public Class dbService
         cmdTrn.CommandText = strSql.ToString
 
 
-        Dim x As ConnectionState = conTran.State
+        Dim previousConnectionState As ConnectionState = conTran.State
         Try
             If conTran.State = ConnectionState.Closed Then
                 conTran.Open()
@@ -397,7 +397,7 @@ Partial Public Class dbService
         Catch ex As Exception
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
-            If x = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 conTran.Close()
             End If
         End Try
@@ -431,7 +431,7 @@ Partial Public Class dbService
         strSql.Append(" order by creditSeq ASC")
 
         cmdTrn.CommandText = strSql.ToString
-        Dim x As ConnectionState = conTran.State
+        Dim previousConnectionState As ConnectionState = conTran.State
         Try
             If conTran.State = ConnectionState.Closed Then
                 conTran.Open()
@@ -502,7 +502,7 @@ Partial Public Class dbService
             tmpList = New List(Of creditCardTran)
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
-            If x = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 conTran.Close()
             End If
         End Try
@@ -537,7 +537,7 @@ Partial Public Class dbService
         strSql.Append(" order by Cast(serverID as int) ASC")
 
         cmdTrn.CommandText = strSql.ToString
-        Dim x As ConnectionState = conTran.State
+        Dim previousConnectionState As ConnectionState = conTran.State
         Try
             If conTran.State = ConnectionState.Closed Then
                 conTran.Open()
@@ -554,7 +554,7 @@ Partial Public Class dbService
             tmpList = New List(Of String)
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
-            If x = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 conTran.Close()
             End If
         End Try
@@ -590,7 +590,7 @@ Partial Public Class dbService
         cmdParameterAdd("@transactionType4", DbType.String, trantypeAliPay, cmdTrn)
 
         cmdTrn.CommandText = sb.ToString
-        Dim x As ConnectionState = conTran.State
+        Dim previousConnectionState As ConnectionState = conTran.State
         Try
             If conTran.State = ConnectionState.Closed Then
                 conTran.Open()
@@ -610,7 +610,7 @@ Partial Public Class dbService
             tmpAct = New returnData
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
-            If x = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 conTran.Close()
             End If
         End Try
@@ -639,7 +639,7 @@ Partial Public Class dbService
         cmdParameterAdd("@transactionType3", DbType.String, trantypeAliPay, cmdTrn)
 
         cmdTrn.CommandText = sb.ToString
-        Dim x As ConnectionState = conTran.State
+        Dim previousConnectionState As ConnectionState = conTran.State
         Try
             If conTran.State = ConnectionState.Closed Then
                 conTran.Open()
@@ -657,7 +657,7 @@ Partial Public Class dbService
             tmpAct = New returnData
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
-            If x = ConnectionState.Closed Then
+            If previousConnectionState = ConnectionState.Closed Then
                 conTran.Close()
             End If
         End Try

@@ -61,7 +61,7 @@ Partial Public Class dbService
         command.CommandText = sqlStr.ToString
 
         ' The connection is closed in Finally only if it was closed before this method opened it.
-        Dim oraDBState = connection.State
+        Dim previousConnectionState = connection.State
         Try
             If connection.State = ConnectionState.Closed Then connection.Open()
             Call qualifyParameterDBCommand(command)
@@ -92,7 +92,7 @@ Partial Public Class dbService
             ItemList = New List(Of refund)
             displayError(ex, defineVariable.errorType.application, True, "", True)
         Finally
-            If oraDBState = ConnectionState.Closed Then connection.Close()
+            If previousConnectionState = ConnectionState.Closed Then connection.Close()
         End Try
 
         Return ItemList
@@ -141,7 +141,7 @@ Partial Public Class dbService
         End If
         command.CommandText = sqlStr.ToString
 
-        Dim oraDBState = connection.State
+        Dim previousConnectionState = connection.State
         Try
             If connection.State = ConnectionState.Closed Then connection.Open()
             Call qualifyParameterDBCommand(command)
@@ -162,7 +162,7 @@ Partial Public Class dbService
             displayError(ex, defineVariable.errorType.application, True, "", True)
 
         Finally
-            If oraDBState = ConnectionState.Closed Then connection.Close()
+            If previousConnectionState = ConnectionState.Closed Then connection.Close()
         End Try
 
         Return itemDataX
@@ -192,7 +192,7 @@ Partial Public Class dbService
         sqlStatement = sqlStr.ToString
         command.CommandText = sqlStatement
 
-        Dim oraDBState = connection.State
+        Dim previousConnectionState = connection.State
         Try
             If connection.State = ConnectionState.Closed Then connection.Open()
 
@@ -200,7 +200,7 @@ Partial Public Class dbService
         Catch ex As Exception
             isError = True
         Finally
-            If oraDBState = ConnectionState.Closed Then connection.Close()
+            If previousConnectionState = ConnectionState.Closed Then connection.Close()
         End Try
         If isError = True Then
             Return False
@@ -229,7 +229,7 @@ Partial Public Class dbService
         ' 0 removes the time limit, so a large purge is not cut off partway.
         command.CommandTimeout = 0
 
-        Dim oraDBState = connection.State
+        Dim previousConnectionState = connection.State
         ' Opening the connection and starting the transaction happen outside the Try. A failure
         ' there reaches the caller as an exception instead of False.
         If connection.State = ConnectionState.Closed Then connection.Open()
@@ -255,7 +255,7 @@ Partial Public Class dbService
             displayError(ex, defineVariable.errorType.sql, True, "", True)
             Return False
         Finally
-            If oraDBState = ConnectionState.Closed Then connection.Close()
+            If previousConnectionState = ConnectionState.Closed Then connection.Close()
         End Try
 
     End Function
@@ -309,7 +309,7 @@ Partial Public Class dbService
         End If
 
         command.CommandText = sqlStr.ToString
-        Dim oraDBState = connection.State
+        Dim previousConnectionState = connection.State
         Try
             If connection.State = ConnectionState.Closed Then connection.Open()
 
@@ -326,7 +326,7 @@ Partial Public Class dbService
             displayError(ex, defineVariable.errorType.sql, initIsShowMsg, "", True)
             Return False
         Finally
-            If oraDBState = ConnectionState.Closed Then connection.Close()
+            If previousConnectionState = ConnectionState.Closed Then connection.Close()
         End Try
 
 
@@ -379,7 +379,7 @@ Partial Public Class dbService
         End With
 
         command.CommandText = sqlStr.ToString
-        Dim oraDBState = connection.State
+        Dim previousConnectionState = connection.State
         Try
             If connection.State = ConnectionState.Closed Then connection.Open()
             Call qualifyParameterDBCommand(command)
@@ -391,7 +391,7 @@ Partial Public Class dbService
             ' Any failure returns False without showing an error.
             Return False
         Finally
-            If oraDBState = ConnectionState.Closed Then connection.Close()
+            If previousConnectionState = ConnectionState.Closed Then connection.Close()
         End Try
 
     End Function
@@ -415,7 +415,7 @@ Partial Public Class dbService
         End If
 
         command.CommandText = sqlStr.ToString
-        Dim oraDBState = connection.State
+        Dim previousConnectionState = connection.State
         Try
             If connection.State = ConnectionState.Closed Then connection.Open()
             Call qualifyParameterDBCommand(command)
@@ -428,7 +428,7 @@ Partial Public Class dbService
             displayError(ex, defineVariable.errorType.sql, True, "", True)
             Return False
         Finally
-            If oraDBState = ConnectionState.Closed Then connection.Close()
+            If previousConnectionState = ConnectionState.Closed Then connection.Close()
         End Try
 
     End Function
@@ -451,7 +451,7 @@ Partial Public Class dbService
         End If
 
         command.CommandText = sqlStr.ToString
-        Dim oraDBState = connection.State
+        Dim previousConnectionState = connection.State
         Try
             If connection.State = ConnectionState.Closed Then connection.Open()
             Call qualifyParameterDBCommand(command)
@@ -464,7 +464,7 @@ Partial Public Class dbService
             displayError(ex, defineVariable.errorType.sql, True, "", True)
             Return False
         Finally
-            If oraDBState = ConnectionState.Closed Then connection.Close()
+            If previousConnectionState = ConnectionState.Closed Then connection.Close()
         End Try
 
     End Function
@@ -517,7 +517,7 @@ Partial Public Class dbService
         sqlStr.AppendLine(" order by invIngredient.name1 ASC")
         command.CommandText = sqlStr.ToString
 
-        Dim oraDBState = connection.State
+        Dim previousConnectionState = connection.State
         Try
             If connection.State = ConnectionState.Closed Then connection.Open()
             Call qualifyParameterDBCommand(command)
@@ -572,7 +572,7 @@ Partial Public Class dbService
             ' ingredients exist.
             ItemList = New List(Of invIngredient)
         Finally
-            If oraDBState = ConnectionState.Closed Then connection.Close()
+            If previousConnectionState = ConnectionState.Closed Then connection.Close()
         End Try
 
         Return ItemList
@@ -602,7 +602,7 @@ Partial Public Class dbService
 
         command.CommandText = sqlStr.ToString
 
-        Dim oraDBState = connection.State
+        Dim previousConnectionState = connection.State
         Try
             If connection.State = ConnectionState.Closed Then connection.Open()
             Call qualifyParameterDBCommand(command)
@@ -630,7 +630,7 @@ Partial Public Class dbService
         Catch ex As Exception
             ItemList = New List(Of autoGeneratorReport)
         Finally
-            If oraDBState = ConnectionState.Closed Then connection.Close()
+            If previousConnectionState = ConnectionState.Closed Then connection.Close()
         End Try
 
         Return ItemList
@@ -668,7 +668,7 @@ Partial Public Class dbService
 
         command.CommandText = sqlStr.ToString
 
-        Dim oraDBState = connection.State
+        Dim previousConnectionState = connection.State
         Try
             If connection.State = ConnectionState.Closed Then connection.Open()
             Call qualifyParameterDBCommand(command)
@@ -695,7 +695,7 @@ Partial Public Class dbService
             ItemList = New List(Of autoGeneratorReport)
             displayError(ex, defineVariable.errorType.sql, True, "", True)
         Finally
-            If oraDBState = ConnectionState.Closed Then connection.Close()
+            If previousConnectionState = ConnectionState.Closed Then connection.Close()
         End Try
 
         Return ItemList
@@ -742,7 +742,7 @@ Partial Public Class dbService
         End With
 
         command.CommandText = sqlStr.ToString
-        Dim oraDBState = connection.State
+        Dim previousConnectionState = connection.State
         Try
             If connection.State = ConnectionState.Closed Then connection.Open()
             Call qualifyParameterDBCommand(command)
@@ -753,7 +753,7 @@ Partial Public Class dbService
         Catch ex As Exception
             Return False
         Finally
-            If oraDBState = ConnectionState.Closed Then connection.Close()
+            If previousConnectionState = ConnectionState.Closed Then connection.Close()
         End Try
 
     End Function
