@@ -56,15 +56,15 @@ namespace solvaRa.Views
 		private async Task takeItemAction(object initObject)
 		{
 			velmeTia.misc tmpO = (velmeTia.misc)initObject;
-			if (localType == 6)
+			if (localType == (int)passDataBindingContext.PassDataType.InputPickupOptional1)
 			{
 				globalVariable.currentOrder.setPickupOptional1(tmpO.vName[0]);
 			}
-			else if (localType == 7)
+			else if (localType == (int)passDataBindingContext.PassDataType.InputDeliveryOptional1)
 			{
 				globalVariable.currentOrder.setDeliveryOptional1(tmpO.vName[0]);
 			}
-			else if (localType == 8)
+			else if (localType == (int)passDataBindingContext.PassDataType.InputStayOptional1)
 			{
 				globalVariable.currentOrder.setStayOptional1(tmpO.vName[0]);
 			}
