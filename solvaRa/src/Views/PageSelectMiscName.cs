@@ -26,7 +26,7 @@ namespace solvaRa.Views
 
 			gvItem.ItemsSource = listItemDisplay;
 			gvItem.ItemsLayout = new GridItemsLayout(2, ItemsLayoutOrientation.Vertical);
-			gvItem.SelectionChanged += GvTable_SelectionChanged;
+			gvItem.SelectionChanged += GvItem_SelectionChanged;
 		}
 
 		private async void ImgBtnGoBack_itemClick(object sender, EventArgs e)
@@ -42,12 +42,12 @@ namespace solvaRa.Views
 			imgBtnGoBack.IsEnabled = true;
 		}
 
-		private async void GvTable_SelectionChanged(object sender, SelectionChangedEventArgs e)
+		private async void GvItem_SelectionChanged(object sender, SelectionChangedEventArgs e)
 		{
 			if (gvItem.SelectedItem != null)
 			{
-				var tmpP = (itemDisplay)gvItem.SelectedItem;
-				await takeItemAction(tmpP.vObjItem);
+				var selectedItem = (itemDisplay)gvItem.SelectedItem;
+				await takeItemAction(selectedItem.vObjItem);
 				gvItem.SelectedItem = null;
 			}
 		}
@@ -55,18 +55,18 @@ namespace solvaRa.Views
 
 		private async Task takeItemAction(object initObject)
 		{
-			velmeTia.misc tmpO = (velmeTia.misc)initObject;
+			velmeTia.misc selectedMisc = (velmeTia.misc)initObject;
 			if (localType == (int)passDataBindingContext.PassDataType.InputPickupOptional1)
 			{
-				globalVariable.currentOrder.setPickupOptional1(tmpO.vName[0]);
+				globalVariable.currentOrder.setPickupOptional1(selectedMisc.vName[0]);
 			}
 			else if (localType == (int)passDataBindingContext.PassDataType.InputDeliveryOptional1)
 			{
-				globalVariable.currentOrder.setDeliveryOptional1(tmpO.vName[0]);
+				globalVariable.currentOrder.setDeliveryOptional1(selectedMisc.vName[0]);
 			}
 			else if (localType == (int)passDataBindingContext.PassDataType.InputStayOptional1)
 			{
-				globalVariable.currentOrder.setStayOptional1(tmpO.vName[0]);
+				globalVariable.currentOrder.setStayOptional1(selectedMisc.vName[0]);
 			}
 			await globalVariable.gotoPageChooseItem();
 		}
