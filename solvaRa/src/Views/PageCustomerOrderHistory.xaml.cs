@@ -280,7 +280,6 @@ namespace solvaRa.Views
                         localdgRow.vID = posCommonApi.buildNewID(defineVariable.rstTerminalInfo.vTerminalNo.ToString(), "r");
                         listOrderDisplay.Add(localSeparateDgRow);
                         localOldCategory = localCategory;
-                        localCategory = localCategory;
                     }
 
                     if (localOrder.vDish[dt].vStatus.ToString() == defineVariable.statusSendToKitchen)

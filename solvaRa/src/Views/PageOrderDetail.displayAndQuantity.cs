@@ -90,7 +90,6 @@ namespace solvaRa.Views
                         listOrderDisplay.Add(localCurObj2);
 
                         localTempCat = localCategory;
-                        localCategory = localCategory;
                     }
 
                     if (globalVariable.currentOrder.vDish[i].vStatus.ToString() == "Sent")
