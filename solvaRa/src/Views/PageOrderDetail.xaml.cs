@@ -206,7 +206,7 @@ namespace solvaRa.Views
                 await this.DisplayAlert("Coupon", "Coupon was in used", "Ok"); 
                 return;
             } 
-            if(globalVariable.currentOrder.getCouponType()==3) {
+            if(globalVariable.currentOrder.getCouponType()==(int)defineVariable.typeCoupon.rewardReedemCoupon) {
                 await this.DisplayAlert("Redeem Point", "The order was redeem already", "Ok");
                 return;
             }
@@ -270,7 +270,7 @@ namespace solvaRa.Views
         }
         private async Task couponButton()
         {
-            if(globalVariable.currentOrder.getCouponType()==3) { 
+            if(globalVariable.currentOrder.getCouponType()==(int)defineVariable.typeCoupon.rewardReedemCoupon) { 
                 await this.DisplayAlert("Coupon", "Reward Redeem Coupon was in used", "Ok");
                 return;
             }
@@ -282,7 +282,7 @@ namespace solvaRa.Views
                     globalVariable.currentOrder.vCouponRate = 0;
                     globalVariable.currentOrder.vCoupon = 0;
                     globalVariable.currentOrder.vIsCouponByPercent = false;
-                    globalVariable.currentOrder.setCouponType(0);
+                    globalVariable.currentOrder.setCouponType((int)defineVariable.typeCoupon.regularCoupon);
                     globalVariable.currentOrder.calculateOrder();
                     displayOrderTotalDetail();
                 }
@@ -297,7 +297,7 @@ namespace solvaRa.Views
                         globalVariable.currentOrder.vCouponRate = tempItemDeduct.vAmountRate;
                         globalVariable.currentOrder.vCouponID = tempItemDeduct.vItemID;
                         globalVariable.currentOrder.vIsCouponByPercent = tempItemDeduct.vIsPercentage;
-                        globalVariable.currentOrder.setCouponType(1);
+                        globalVariable.currentOrder.setCouponType((int)defineVariable.typeCoupon.CouponID);
                         globalVariable.currentOrder.calculateOrder();
                         displayOrderTotalDetail();
                     }
