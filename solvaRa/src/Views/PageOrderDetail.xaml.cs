@@ -291,7 +291,7 @@ namespace solvaRa.Views
                 string couponName = await this.DisplayPromptAsync("Coupon", "Please enter coupon code", "Ok", "Cancel","Enter Coupon Code Here",-1,null, globalVariable.currentOrder.vCouponID) ;
                 if (couponName == null) couponName = "";
                 if (couponName != "") {
-                    itemDeduct tempItemDeduct = await globalVariable.posWcf.getItemDeduct(couponName, 1, "", defineVariable.restaurant.vWebOrderTimeZone, defineVariable.restaurant.vStoreID);
+                    itemDeduct tempItemDeduct = await globalVariable.posWcf.getItemDeduct(couponName, (int)defineVariable.itemDeductType.coupon, "", defineVariable.restaurant.vWebOrderTimeZone, defineVariable.restaurant.vStoreID);
                     if (tempItemDeduct.vID != "") {
                         globalVariable.currentOrder.vCoupon = tempItemDeduct.vAmount;
                         globalVariable.currentOrder.vCouponRate = tempItemDeduct.vAmountRate;

@@ -98,7 +98,7 @@ namespace solvaRa.Views
                     listItemDisplay.Add(tempDisplay);
                 }
             }
-            List<itemDeduct> lstCoupon = await globalVariable.posWcf.getListOfCoupon(1, "", "", defineVariable.restaurant.vWebOrderTimeZone);
+            List<itemDeduct> lstCoupon = await globalVariable.posWcf.getListOfCoupon((int)defineVariable.itemDeductType.coupon, "", "", defineVariable.restaurant.vWebOrderTimeZone);
             foreach (itemDeduct coupon in lstCoupon)
             {
                 tempDisplay = new itemDisplay(coupon, 90, 90, "", 90, 90, false, null, "logo.png");
