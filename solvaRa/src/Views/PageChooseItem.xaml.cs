@@ -341,7 +341,7 @@ namespace solvaRa.Views
 
             //修正第一次使用這餐廳, 而且Order裡沒有Coupon, 客戶第一次購物
             if (globalVariable.currentOrder.vCoupon == 0 && defineVariable.restaurant.vIsFirstOrderUseCouponForNewUser) {
-                if (globalVariable.currentOrder.getCouponType() != 17 && await globalVariable.posWcf.getWebLoginUserNumOfComing(globalVariable.globleLoginUserInfo.vLoginID) == 0) {
+                if (globalVariable.currentOrder.getCouponType() != (int)defineVariable.typeCoupon.firstOrderCouponForNewUser && await globalVariable.posWcf.getWebLoginUserNumOfComing(globalVariable.globleLoginUserInfo.vLoginID) == 0) {
                     takeOrderFunction.setFirstOrderUseCouponFOrNewUser(ref globalVariable.currentOrder, defineVariable.restaurant);
                 }
             }

@@ -76,7 +76,7 @@ namespace solvaRa.Views
                 if (globalVariable.currentOrder.vCoupon == 0
                     && defineVariable.restaurant.vIsFirstOrderUseCouponForNewUser)
                 {
-                    if (globalVariable.currentOrder.getCouponType() != 17
+                    if (globalVariable.currentOrder.getCouponType() != (int)defineVariable.typeCoupon.firstOrderCouponForNewUser
                         && await globalVariable.posWcf.getWebLoginUserNumOfComing(globalVariable.globleLoginUserInfo.vLoginID) == 0)
                     {
                         velmeTia.takeOrderFunction.setFirstOrderUseCouponFOrNewUser(ref globalVariable.currentOrder, defineVariable.restaurant);

@@ -92,7 +92,7 @@ namespace solvaRa.Views
 
             if (globalVariable.currentOrder.vCoupon == 0 &&  velmeTia.defineVariable.restaurant.vIsFirstOrderUseCouponForNewUser)
             {
-                if (globalVariable.currentOrder.getCouponType() != 17)
+                if (globalVariable.currentOrder.getCouponType() != (int)velmeTia.defineVariable.typeCoupon.firstOrderCouponForNewUser)
                 {
                     if (await globalVariable.posWcf.getWebLoginUserNumOfComing(globalVariable.globleLoginUserInfo.vLoginID) == 0)
                     {

@@ -138,7 +138,7 @@ namespace solvaRa.Views
                 if (globalVariable.currentOrder.vCoupon == 0
                     && velmeTia.defineVariable.restaurant.vIsFirstOrderUseCouponForNewUser)
                 {
-                    if (globalVariable.currentOrder.getCouponType() != 17 
+                    if (globalVariable.currentOrder.getCouponType() != (int)velmeTia.defineVariable.typeCoupon.firstOrderCouponForNewUser 
                         && await globalVariable.posWcf.getWebLoginUserNumOfComing(globalVariable.globleLoginUserInfo.vLoginID) == 0)
                     { 
                         velmeTia.takeOrderFunction.setFirstOrderUseCouponFOrNewUser(ref globalVariable.currentOrder, velmeTia.defineVariable.restaurant);
