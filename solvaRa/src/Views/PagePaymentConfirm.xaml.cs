@@ -594,11 +594,11 @@ namespace solvaRa.Views
                     initialSystemControl();
                     if (Device.RuntimePlatform== "iOS")
                     {
-                        globalVariable.currentOrder.setOrderFromPlatform(3);
+                        globalVariable.currentOrder.setOrderFromPlatform((int)defineVariable.typeOrderFromPlatform.apple);
                     }
                     else if (Device.RuntimePlatform == "Android")
                     {
-                        globalVariable.currentOrder.setOrderFromPlatform(4);
+                        globalVariable.currentOrder.setOrderFromPlatform((int)defineVariable.typeOrderFromPlatform.android);
                     }
                     
                     MessagingCenter.Subscribe<App, bool>(this, "googlePayButtonAvaiable", (sender, arg) =>
