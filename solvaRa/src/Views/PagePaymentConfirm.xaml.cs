@@ -637,7 +637,7 @@ namespace solvaRa.Views
                             {
                             }
                             string tempMsg = "Your " + tempCardInfo + Environment.NewLine + " with Google Pay was  succesfully charged." + Environment.NewLine;
-                            if (!await payOrder(globalVariable.globleLoginUserInfo.vLoginID, 2, globalVariable.currentOrder, tempMsg))
+                            if (!await payOrder(globalVariable.globleLoginUserInfo.vLoginID, (int)globleVariableApplication.transactionType.PayWithGooglePay, globalVariable.currentOrder, tempMsg))
                             {
                                 setLockForPayment(false,0);
                             }
