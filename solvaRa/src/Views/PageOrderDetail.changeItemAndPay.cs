@@ -17,7 +17,7 @@ namespace solvaRa.Views {
                 initQuantity = requestedQuantity;
                 orderDish dish = globalVariable.currentOrder.vDish[i];
                 if (dish.vOrderDishID == initItemID) {
-                    if (defineVariable.restaurant.vDoNotAllowDeleteScaleItem && dish.vItemType == 1) {
+                    if (defineVariable.restaurant.vDoNotAllowDeleteScaleItem && dish.vItemType == (int)defineVariable.itemType.scaleItem) {
                         await DisplayAlert(msgTheSystemDoesNotAllow, "", "Ok");
                         return false;
                     }
@@ -32,7 +32,7 @@ namespace solvaRa.Views {
                             return false;
                         }
                     }
-                    if (dish.vItemType != 1) {
+                    if (dish.vItemType != (int)defineVariable.itemType.scaleItem) {
                         initQuantity = Convert.ToInt32(initQuantity);
                         if (initQuantity == 0d) {
                             initQuantity = 1d;
@@ -115,7 +115,7 @@ namespace solvaRa.Views {
             for (int i = 0; i < dishCount; i++) {
                 if (globalVariable.currentOrder.vDish[i].vOrderDishID == initDishID) {
                     deletedDish = globalVariable.currentOrder.vDish[i];
-                    if (defineVariable.restaurant.vDoNotAllowDeleteScaleItem && deletedDish.vItemType == 1) {
+                    if (defineVariable.restaurant.vDoNotAllowDeleteScaleItem && deletedDish.vItemType == (int)defineVariable.itemType.scaleItem) {
                         await DisplayAlert(msgTheSystemDoesNotAllow, "", "Ok");
                         return false;
                     }
