@@ -77,11 +77,11 @@ namespace solvaRa.Views
             else if (initObject is velmeTia.table)
             {
                 table tableModel = (table)initObject;
-                if (tableModel.vType == 2)
+                if (tableModel.vType == (int)defineVariable.tableType.subSection)
                 {
                     await loadTable(tableModel.vSection);
                 }
-                else if (tableModel.vType != 3)
+                else if (tableModel.vType != (int)defineVariable.tableType.layout)
                 {
                     globalVariable.currentOrder.vTables = takeOrderFunction.buildTableData(tableModel);
                     globalVariable.currentOrder.vTableGroup = tableModel.vTableGroup;
