@@ -920,7 +920,7 @@ namespace solvaRa.Views
                         localExtraMenuSubDish = (menuSubDish)localOrderItemInfo.vItemObj;
                         if (localExtraMenuSubDish.vItemID != "")
                         {
-                            if (localExtraMenuSubDish.vType == 1)
+                            if (localExtraMenuSubDish.vType == (int)defineVariable.subDishType.request)
                             {
                                 if (!string.IsNullOrEmpty(initMenuDish.getPopUpSelectSizeWithRequestName().Trim()))
                                 {
@@ -939,7 +939,7 @@ namespace solvaRa.Views
 
                                     }
                                 }
-                                else if (localExtraMenuSubDish.getTypeRequest() == 2 || localExtraMenuSubDish.getTypeRequest() == 1)
+                                else if (localExtraMenuSubDish.getTypeRequest() == (int)defineVariable.typeRequest.mergeDishUseSubDishPrice || localExtraMenuSubDish.getTypeRequest() == (int)defineVariable.typeRequest.mergeDish)
                                 {
                                     if (!takeOrderFunction.addNewRequestToMergeToOrderDish(ref initOrder, ref initOrderDish, initMenuDish, localExtraMenuSubDish, extraOrderDishSize))
                                     {
