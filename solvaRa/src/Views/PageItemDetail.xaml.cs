@@ -525,7 +525,7 @@ namespace solvaRa.Views
             localSize = initDishSize;
             localMenuDish = initMenuDish;
 
-            changeLangForForm((int)globalVariable.maskLang);
+            changeLangForForm(globalVariable.maskLang);
 
             localIsAddNewDish = false;
             displayDish();
@@ -542,11 +542,11 @@ namespace solvaRa.Views
         {
             if (restaurant.vIsUseDualName)
             {
-                lblDishName.Text = globalVariable.getItemNameForDualName(localMenuDish.vDishName, localMenuDish.vDishName[(int)globalVariable.maskLang]);
+                lblDishName.Text = globalVariable.getItemNameForDualName(localMenuDish.vDishName, localMenuDish.vDishName[globalVariable.maskLang]);
             }
             else
             {
-                lblDishName.Text = localMenuDish.vDishName[(int)globalVariable.maskLang];
+                lblDishName.Text = localMenuDish.vDishName[globalVariable.maskLang];
             }
 
             lblPrice.Text = takeOrderFunction.getDishPriceForClient(localMenuDish, localOrder.vOrderType, (Language)globalVariable.maskLang);
@@ -678,7 +678,7 @@ namespace solvaRa.Views
                                 {
                                     tempItem = new itemDisplay((string)null, "");
                                     tempItem.vID = "Delivery";
-                                    tempItem.vText = takeOrderFunction.getDishSizeName(x, (int)globalVariable.maskLang) + "  " + string.Format("{0:C}", tempMenuDish.vDishPrice[x]);
+                                    tempItem.vText = takeOrderFunction.getDishSizeName(x, globalVariable.maskLang) + "  " + string.Format("{0:C}", tempMenuDish.vDishPrice[x]);
                                     tempItem.vItemHeight = miniItemHeight;
                                     tempItem.vIndex = x;
                                     tempItem.vBackgroundColorObject = Color.Transparent;
@@ -772,7 +772,7 @@ namespace solvaRa.Views
                         {
                             listAllSelectChoiceItem = new List<object>();
                             tempIsValid = false;
-                            await DisplayAlert("", msgPleaseSelectRequiredOption + Environment.NewLine + msgSelectAMinimumOfOneFrom + " " + tempCheck.vName[(int)globalVariable.maskLang], "Ok");
+                            await DisplayAlert("", msgPleaseSelectRequiredOption + Environment.NewLine + msgSelectAMinimumOfOneFrom + " " + tempCheck.vName[globalVariable.maskLang], "Ok");
                             return tempIsValid;
                         }
                     }

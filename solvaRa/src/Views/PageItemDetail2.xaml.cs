@@ -931,7 +931,7 @@ namespace solvaRa.Views
                                     }
                                     else
                                     {
-                                        extraOrderDishSize = (int)localExtraMenuSubDish.vDefaultSize;
+                                        extraOrderDishSize = localExtraMenuSubDish.vDefaultSize;
                                     }
 
                                     if (!takeOrderFunction.addNewRequestToMergeToOrderDish(ref initOrder, ref initOrderDish, initMenuDish, localExtraMenuSubDish, extraOrderDishSize))
