@@ -1017,7 +1017,7 @@ namespace solvaRa.Views
 
             localMaskLang = initMaskLang;
 
-            if (initMaskLang == 0)
+            if (initMaskLang == (int)defineVariable.Language.name1)
             {
                 lblNameLastTenTitle.Text = "Last 10 orders History";
                 lblNameSubTotal.Text = "Sub Total";
@@ -1036,7 +1036,7 @@ namespace solvaRa.Views
                 msgTheFollowingItemDoNotHaveInStock = $"The following item(s) were out of stock{System.Environment.NewLine} and did not add to the order.";
                 msgTheSystemDoesNotAllow = "The System does not allow.";
             }
-            else  if (initMaskLang == 1)
+            else  if (initMaskLang == (int)defineVariable.Language.name2)
             {
                 lblNameLastTenTitle.Text = "过去10个订单记录";
                 lblNameSubTotal.Text = "小计";

@@ -704,7 +704,7 @@ namespace solvaRa.Views
         void changeLangForForm(int initLangMask)
         {
             
-            if (initLangMask == 0)
+            if (initLangMask == (int)defineVariable.Language.name1)
             {
                 msgAnySpecialInstruction = "Any Special Instructions?";
                 msgDescriptionExample = "Eg. No Salt. (Add food items like Shrimp via option above)";
@@ -715,7 +715,7 @@ namespace solvaRa.Views
                 msgPleaseSelectASize = "Please select a size";
 
             }
-            else if (initLangMask == 1)
+            else if (initLangMask == (int)defineVariable.Language.name2)
             {
                 msgAnySpecialInstruction = "有特别指示吗?";
                 msgDescriptionExample = "比如不要盐.(添加食物通过在上面的选项里,比如虾.)";

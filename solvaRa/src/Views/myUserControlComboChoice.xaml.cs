@@ -346,12 +346,12 @@ namespace solvaRa.Views
         private void changeLangForForm(int initLangMask)
         {
             //eng, zho
-            if (initLangMask == 0)
+            if (initLangMask == (int)defineVariable.Language.name1)
             {
                 msgMakeASelection = "Make a Selection";
                 msgItems = "Items";
             }
-            else if (initLangMask == 1)
+            else if (initLangMask == (int)defineVariable.Language.name2)
             {
                 msgMakeASelection = "请选一个";
                 msgItems = "个";
