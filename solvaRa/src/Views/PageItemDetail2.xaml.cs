@@ -1081,13 +1081,13 @@ namespace solvaRa.Views
 
             if (initMenuDish.vEnableItemDiscount)
             {
-                localOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(localOrderDish, initMenuDish.vStrItemDiscount, defineVariable.currentUser.vID,1.ToString(),"",false,""));
+                localOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(localOrderDish, initMenuDish.vStrItemDiscount, defineVariable.currentUser.vID,((int)defineVariable.typeDiscount.systemDisc).ToString(),"",false,""));
             }
             else if (initMenuDish.vEnableItemScheduleDiscount)
             {
                 if (takeOrderFunction.vIsScheduleItemDisc(localOrder, true, ""))
                 {
-                    localOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(localOrderDish, initMenuDish.vStrItemDiscount, "", 3.ToString(), "", false, ""));
+                    localOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(localOrderDish, initMenuDish.vStrItemDiscount, "", ((int)defineVariable.typeDiscount.scheduleDisc).ToString(), "", false, ""));
                 }
             }
             else if (initMenuDish.vGroupDisc > 0)
@@ -1112,7 +1112,7 @@ namespace solvaRa.Views
                 }
                 else if (!string.IsNullOrEmpty(extraMemo) && posCommonApi.Val(posCommonApi.getOnlyNumeric(extraMemo)) > 0)
                 {
-                    localOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(localOrderDish, extraMemo, "", 1.ToString(), "", false, ""));
+                    localOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(localOrderDish, extraMemo, "", ((int)defineVariable.typeDiscount.systemDisc).ToString(), "", false, ""));
                 }
             }
 
