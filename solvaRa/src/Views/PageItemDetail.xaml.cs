@@ -970,9 +970,9 @@ namespace solvaRa.Views
         {
             orderDish localOrderDish = new orderDish();
             double tempPrice = 0;
-            string priceOrPertage_VSS = "";
-            bool isPrice_VSS = false;
-            bool isPertage_VSS = false;
+            string groupDiscAmountOrPercentage = "";
+            bool isOverrideAmount = false;
+            bool isBuyNGetNOff = false;
 
             localOrderDish = takeOrderFunction.buildNewOrderDish(initMenuDish, initQty, (defineVariable.ItemPrice)initSize, initSize, "", "", initOrder, initUserID);
             initOrder.clearCurrentSelect();
@@ -994,13 +994,13 @@ namespace solvaRa.Views
             {
                 if (initMenuDish.vGroupDisc > 0) // If the item is group discout - fine.
                 {
-                    priceOrPertage_VSS = takeOrderFunction.getGroupDiscAmountOrPercentage(localOrder, initMenuDish.vGroupDisc, ref isPrice_VSS, ref isPertage_VSS, defineVariable.restaurant.vIsUseCurrentTimeForItemDiscountSchedule);
+                    groupDiscAmountOrPercentage = takeOrderFunction.getGroupDiscAmountOrPercentage(localOrder, initMenuDish.vGroupDisc, ref isOverrideAmount, ref isBuyNGetNOff, defineVariable.restaurant.vIsUseCurrentTimeForItemDiscountSchedule);
 
-                    if (isPrice_VSS)
+                    if (isOverrideAmount)
                     {
-                        localOrderDish.vPrice = localOrderDish.vQuantity * posCommonApi.myMathRound(posCommonApi.Val(priceOrPertage_VSS), 2);
+                        localOrderDish.vPrice = localOrderDish.vQuantity * posCommonApi.myMathRound(posCommonApi.Val(groupDiscAmountOrPercentage), 2);
                     }
-                    else if (isPertage_VSS)
+                    else if (isBuyNGetNOff)
                     {
                         if (defineVariable.restaurant.vIsUseLowestPriceForAutoDiscount)
                         {
@@ -1012,9 +1012,9 @@ namespace solvaRa.Views
                             takeOrderFunction.setDishDiscountForBuyNGetNOffDisc(ref localOrder, initMenuDish.vGroupDisc, localIsReturnMode);
                         }
                     }
-                    else if (!string.IsNullOrEmpty(priceOrPertage_VSS) && posCommonApi.Val(posCommonApi.getOnlyNumeric(priceOrPertage_VSS)) > 0)
+                    else if (!string.IsNullOrEmpty(groupDiscAmountOrPercentage) && posCommonApi.Val(posCommonApi.getOnlyNumeric(groupDiscAmountOrPercentage)) > 0)
                     {
-                        localOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(localOrderDish, priceOrPertage_VSS, "", ((int)defineVariable.typeDiscount.systemDisc).ToString(), "", false));
+                        localOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(localOrderDish, groupDiscAmountOrPercentage, "", ((int)defineVariable.typeDiscount.systemDisc).ToString(), "", false));
                     }
                 }
             }

@@ -1073,9 +1073,9 @@ namespace solvaRa.Views
            
             orderDish localOrderDish = new orderDish();
             double extraSubdishPrice = 0;
-            string extraMemo = "";
-            bool isCountPrice = false;
-            bool isCountGroupDisc = false;
+            string groupDiscAmountOrPercentage = "";
+            bool isOverrideAmount = false;
+            bool isBuyNGetNOff = false;
             localOrderDish = takeOrderFunction.buildNewOrderDish(initMenuDish, initQty, (defineVariable.ItemPrice)initSize, initSize, "", "", initOrder, initUserID, false);
             initOrder.clearCurrentSelect();
 
@@ -1092,13 +1092,13 @@ namespace solvaRa.Views
             }
             else if (initMenuDish.vGroupDisc > 0)
             {
-                extraMemo = takeOrderFunction.getGroupDiscAmountOrPercentage(localOrder, initMenuDish.vGroupDisc, ref isCountPrice, ref isCountGroupDisc, defineVariable.restaurant.vIsUseCurrentTimeForItemDiscountSchedule);
+                groupDiscAmountOrPercentage = takeOrderFunction.getGroupDiscAmountOrPercentage(localOrder, initMenuDish.vGroupDisc, ref isOverrideAmount, ref isBuyNGetNOff, defineVariable.restaurant.vIsUseCurrentTimeForItemDiscountSchedule);
 
-                if (isCountPrice)
+                if (isOverrideAmount)
                 {
-                    localOrderDish.vPrice = localOrderDish.vQuantity * posCommonApi.myMathRound(posCommonApi.Val(extraMemo), 2);
+                    localOrderDish.vPrice = localOrderDish.vQuantity * posCommonApi.myMathRound(posCommonApi.Val(groupDiscAmountOrPercentage), 2);
                 }
-                else if (isCountGroupDisc)
+                else if (isBuyNGetNOff)
                 {
                     if (defineVariable.restaurant.vIsUseLowestPriceForAutoDiscount)
                     {
@@ -1110,9 +1110,9 @@ namespace solvaRa.Views
                         takeOrderFunction.setDishDiscountForBuyNGetNOffDisc(ref localOrder, initMenuDish.vGroupDisc, localIsReturnMode);
                     }
                 }
-                else if (!string.IsNullOrEmpty(extraMemo) && posCommonApi.Val(posCommonApi.getOnlyNumeric(extraMemo)) > 0)
+                else if (!string.IsNullOrEmpty(groupDiscAmountOrPercentage) && posCommonApi.Val(posCommonApi.getOnlyNumeric(groupDiscAmountOrPercentage)) > 0)
                 {
-                    localOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(localOrderDish, extraMemo, "", ((int)defineVariable.typeDiscount.systemDisc).ToString(), "", false, ""));
+                    localOrderDish.vSubDish.Add(takeOrderFunction.buildNewDiscountSubDish(localOrderDish, groupDiscAmountOrPercentage, "", ((int)defineVariable.typeDiscount.systemDisc).ToString(), "", false, ""));
                 }
             }
 
