@@ -247,7 +247,7 @@ namespace solvaRa.Views {
             p.vImage = "profile.png";
             listItemDisplay.Add(p);
 
-            if (globalVariable.typeStoreApp == 1 || globalVariable.typeStoreApp == 2) {
+            if (globalVariable.typeStoreApp == (int)defineVariable.TypeStoreApp.CateringManager || globalVariable.typeStoreApp == 2) {
                 p = new itemDisplay();
                 p.vID = "MyQrID";
                 p.vText = "My QR Code ID";
