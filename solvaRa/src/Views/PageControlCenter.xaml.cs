@@ -239,9 +239,6 @@ namespace solvaRa.Views {
 
 
             itemDisplay p = new itemDisplay();
-
-
-            p = new itemDisplay();
             p.vID = "profile";
             p.vText = "Profile";
             p.vImage = "profile.png";
