@@ -198,15 +198,14 @@ namespace solvaRa {
             {
                 _ = Task.Run(async () =>
                 {
-                    var itemResult = await globalVariable.posWcf.getListEGiftCard(globalVariable.globleLoginUserInfo.vLoginID
-                                                                                  , "", (int)defineVariable.loadDataLevel.All);
-                    var tempItemResult = itemResult;
+                    var giftCards = await globalVariable.posWcf.getListEGiftCard(globalVariable.globleLoginUserInfo.vLoginID
+                                                                                 , "", (int)defineVariable.loadDataLevel.All);
 
                     Device.BeginInvokeOnMainThread(() =>
                     {
                         listItemDisplay.Clear();
                         itemDisplay vItemDisplay = null;
-                        foreach (giftCard tempGiftCard in tempItemResult)
+                        foreach (giftCard tempGiftCard in giftCards)
                         {
                             vItemDisplay = new itemDisplay(tempGiftCard, 90, 90, "", 90, 90
                                                            , false, null,"logo.png");

@@ -190,14 +190,12 @@ namespace solvaRa.Views
             {
                 Task.Run(async () =>
                 {
-                    var tempListprevious = await globalVariable.posWcf.getListPaymentMethod(globalVariable.globleLoginUserInfo.vLoginID);
-
-                    var tempList = tempListprevious;
+                    var paymentMethods = await globalVariable.posWcf.getListPaymentMethod(globalVariable.globleLoginUserInfo.vLoginID);
 
                     Device.BeginInvokeOnMainThread(() =>
                     {
                         listItemDisplay.Clear();
-                        foreach (paymentMethod tempPaymentMethod in tempList)
+                        foreach (paymentMethod tempPaymentMethod in paymentMethods)
                         {
                             listItemDisplay.Add(new itemDisplay(tempPaymentMethod, 90, 90, "", 90, 90, false, null, "logo.png"));
                         }

@@ -232,16 +232,15 @@ namespace solvaRa.Views
                 
                 Task.Run(async () =>
                 {
-                    var temp = await globalVariable.posWcf.getReward(globalVariable.globleLoginUserInfo.vLoginID);
-                    var tempReward = temp;
+                    var reward = await globalVariable.posWcf.getReward(globalVariable.globleLoginUserInfo.vLoginID);
                     Device.BeginInvokeOnMainThread(() =>
                     {
-                        if (tempReward.vID != "")
+                        if (reward.vID != "")
                         {
-                            lblRewardPoint.Text = "Total Reward Point(s): " + tempReward.vCurrentPoint;
+                            lblRewardPoint.Text = "Total Reward Point(s): " + reward.vCurrentPoint;
                             if (defineVariable.restaurant.vIsPrintRewardPointCostValueOnReceipt)
                             {
-                                lblRewardPointRedeemAmount.Text = "Total Redeem Amount: " + velmeTia.posCommonApi.FormatCurrency(takeOrderFunction.getCouponAmountFromRewardPoint(tempReward.vCurrentPoint, defineVariable.restaurant));
+                                lblRewardPointRedeemAmount.Text = "Total Redeem Amount: " + velmeTia.posCommonApi.FormatCurrency(takeOrderFunction.getCouponAmountFromRewardPoint(reward.vCurrentPoint, defineVariable.restaurant));
                             }
                         }
                     });
