@@ -938,7 +938,6 @@ namespace solvaRa.Views
         }
         string getOrderPaidMessage(order initOrder)
         {
-            order tempOrder = initOrder;
             string tempMsg = "";
             if (initOrder.getWebOrderPaymentID() != "")
             {
@@ -947,11 +946,11 @@ namespace solvaRa.Views
             globalVariable.globleIsFinishSubmitOrder = true;
 
             string tempMsgForOrderInfo = "The order was submited."
-                                            + Environment.NewLine + "Web order#:" + tempOrder.vWebOrderInvoiceNo.ToString()
-                                            + Environment.NewLine + "Total Paid:" + posCommonApi.FormatCurrency(tempOrder.vTotal);
-            if (tempOrder.isUsePartialPayment())
+                                            + Environment.NewLine + "Web order#:" + initOrder.vWebOrderInvoiceNo.ToString()
+                                            + Environment.NewLine + "Total Paid:" + posCommonApi.FormatCurrency(initOrder.vTotal);
+            if (initOrder.isUsePartialPayment())
             {
-                List<string> tempPaymentMsg = tempOrder.getPartialPaymentInfoInList();
+                List<string> tempPaymentMsg = initOrder.getPartialPaymentInfoInList();
                 tempMsgForOrderInfo += Environment.NewLine;
                 foreach(string iMsg in tempPaymentMsg)
                 {
@@ -963,7 +962,7 @@ namespace solvaRa.Views
             }
             tempMsgForOrderInfo += Environment.NewLine + Environment.NewLine + "You can check order status in order history."
                                         + Environment.NewLine + "Thank You.";
-            if (tempMsg != "" && !tempOrder.isUsePartialPayment())
+            if (tempMsg != "" && !initOrder.isUsePartialPayment())
             {
                 tempMsgForOrderInfo = tempMsg + Environment.NewLine + tempMsgForOrderInfo;
             }
