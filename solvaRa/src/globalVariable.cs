@@ -224,15 +224,14 @@ namespace solvaRa
         #region Xml
         public static string getGoogleGeocodeApiComponent(string initResponseXml, object initType)
         {
-            string tempResponse = Convert.ToString(initResponseXml);
             string nameOfTypeReturn = string.Empty;
             try
             {
-                if (tempResponse.Contains("OK") && tempResponse.Contains(Convert.ToString(initType)))
+                if (initResponseXml.Contains("OK") && initResponseXml.Contains(Convert.ToString(initType)))
                 {
                     XmlDocument doc = new XmlDocument();
                     doc.XmlResolver = null;
-                    doc.LoadXml(tempResponse);
+                    doc.LoadXml(initResponseXml);
                     XmlNodeList nodeList = doc.SelectNodes("/GeocodeResponse/result/address_component");
                     foreach (XmlNode node in nodeList)
                     {
