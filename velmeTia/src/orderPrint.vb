@@ -471,6 +471,25 @@ Public Class orderPrint
         Catch ex As Exception
         End Try
     End Sub
+    ''' <summary>
+    ''' Reads past the Lines root, also when no whitespace follows it. A document whose root is not
+    ''' Lines is reported through the log and the alert, the reader is closed and False returned, so
+    ''' nothing is sent.
+    ''' </summary>
+    Private Function isReadLinesRoot(ByVal initReader As XmlReader) As Boolean
+        Try
+            If Not initReader.IsStartElement("Lines") Then
+                initReader.ReadStartElement("Lines")
+            End If
+            Return True
+        Catch ex As Exception
+            localErrorMsg = "Invoice #:" & localOrderInvoiceNo & " did not print to " & deviceName & vbCrLf & ex.Message
+            If localOrderID <> "" And localAddOrderLogDel IsNot Nothing Then localAddOrderLogDel.Invoke("", "Order Print", localOrderID, localErrorMsg, True, localTerminalInfo.vTerminalNo)
+            If localDisplayAlert IsNot Nothing Then localDisplayAlert.Invoke("Printing", localErrorMsg, "Ok")
+            initReader.Close()
+            Return False
+        End Try
+    End Function
     Private Sub ESCPOSPrinting()
         Dim fontSize As Long = 12
         Dim fontName As String = restaurant.vFontNameForPrinting
@@ -490,21 +509,7 @@ Public Class orderPrint
         localBw.Write(getTextEncodingGetBytes(getESCPOSInititalPrinter(), localCodePage))
         If isPrintLogo = True Then
         End If
-        ' A document whose root is not Lines is reported and nothing is sent.
-        Try
-            If Not localReader.IsStartElement("Lines") Then
-                localReader.ReadStartElement("Lines")
-            End If
-        Catch ex As Exception
-            Dim strError As String = "Invoice #:" & localOrderInvoiceNo & " did not print to " & deviceName
-            localErrorMsg = strError & vbCrLf & ex.Message
-            If localOrderID <> "" And localAddOrderLogDel IsNot Nothing Then
-                localAddOrderLogDel.Invoke("", "Order Print", localOrderID, localErrorMsg, True, localTerminalInfo.vTerminalNo)
-            End If
-            If localDisplayAlert IsNot Nothing Then localDisplayAlert.Invoke("Printing", localErrorMsg, "Ok")
-            localReader.Close()
-            Exit Sub
-        End Try
+        If Not isReadLinesRoot(localReader) Then Exit Sub
         While (localReader.Read())
             Try
                 'Only detect start elements.
@@ -1097,17 +1102,7 @@ Public Class orderPrint
         Dim localCount As Integer = 0
         Dim localReader As XmlReader = XmlReader.Create(stringReader)
         Dim localMultiLinesText As New List(Of String)
-        Try
-            If Not localReader.IsStartElement("Lines") Then
-                localReader.ReadStartElement("Lines")
-            End If
-        Catch ex As Exception
-            localErrorMsg = "Invoice #:" & localOrderInvoiceNo & " did not print to " & deviceName & vbCrLf & ex.Message
-            If localOrderID <> "" And localAddOrderLogDel IsNot Nothing Then localAddOrderLogDel.Invoke("", "Order Print", localOrderID, localErrorMsg, True, localTerminalInfo.vTerminalNo)
-            If localDisplayAlert IsNot Nothing Then localDisplayAlert.Invoke("Printing", localErrorMsg, "Ok")
-            localReader.Close()
-            Exit Sub
-        End Try
+        If Not isReadLinesRoot(localReader) Then Exit Sub
         While (localReader.Read())
             Try
                 'Only detect start elements.
