@@ -243,7 +243,7 @@ Partial Public Class dbService
                 sql.Append(" and [initialOrderBy] = ?")
             End If
             If initStoreID <> "" Then
-                sql.Append(" and [storeID] = ?")
+                sql.Append(" and fullOrder.[storeID] = ?")
             End If
 
             sql.Append("  and tranOrderSubDish.comment like '%<DiscType>%'")

@@ -355,7 +355,7 @@ Partial Public Class dbService
             sql.Append(" and [initialOrderBy] = ?")
         End If
         If initStoreID <> "" Then
-            sql.Append(" and [storeID] = ?")
+            sql.Append(" and fullOrder.[storeID] = ?")
         End If
         sql.Append(" and tranOrderDish.itemID  not in (select  menuDish.dishID from [restaurantPos].[dbo].[menuDish] ) ")
         sql.Append(" group by [itemID])")
@@ -378,7 +378,7 @@ Partial Public Class dbService
             sql.Append(" and [initialOrderBy] = ?")
         End If
         If initStoreID <> "" Then
-            sql.Append(" and [storeID] = ?")
+            sql.Append(" and fullOrder.[storeID] = ?")
         End If
         sql.Append(" and tranOrderSubDish.itemID  not in (select subDishID from [restaurantPos].[dbo].[menuSubDish] ) ")
         sql.Append(" group by tranOrderSubDish.itemID )")

@@ -325,7 +325,7 @@ Partial Public Class dbService
             trnStrBuild.Append(" and [initialOrderBy] = ?")
         End If
         If initStoreID <> "" Then
-            trnStrBuild.Append(" and [storeID] = ?")
+            trnStrBuild.Append(" and fullOrder.[storeID] = ?")
         End If
         trnStrBuild.Append(" group by foodType.[name1])")
 
@@ -351,7 +351,7 @@ Partial Public Class dbService
             trnStrBuild.Append(" and [initialOrderBy] = ?")
         End If
         If initStoreID <> "" Then
-            trnStrBuild.Append(" and [storeID] = ?")
+            trnStrBuild.Append(" and fullOrder.[storeID] = ?")
         End If
         trnStrBuild.Append(" group by foodType.[name1])")
 

@@ -166,7 +166,7 @@ Over:
                 sqlStr.Append(" and [initialOrderBy] = ?")
             End If
             If initStoreID <> "" Then
-                sqlStr.Append(" and [storeID] = ?")
+                sqlStr.Append(" and fullOrder.[storeID] = ?")
             End If
 
             dbCommand.CommandText = sqlStr.ToString

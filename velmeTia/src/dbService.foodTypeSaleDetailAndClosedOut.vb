@@ -50,7 +50,7 @@ Partial Public Class dbService
             sql.Append(" and [initialOrderBy] = ?")
         End If
         If initStoreID <> "" Then
-            sql.Append(" and [storeID] = ?")
+            sql.Append(" and fullOrder.[storeID] = ?")
         End If
         If initFoodTypeID <> "" Then
             sql.Append(" and [foodType].[foodTypeID] = ?")
@@ -77,7 +77,7 @@ Partial Public Class dbService
             sql.Append(" and [initialOrderBy] = ?")
         End If
         If initStoreID <> "" Then
-            sql.Append(" and [storeID] = ?")
+            sql.Append(" and fullOrder.[storeID] = ?")
         End If
         If initFoodTypeID <> "" Then
             sql.Append(" and [foodType].[foodTypeID] = ?")

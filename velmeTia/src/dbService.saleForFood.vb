@@ -41,7 +41,7 @@ Partial Public Class dbService
             strSql.Append(" and [initialOrderBy] = ?")
         End If
         If initStoreID <> "" Then
-            strSql.Append(" and [storeID] = ?")
+            strSql.Append(" and fullOrder.[storeID] = ?")
         End If
         If initClause <> "" Then
             strSql.Append(" and " & initClause)
@@ -71,7 +71,7 @@ Partial Public Class dbService
             strSql.Append(" and [initialOrderBy] = ?")
         End If
         If initStoreID <> "" Then
-            strSql.Append(" and [storeID] = ?")
+            strSql.Append(" and fullOrder.[storeID] = ?")
         End If
         If initClause <> "" Then
             strSql.Append(" and " & initClause)

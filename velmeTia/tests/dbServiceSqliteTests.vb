@@ -388,7 +388,7 @@ Public Class dbServiceSqliteTests
         For Each storeID In {"ST1", "ST2"}
             Dim anOrder As New order With {.vOrderID = "O-" & storeID, .vStoreID = storeID, .vCheckInTime = day.AddDays(-1), .vInvoiceOrderTime = day.AddHours(12), .vOrderStatus = defineVariable.statusPaid}
             Dim dish As New orderDish With {.vOrderDishID = "OD-" & storeID, .vOrderID = anOrder.vOrderID, .vItemID = "D1", .vQuantity = 1, .vPrice = 10, .vStatus = "Sent"}
-            dish.vSubDish.Add(New orderSubDish With {.vOrderSubDishID = "OS-" & storeID, .vOrderDishID = dish.vOrderDishID, .vItemID = "<Disc>Disc</Disc>", .vQuantity = 1, .vPrice = -2, .vStatus = "Sent"})
+            dish.vSubDish.Add(New orderSubDish With {.vOrderSubDishID = "OS-" & storeID, .vOrderDishID = dish.vOrderDishID, .vItemID = "<Disc>Disc</Disc>", .vQuantity = 1, .vPrice = -2, .vStatus = "Sent", .vComment = "<DiscType>3</DiscType>"})
             anOrder.vDish.Add(dish)
             Assert.True(db.saveOrderDB(anOrder))
         Next
@@ -396,6 +396,9 @@ Public Class dbServiceSqliteTests
         Assert.Equal(-2.0, totals.vItemDiscount)
         Assert.Equal(1, totals.vItemDiscountCount)
         Assert.Equal(2, db.getAllOrderItemDiscountDetail(day, day.AddDays(1), isInvoiceTime:=True).Count)
+        ' The store filter names the order's storeID, which the joined menuDish also has.
+        Assert.Single(db.getAllOrderItemDiscountDetail(day, day.AddDays(1), isInvoiceTime:=True, initStoreID:="ST1"))
+        Assert.Equal(-2.0, Assert.Single(db.getGroupDiscountTypeOrderItemDiscountTotal(day, day.AddDays(1), isInvoiceTime:=True, initStoreID:="ST1")).vTotal)
     End Sub
 
     <Fact>
