@@ -198,6 +198,14 @@ Public Class dbServiceSqliteTests
     End Sub
 
     <Fact>
+    Public Sub itemStatusKeepsAPartOfAUnitInStock()
+        Assert.True(db.addNewItemStatus(New itemStatus With {.vID = "IS1", .vItemID = "D21", .vInStock = 2.5}))
+        Assert.Equal(2.5, db.getItemStatus("IS1").vInStock)
+        Assert.True(db.updateItemStatus(New itemStatus With {.vID = "IS1", .vItemID = "D21", .vInStock = 0.5}))
+        Assert.Equal(0.5, db.getItemStatus("IS1").vInStock)
+    End Sub
+
+    <Fact>
     Public Sub newStoreKeepsCityAndZipCodeApart()
         Assert.True(db.addNewStoreInfo(New storeInfo With {.vID = "20", .vStoreID = "ST20", .vCity = "Springfield", .vZipCode = "62701"}))
         ' Read as stored: getStoreInfo decrypts these columns.
