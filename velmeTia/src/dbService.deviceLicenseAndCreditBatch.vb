@@ -373,7 +373,7 @@ Partial Public Class dbService
             .CommandType = CommandType.Text
 
             .CommandText = "DELETE FROM [autoGenerateIngredientReport] WHERE [lastUpdateTime] < ? "
-            cmdParameterAdd("@lastUpdateTime]", DbType.DateTime, initBeforeTime, invDBCommand)
+            cmdParameterAdd("@lastUpdateTime", DbType.DateTime, initBeforeTime, invDBCommand)
 
             Dim cnnStatus As ConnectionState = invDBConnect.State
             Try
