@@ -35,6 +35,8 @@ namespace solvaRa.Views
 
             localButtonLayout = initButtonLayout;
 
+            localBaseUri = globalVariable.globleWebUriEndPoint;
+
             this.displayItem();
         }
 
